@@ -1,0 +1,5 @@
+Partial Class Main
+    Inherits Microsoft.Windows.Controls.Ribbon.RibbonWindow
+
+
+End Class

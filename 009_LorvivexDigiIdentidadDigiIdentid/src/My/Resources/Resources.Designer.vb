@@ -1,0 +1,70 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace My.Resources
+    
+    ''' <summary>
+    '''   A strongly-typed resource class, for looking up localized strings, etc.
+    ''' </summary>
+    <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0"), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module Resources
+
+        Private resourceMan As Global.System.Resources.ResourceManager
+
+        Private resourceCulture As Global.System.Globalization.CultureInfo
+
+        '''<summary>
+        '''  Returns the cached ResourceManager instance used by this class.
+        '''</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("Lorvivex.DigiIdentidad.DigiIdentidad.Resources", GetType(Resources).Assembly)
+                    resourceMan = temp
+                End If
+                Return resourceMan
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Overrides the current thread's CurrentUICulture property for all
+        '''  resource lookups using this strongly typed resource class.
+        '''</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+        Friend Property Culture() As Global.System.Globalization.CultureInfo
+            Get
+                Return resourceCulture
+            End Get
+            Set(ByVal value As Global.System.Globalization.CultureInfo)
+                resourceCulture = value
+            End Set
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to &lt;?xml version=&quot;1.0&quot; encoding=&quot;utf-8&quot; ?&gt;
+        '''&lt;colorschema xmlns:xsd=&quot;http://www.w3.org/2001/XMLSchema&quot; xmlns:xsi=&quot;http://www.w3.org/2001/XMLSchemainstance&quot;&gt;
+        '''  &lt;colorkeyvaluelist&gt;
+        '''    &lt;additem&gt;
+        '''      &lt;colorkey&gt;XDCOLORESTABACTCOLUMNABOX&lt;/colorkey&gt;
+        '''      &lt;value&gt;BananaSplit.SingleColor:Blue&lt;/value&gt;
+        '''    &lt;/additem&gt;
+        '''    &lt;additem&gt;
+        '''      &lt;colorkey&gt;XDCOLORESTABACTLINEARAC&lt;/colorkey&gt;
+        '''      &lt;value&gt;BananaSplit.SingleColor:White&lt;/value&gt;
+        '''    &lt;/additem&gt;
+        '''    &lt;additem&gt;
+        '''      &lt;colorkey&gt;XDCOLORESTABNOACTCOLUMNABOX&lt;/colorkey&gt;
+        '''      &lt;value&gt;BananaSplit.SingleColor:WhiteSmoke&lt;/value&gt;
+        '''    &lt;/addit [rest of string was truncated]&quot;;.
+        '''</summary>
+        Friend ReadOnly Property EsqPerfilColores() As String
+            Get
+                Return ResourceManager.GetString("EsqPerfilColores", resourceCulture)
+            End Get
+        End Property
+    End Module
+End Namespace

@@ -1,0 +1,2 @@
+Partial Friend NotInheritable Class OpcionesDiccionarios
+End Class

@@ -1,0 +1,4 @@
+Partial Public NotInheritable Class OpcionesFormatoSalida
+
+
+End Class

@@ -1,0 +1,5 @@
+''' <summary>
+''' Declares no members, so it carries no state and no behaviour.
+''' </summary>
+Public Class ProcesadorEventoGlobal
+End Class

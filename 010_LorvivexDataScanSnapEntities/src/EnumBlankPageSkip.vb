@@ -1,0 +1,7 @@
+''' <summary>
+''' Disable is 0 and Enable is 1, and zero is the default value.
+''' </summary>
+Public Enum EnumBlankPageSkip
+ Disable
+ Enable
+End Enum

@@ -1,0 +1,10 @@
+''' <summary>
+''' Format0 to Format3 are 0 to 3, and DigiGenFormat is 4.
+''' </summary>
+Public Enum EnumFileNameFormat
+ Format0
+ Format1
+ Format2
+ Format3
+ DigiGenFormat
+End Enum

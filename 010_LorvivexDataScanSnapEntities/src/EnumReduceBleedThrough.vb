@@ -1,0 +1,7 @@
+''' <summary>
+''' No is 0 and Yes is 1, by declared order.
+''' </summary>
+Public Enum EnumReduceBleedThrough
+ No
+ Yes
+End Enum

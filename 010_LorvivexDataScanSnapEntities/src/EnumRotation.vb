@@ -1,0 +1,7 @@
+''' <summary>
+''' Disable is 0 and Enable is 1, by declared order.
+''' </summary>
+Public Enum EnumRotation
+ Disable
+ Enable
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' Duplex is 0, so the default value scans both sides.
+''' </summary>
+Public Enum EnumScanningSide
+ Duplex
+ Simplex
+End Enum

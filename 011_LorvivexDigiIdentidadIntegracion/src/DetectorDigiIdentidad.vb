@@ -1,0 +1,16 @@
+Imports System.Diagnostics
+
+Public Class DetectorDigiIdentidad
+    Public Function DigiIdentidadEstaAbierto() As Boolean
+        Dim procesos As Process() = System.Diagnostics.Process.GetProcesses()
+
+        For Each proceso As Process In procesos
+            ' ProcessName has no ".exe", and a prefix match counts any process whose name merely
+            ' begins with this text.
+            If proceso.ProcessName.StartsWith("Lorvivex.DigiIdentidad.DigiIdentidad") Then
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+End Class
