@@ -1,0 +1,42 @@
+using System;
+using System.IO;
+using System.Reflection;
+using Microsoft.Win32;
+using Xunit;
+
+public class RegisterTests
+{
+    static readonly string Pfu = Environment.Is64BitOperatingSystem ? @"SOFTWARE\Wow6432Node\PFU" : @"SOFTWARE\PFU";
+
+    static void RunProgram(params string[] args)
+    {
+        var program = Assembly.Load("ScanSnapInterfaceRegisterExe").GetType("ScanSnapInterfaceRegisterExe.Program");
+        program.GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic).Invoke(null, new object[] { args });
+    }
+
+    [Fact]
+    public void WritesTheExtensionKeyOnlyWhenTheVendorKeyExists()
+    {
+        string exe = Path.Combine(Path.GetTempPath(), "scan", "App.exe");
+        Registry.LocalMachine.DeleteSubKeyTree(Pfu, false);
+
+        RunProgram("TestApp", exe, "/tmp/profile.ini");
+        Assert.Null(Registry.LocalMachine.OpenSubKey(Pfu));
+
+        Registry.LocalMachine.CreateSubKey(Pfu).Close();
+        try
+        {
+            RunProgram("TestApp", exe, "/tmp/profile.ini");
+            using (var key = Registry.LocalMachine.OpenSubKey(Pfu + @"\ScanSnap Extension\TestApp"))
+            {
+                Assert.Equal(exe, key.GetValue(""));
+                Assert.Equal("/tmp/profile.ini", key.GetValue("Config"));
+                Assert.Equal(Path.GetDirectoryName(exe), key.GetValue("Path"));
+            }
+        }
+        finally
+        {
+            Registry.LocalMachine.DeleteSubKeyTree(Pfu, false);
+        }
+    }
+}
