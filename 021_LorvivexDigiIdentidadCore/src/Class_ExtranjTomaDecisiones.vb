@@ -9,13 +9,13 @@ Imports Lorvivex.DigiIdentidad.OMR.Acuses.Constantes
 ''' </summary>
 Friend Class Class_ExtranjTomaDecisiones
 
-    Private Property _DNI As Core.obmezaDocumentoIdentidad
+    Private Property _DNI As Core.ntnDocumentoIdentidad
 
     ''' <summary>
     ''' CType throws InvalidCastException unless DNI is a obmezaDocumentoIdentidad or Nothing.
     ''' </summary>
     Public Sub New(ByVal DNI As Object)
-        _DNI = CType(DNI, Core.obmezaDocumentoIdentidad)
+        _DNI = CType(DNI, Core.ntnDocumentoIdentidad)
     End Sub
     Public Function TomaDecisiones_DocExtranjeros() As Resultado
         TomaDecisiones_DocExtranjeros = New Resultado
@@ -35,7 +35,7 @@ Friend Class Class_ExtranjTomaDecisiones
             _DNI.NumeroDocumentoConfianza = 100
         Else
 
-            If _DNI.TipoDeDocumento <> Core.obmezaTipoDocumento.Extranjero AndAlso _DNI.TipoDeDocumento <> Core.obmezaTipoDocumento.Desconocido Then
+            If _DNI.TipoDeDocumento <> Core.ntnTipoDocumento.Extranjero AndAlso _DNI.TipoDeDocumento <> Core.ntnTipoDocumento.Desconocido Then
                 _DNI.NumeroDocumentoConfianza = 90
             Else
                 _DNI.NumeroDocumentoConfianza = 50
@@ -122,7 +122,7 @@ Friend Class Class_ExtranjTomaDecisiones
         DecidirEntreNumerosNIE()
 
         'Si hay una sola cara mandamos los nombres de la cara A al Bis, para hacerlo más igual.
-        If _DNI.TipoDeDocumento <> Core.obmezaTipoDocumento.ePermisoResidencia AndAlso _DNI.TipoDeDocumento <> Core.obmezaTipoDocumento.NIEVerde Then
+        If _DNI.TipoDeDocumento <> Core.ntnTipoDocumento.ePermisoResidencia AndAlso _DNI.TipoDeDocumento <> Core.ntnTipoDocumento.NIEVerde Then
             DividirNombresCaraA()
         End If
         DecidirNombrePropio(_DNI)
@@ -135,11 +135,11 @@ Friend Class Class_ExtranjTomaDecisiones
         _DNI.ProvinciaConfianza = DecidirProvincia(_DNI.Provincia, _DNI.Localidad)
 
         'Si es NIE verde no ponemos fecha de expedicion
-        If _DNI.TipoDeDocumento = Core.obmezaTipoDocumento.NIEVerde Then
+        If _DNI.TipoDeDocumento = Core.ntnTipoDocumento.NIEVerde Then
             _DNI.FechaExpedicionConfianza = 0
             DedicirCodigoPaisNacionalidad()
             DecidirPaisNacimimientoEnProvNacPorNombre()
-        ElseIf _DNI.TipoDeDocumento = Core.obmezaTipoDocumento.NIEAntiguo Then
+        ElseIf _DNI.TipoDeDocumento = Core.ntnTipoDocumento.NIEAntiguo Then
             'Si es NIE antiguo no ponemos fecha de expedicion
             _DNI.FechaExpedicionConfianza = 0
             DecidirNacionalidadEntreCodigoyNacion()
@@ -158,11 +158,11 @@ Friend Class Class_ExtranjTomaDecisiones
         ' Runs after all field decisions, so only the face types and image paths are swapped,
         ' not the values already read. It requires both faces to be processed and a reverse
         ' image path to exist.
-        If _DNI.TipoDeDocumentoAnverso = Core.obmezaTipoCarasDocumento.NIEAntiguoCaraB AndAlso Not ProcesarUnaSolaCara _
+        If _DNI.TipoDeDocumentoAnverso = Core.ntnTipoCarasDocumento.NIEAntiguoCaraB AndAlso Not ProcesarUnaSolaCara _
                 AndAlso Not String.IsNullOrEmpty(_DNI.RutaImagenReverso) Then
             Dim aux As String
-            _DNI.TipoDeDocumentoAnverso = Core.obmezaTipoCarasDocumento.NIEAntiguoCaraA
-            _DNI.TipoDeDocumentoReverso = Core.obmezaTipoCarasDocumento.NIEAntiguoCaraB
+            _DNI.TipoDeDocumentoAnverso = Core.ntnTipoCarasDocumento.NIEAntiguoCaraA
+            _DNI.TipoDeDocumentoReverso = Core.ntnTipoCarasDocumento.NIEAntiguoCaraB
             aux = _DNI.RutaImagenAnverso
             _DNI.RutaImagenAnverso = _DNI.RutaImagenReverso
             _DNI.RutaImagenReverso = aux
@@ -174,7 +174,7 @@ Friend Class Class_ExtranjTomaDecisiones
 
 
         'Corrección de la dirección
-        If Not String.IsNullOrEmpty(_DNI.Domicilio) AndAlso _DNI.TipoDeDocumento <> Core.obmezaTipoDocumento.NIEVerde Then
+        If Not String.IsNullOrEmpty(_DNI.Domicilio) AndAlso _DNI.TipoDeDocumento <> Core.ntnTipoDocumento.NIEVerde Then
             Dim objDireccion As New Class_Direccion(_DNI.Domicilio)
             objDireccion.CorregirDirección()
             _DNI.Domicilio = objDireccion.DireccionCorregida

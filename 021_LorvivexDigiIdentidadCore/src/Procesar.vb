@@ -693,7 +693,7 @@ tratarNoPasaporte:
                         tipoDocReverso = obmezaTipoDocumento.NoEsDocumentodeIdentidad
                         Dim detectarBarcodes As Boolean = False
 
-                        detectarBarcodes = New Configuracion.obmezaIdentidad().Configuracion.ComprobarPermisoLecturaCodigosBarras
+                        detectarBarcodes = New ntnIdentidad().Configuracion.ComprobarPermisoLecturaCodigosBarras
 
                         If detectarBarcodes Then
 
@@ -889,7 +889,7 @@ finProceso:
                 ' barcode reading allowed, the front's barcode result if it found a document, or
                 ' else a barcode pass over the back. In every other case the back's size decides.
                 If (ModProcesarDocumentos.glObtenerTipoDocEspecifico = obmezaTipoDocumento.Desconocido) Then
-                    If EsTamannoMasGrandeDocConocido(dAnchoCentimetros, dAltoCentimetros) AndAlso New Configuracion.obmezaIdentidad().Configuracion.ComprobarPermisoLecturaCodigosBarras Then
+                    If EsTamannoMasGrandeDocConocido(dAnchoCentimetros, dAltoCentimetros) AndAlso New ntnIdentidad().Configuracion.ComprobarPermisoLecturaCodigosBarras Then
                         If tipoDocReverso = obmezaTipoDocumento.NoEsDocumentodeIdentidad Then
                             Dim DetectorCodBarras As New Obtener_CodigoBarras() With {
                                 .ImageIDOriginal = ModComponenteGdPicture.ImagenCaraB,

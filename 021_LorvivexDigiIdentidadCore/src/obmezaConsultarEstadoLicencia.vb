@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 <Guid("D4826A5A-CEDB-45C6-AA5E-06F90E7F2070")>
-Public Class obmezaConsultarEstadoLicencia
+Public Class ntnConsultarEstadoLicencia
     Implements IntnConsultarEstadoLicencia
 
     ''' <summary>

@@ -19,7 +19,7 @@ Imports Lorvivex.BarcodeReader.Interfaces
 ''' </summary>
 <System.Runtime.InteropServices.Guid("755663DA-D59B-448D-8258-2128DFFCE729"),
 Serializable()>
-Public Class obmezaDocumentoIdentidad
+Public Class ntnDocumentoIdentidad
     Implements INotifyPropertyChanged
     Implements ICloneable
     Implements IntnDocumentoIdentidad

@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 <Guid("03BF5430-6507-4BC2-943D-3EBD54CF05C7")>
-Public Class obmezaInformacionLicencia
+Public Class ntnInformacionLicencia
     Implements IntnInformacionLicencia
 
     Public Property PermisoEjecutar As Boolean = False Implements IntnInformacionLicencia.PermisoEjecutar

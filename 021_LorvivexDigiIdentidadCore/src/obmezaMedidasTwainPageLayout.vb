@@ -1,4 +1,4 @@
-Friend Class obmezaMedidasTwainPageLayout
+Friend Class ntnMedidasTwainPageLayout
 
     ''' <summary>
     ''' Left and top are 0 in every layout; only right and bottom vary.

@@ -5,7 +5,7 @@ Imports Lorvivex.ImageUtilities.Interfaces
 Imports Lorvivex.ImageUtilities.Interfaces.DataItems
 Imports Lorvivex.DigiIdentidad.Core.Configuracion
 
-Public Class obmezaRecortarImagen
+Public Class ntnRecortarImagen
 
 	''' <summary>
 	''' One helper instance is reused across calls, so its fields carry over between images.
