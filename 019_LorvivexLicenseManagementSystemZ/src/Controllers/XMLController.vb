@@ -508,7 +508,7 @@ Namespace Controllers
             Next
 
             If lstLF.Count = 0 Then
-                Throw New Exception("No se pudo cargar ningún archivo de licencias")
+                Throw New Misc.Main.SerializationLicenseFileProblemException("No se pudo cargar ningún archivo de licencias")
             End If
 
             'Cogemos la licencia que ha sido creada más tarde y que corresponda con nuestro archivo.
