@@ -1,6 +1,7 @@
 using System.Windows;
 using WPFLocalizeExtension.Engine;
 
+namespace Lorvivex.DigiIdentidad.Localization;
 public static partial class ResourceKeys
 {
 	/// <summary>

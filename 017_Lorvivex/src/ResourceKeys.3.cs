@@ -1,3 +1,5 @@
+namespace Lorvivex.DigiIdentidad.Localization;
+
 public static partial class ResourceKeys
 {
 	/// <summary>

@@ -1,9 +1,11 @@
+namespace Lorvivex.DigiIdentidad.Localization;
+
 /// <summary>
 /// Key names for LocalizeResources. Most follow "owner_element_property", naming the window or
 /// code-behind, the control or method, and the property or message the text fills. Each value must
 /// equal a resource name in LocationSet.
 /// </summary>
-public static class ResourceKeys
+public static partial class ResourceKeys
 {
     public static string ntnOpcionesMain_GuardarOpciones_MsgBoxAdvertencia
     {

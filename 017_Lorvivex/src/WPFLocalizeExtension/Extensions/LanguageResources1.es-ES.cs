@@ -1,6 +1,6 @@
 #pragma warning disable 1591
 
-namespace WPFLocalizeExtension.Extensions
+namespace Lorvivex.DigiIdentidad.Localization
 {
     /// <summary>
     ///   A strongly-typed resource finder class, e. g. for string localization.

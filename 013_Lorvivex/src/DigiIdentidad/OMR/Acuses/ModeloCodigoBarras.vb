@@ -62,6 +62,7 @@ Namespace DigiIdentidad.OMR.Acuses
 
         End Sub
 
+        <XmlIgnore>
         Public Property TiposEsperados() As List(Of GdPicture9.Barcode1DReaderType)
             Get
                 Return Me._TiposEsperados
@@ -70,6 +71,21 @@ Namespace DigiIdentidad.OMR.Acuses
                 ' Stores the caller's list itself, so later changes to that list change the
                 ' accepted types.
                 Me._TiposEsperados = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' TiposEsperados as written to XML. XmlSerializer adds a list's items to the list the
+        ''' constructor already filled, so reading a saved model kept every default type too; an
+        ''' array is replaced instead.
+        ''' </summary>
+        <XmlArray("TiposEsperados")>
+        Public Property TiposEsperadosXml() As GdPicture9.Barcode1DReaderType()
+            Get
+                Return Me._TiposEsperados.ToArray()
+            End Get
+            Set(ByVal value As GdPicture9.Barcode1DReaderType())
+                Me._TiposEsperados = New List(Of GdPicture9.Barcode1DReaderType)(value)
             End Set
         End Property
 

@@ -590,7 +590,7 @@ Public Class OMR
          {"Valteria7x9", My.Resources.Valteria}
          }
 
-    Private Function GetLogoFromAcuseRecibo(ByVal AcuseRecibo As AcuseRecibo) As System.Windows.Media.Imaging.BitmapImage
+    Private Function GetLogoFromAcuseRecibo(ByVal AcuseRecibo As AcuseRecibo) As Object
 
         Dim logo As Bitmap
         If KnownLogos.ContainsKey(AcuseRecibo.Id) Then
@@ -599,7 +599,12 @@ Public Class OMR
             logo = My.Resources.DefaultLogo
         End If
 
-        Return ToBitmapImage(logo)
+        Try
+            Return ToBitmapImage(logo)
+        Catch ex As FileNotFoundException
+            ' Sin WPF (Mono no tiene PresentationCore) el modelo queda sin imagen.
+            Return Nothing
+        End Try
 
     End Function
 
@@ -607,7 +612,7 @@ Public Class OMR
     ''' BitmapCacheOption.OnLoad makes WPF read the whole stream during EndInit, so the image stays
     ''' valid after the Using disposes the MemoryStream.
     ''' </summary>
-    Private Function ToBitmapImage(ByVal bitmap As Bitmap) As System.Windows.Media.Imaging.BitmapImage
+    Private Function ToBitmapImage(ByVal bitmap As Bitmap) As Object
         Using memory = New MemoryStream()
             bitmap.Save(memory, ImageFormat.Png)
             memory.Position = 0
@@ -1356,7 +1361,7 @@ Public Class OMR
         With modelo.CodigoBarras.Localizacion
 
             Dim startX As Double = horizontalresolution * .DesplazamientoHorizontalCodigoBarras_mm / 25.4
-            Dim startY As Double = horizontalresolution * .DesplazamientoVerticalCodigoBarras_mm / 25.4
+            Dim startY As Double = verticalResolution * .DesplazamientoVerticalCodigoBarras_mm / 25.4
             Dim width As Double = horizontalresolution * .AnchuraCodigoBarras_mm / 25.4
             Dim height As Double = verticalResolution * .AlturaCodigoBarras_mm / 25.4
 
@@ -1511,7 +1516,7 @@ Public Class OMR
             Casilla.BordesDetectados = False
 
             Dim DelatX As Double = horizontalresolution * Casilla.DesplazamientoX / 25.4
-            Dim DelatY As Double = horizontalresolution * Casilla.DesplazamientoY / 25.4
+            Dim DelatY As Double = verticalResolution * Casilla.DesplazamientoY / 25.4
             Dim CasillaWidth As Double = horizontalresolution * Casilla.AnchoCasilla / 25.4
             Dim CasillaHeigh As Double = verticalResolution * Casilla.AltoCasilla / 25.4
 

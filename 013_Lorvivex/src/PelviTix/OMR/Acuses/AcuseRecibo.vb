@@ -11,14 +11,14 @@ Imports System.Text.RegularExpressions
 
 Imports Lorvivex.PelviTix.OMR.DebugDotNet
 
-Namespace PelviTix.OMR.Acuses
+Namespace DigiIdentidad.OMR.Acuses
 
     ''' <summary>
     ''' Holds one receipt's template and OMR result. The grid's left cells are the first visit and
     ''' the right cells the second visit; loose boxes sit outside the grid. ValidarAcuseRecibo
     ''' either sets Casillas.Resultado or leaves the reason in LastErrorMessage.
     ''' </summary>
-    <Serializable()> Public Class AcuseRecibo
+    <Serializable(), XmlInclude(GetType(AcuseReciboValteria8x8)), XmlInclude(GetType(AcuseReciboValteria7x9))> Public Class AcuseRecibo
 
         Public Property Id As String
         Public Property Name As String
@@ -100,9 +100,10 @@ Namespace PelviTix.OMR.Acuses
         End Function
 
         ''' <summary>
-        ''' Not written to XML, so a deserialized model has no image until one is assigned.
+        ''' Not written to XML, so a deserialized model has no image until one is assigned. Holds
+        ''' the model's logo as a WPF BitmapImage, or Nothing where WPF is missing (Mono).
         ''' </summary>
-        <XmlIgnore()> Public Property Image As BitmapImage
+        <XmlIgnore()> Public Property Image As Object
 
         Protected _columnaIzquierda As List(Of Casilla)
 

@@ -1,4 +1,4 @@
-Namespace PelviTix.OMR.Acuses
+Namespace DigiIdentidad.OMR.Acuses
 
 ''' <summary>
 ''' Map del acuse de recibo con códigos de barras nuevos

@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace PelviTix.OMR.Acuses
+Namespace DigiIdentidad.OMR.Acuses
 ''' <summary>
 ''' Only TipoCasilla and Etiqueta are written to XML; the scan state is ignored by XmlSerializer.
 ''' </summary>

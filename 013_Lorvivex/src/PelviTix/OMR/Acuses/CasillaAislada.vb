@@ -1,4 +1,4 @@
-Namespace PelviTix.OMR.Acuses
+Namespace DigiIdentidad.OMR.Acuses
 ''' <summary>
 ''' Located by offset and size instead of by a row of the grid.
 ''' </summary>
