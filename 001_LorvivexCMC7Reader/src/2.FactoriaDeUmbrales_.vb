@@ -324,7 +324,6 @@ Private Property _eversion As GdViewerVersion
     ''' </summary>
     Public ReadOnly Property UmbralesReconS1 As List(Of Single)
         Get
-            Dim UmbralesReconS1 As List(Of Single)
             If _eversion = GdViewerVersion.Ocho Then
                 UmbralesReconS1 = New List(Of Single)
                 UmbralesReconS1.Add(75)
@@ -345,7 +344,6 @@ Private Property _eversion As GdViewerVersion
     ''' </summary>
     Public ReadOnly Property UmbralesReconS2 As List(Of Single)
         Get
-            Dim UmbralesReconS2 As List(Of Single)
             If _eversion = GdViewerVersion.Ocho Then
                 UmbralesReconS2 = New List(Of Single)
                 UmbralesReconS2.Add(75)
@@ -369,7 +367,6 @@ Private Property _eversion As GdViewerVersion
     ''' </summary>
     Public ReadOnly Property UmbralesReconS3 As List(Of Single)
         Get
-            Dim UmbralesReconS3 As List(Of Single)
             If _eversion = GdViewerVersion.Ocho Then
                 UmbralesReconS3 = New List(Of Single)
                 UmbralesReconS3.Add(10)
@@ -395,7 +392,6 @@ Private Property _eversion As GdViewerVersion
     ''' </summary>
     Public ReadOnly Property UmbralesReconS4 As List(Of Single)
         Get
-            Dim UmbralesReconS4 As List(Of Single)
             If _eversion = GdViewerVersion.Ocho Then
                 UmbralesReconS4 = New List(Of Single)
                 Return UmbralesReconS4
@@ -412,7 +408,6 @@ Private Property _eversion As GdViewerVersion
     ''' </summary>
     Public ReadOnly Property UmbralesReconS5 As List(Of Single)
         Get
-            Dim UmbralesReconS5 As List(Of Single)
             If _eversion = GdViewerVersion.Ocho Then
                 UmbralesReconS5 = New List(Of Single)
                 UmbralesReconS5.Add(50)

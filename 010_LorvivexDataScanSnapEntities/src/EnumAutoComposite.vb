@@ -4,4 +4,5 @@
 Public Enum EnumAutoComposite
  Disable
  Enable
+ Off = Disable
 End Enum 'EnumAutoComposite

@@ -13,4 +13,5 @@ Public Enum EnumBWBrightness
  deep3 = 3
  deep4 = 4
  deep5 = 5
+ Auto = Standard
 End Enum

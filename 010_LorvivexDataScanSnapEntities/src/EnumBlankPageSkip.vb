@@ -4,4 +4,5 @@
 Public Enum EnumBlankPageSkip
  Disable
  Enable
+ Off = Disable
 End Enum

@@ -7,4 +7,5 @@ Public Enum EnumColorMode
  BlackWhite
  ColorHighCompression
  Gray
+ EnhanceColor = Color
 End Enum

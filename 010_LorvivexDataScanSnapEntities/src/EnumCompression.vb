@@ -7,4 +7,5 @@ Public Enum EnumCompression
  CompressionRate3
  CompressionRate4
  CompressionRate5
+ CompressedHigh = CompressionRate5
 End Enum

@@ -4,4 +4,6 @@
 Public Enum EnumContinueScan
  Disable
  Enable
+ Off = Disable
+ [On] = Enable
 End Enum

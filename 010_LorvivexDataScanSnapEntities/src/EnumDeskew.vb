@@ -4,4 +4,6 @@
 Public Enum EnumDeskew
  Disable
  Enable
+ Off = Disable
+ [On] = Enable
 End Enum

@@ -5,4 +5,5 @@ Public Enum EnumFaceUp
  Disable
 
  Enable
+ Off = Disable
 End Enum

@@ -13,4 +13,5 @@ Public Enum EnumFileCounterDigits
  digit8 = 8
  digit9 = 9
  digit10 = 10
+ FourDigits = digit4
 End Enum

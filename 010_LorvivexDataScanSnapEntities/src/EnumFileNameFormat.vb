@@ -7,4 +7,7 @@ Public Enum EnumFileNameFormat
  Format2
  Format3
  DigiGenFormat
+ Normal = Format0
+ Compact = Format1
+ ProfileNameDate = Format2
 End Enum

@@ -4,4 +4,5 @@
 Public Enum EnumHighCompression
  Disable
  Enable
+ Off = Disable
 End Enum

@@ -4,4 +4,5 @@
 Public Enum EnumHighQualityImage
  Disable
  Enable
+ [On] = Enable
 End Enum

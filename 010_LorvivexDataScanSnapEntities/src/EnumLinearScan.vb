@@ -4,4 +4,5 @@
 Public Enum EnumLinearScan
  no
  yes
+ Off = no
 End Enum

@@ -4,4 +4,5 @@
 Public Enum EnumMultiCrop
  Disable
  Enable
+ [On] = Enable
 End Enum

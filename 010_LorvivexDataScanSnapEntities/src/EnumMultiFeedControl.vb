@@ -5,4 +5,5 @@ Public Enum EnumMultiFeedControl
  DisableMultiFeedDetection
  EnableCheckLenghtMultiFeedDetection
  EnableUltrasonicMultiFeedDetection
+ Off = DisableMultiFeedDetection
 End Enum

@@ -4,4 +4,6 @@
 Public Enum EnumMultiPreCorrection
  DoNotPreview
  Preview
+ Off = DoNotPreview
+ [On] = Preview
 End Enum

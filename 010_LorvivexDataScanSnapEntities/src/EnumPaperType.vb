@@ -4,4 +4,5 @@
 Public Enum EnumPaperType
  FlatDocument
  DoublePageSpread_BookMagazine
+ Office = FlatDocument
 End Enum

@@ -4,4 +4,5 @@
 Public Enum EnumReduceBleedThrough
  No
  Yes
+ Off = No
 End Enum

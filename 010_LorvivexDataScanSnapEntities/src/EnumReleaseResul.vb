@@ -7,4 +7,5 @@ Public Enum EnumReleaseResul
  Error2 = 2
  Error4 = 4
  Error5 = 5
+ complete = Succes
 End Enum

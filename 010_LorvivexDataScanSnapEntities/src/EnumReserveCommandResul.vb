@@ -7,4 +7,6 @@ Public Enum EnumReserveCommandResul
  error2 = 2
  error3 = 3
  error5 = 5
+ ready = success
+ assigned_continue = error1
 End Enum

@@ -4,4 +4,5 @@
 Public Enum EnumRotation
  Disable
  Enable
+ Off = Disable
 End Enum

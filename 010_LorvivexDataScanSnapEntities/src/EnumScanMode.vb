@@ -7,4 +7,5 @@ Public Enum EnumScanMode
  Best
  Excellent
  Auto = 99
+ TextPhoto = Best
 End Enum

@@ -5,4 +5,7 @@ Public Enum EnumScannerErrorType
  Reserve
  Release
  Scan
+ Reserve_Result = Reserve
+ Release_Result = Release
+ SendScan_Result = Scan
 End Enum

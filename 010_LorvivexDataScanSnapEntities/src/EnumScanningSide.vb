@@ -4,4 +4,7 @@
 Public Enum EnumScanningSide
  Duplex
  Simplex
+ Simple = Simplex
+ OneSide = Simplex
+ TwoSide = Duplex
 End Enum

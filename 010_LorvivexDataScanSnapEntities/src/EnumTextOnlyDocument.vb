@@ -4,4 +4,5 @@
 Public Enum EnumTextOnlyDocument
  Disable
  Enable
+ [On] = Enable
 End Enum

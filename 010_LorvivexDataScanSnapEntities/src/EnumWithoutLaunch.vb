@@ -4,4 +4,5 @@
 Public Enum EnumWithoutLaunch
  No
  Yes
+ [On] = Yes
 End Enum

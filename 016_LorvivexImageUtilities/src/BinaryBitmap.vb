@@ -76,7 +76,7 @@ Public Class BinaryBitmap
                 If utlPixels.EsBlanco(arrAllPixelColor(x, y), pctgMinLuminosidadParaBlanco) Then
                     arrPx(x, y) = PixelBinaryEnum.Blanco
                 Else
-                    arrPx(x, y) = PixelBinaryEnum.Negro
+                    arrPx(x, y) = PixelBinaryEnum.Pintado
                 End If
             Next
         Next

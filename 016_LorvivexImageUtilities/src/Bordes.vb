@@ -43,14 +43,14 @@ Public Class Angulos
         Angulo21 = lineSuperior.GetAngleBetweenLines(lineIzda)
         Angulo22 = lineSuperior.GetAngleBetweenLines(lineDcha)
     End Sub
-    Public Function ToList() As List(Of Single)
+    Public Function ToList() As List(Of Single) Implements IAngulos.ToList
         Return New List(Of Single)({Angulo11, Angulo12, Angulo21, Angulo22})
     End Function
     ''' <summary>
     ''' The same values in perimeter order (11, 12, 22, 21), so neighbouring entries are
     ''' adjacent corners.
     ''' </summary>
-    Public Function ToListClockOrder() As List(Of Single)
+    Public Function ToListClockOrder() As List(Of Single) Implements IAngulos.ToListClockOrder
         Return New List(Of Single)({Angulo11, Angulo12, Angulo22, Angulo21})
     End Function
 
@@ -59,7 +59,7 @@ Public Class Angulos
     ''' by 1.5) and 87.5 fails. After the parameterless constructor all angles are 0, so it
     ''' fails unless maxError is at least 90.
     ''' </summary>
-    Public Function TodosRectos(maxError As Single) As Boolean
+    Public Function TodosRectos(maxError As Single) As Boolean Implements IAngulos.TodosRectos
         Return ToList().All(Function(angulo) System.Math.Abs(90 - angulo) <= maxError)
     End Function
 End Class
@@ -98,7 +98,7 @@ Public Class Bordes
         BordeIzquierdo = New LineSegment(esquina11, esquina21)
         BordeDerecho = New LineSegment(esquina12, esquina22)
     End Sub
-    Public Function ToList() As List(Of LineSegment)
+    Public Function ToList() As List(Of LineSegment) Implements IBordes.ToList
         Return New List(Of LineSegment)({BordeSuperior, BordeInferior, BordeIzquierdo, BordeDerecho})
     End Function
     ''' <summary>

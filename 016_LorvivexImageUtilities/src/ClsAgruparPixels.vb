@@ -41,7 +41,7 @@ Public Class ClsAgruparPixels
 
         RaiseEvent HallarPuntosInteres_Iniciado(bmpPreparadoInfo.FactorEscala)
 
-        Dim utlTamConocidos = ImageUtilitiesFactory.NewUtlTamañosConocidos(dpi, New Config())
+        Dim utlTamConocidos = ImageUtilitiesFactory.NewUtlTamañosConocidos(dpi, _conf)
         Dim binBmpPreparado As IBinaryBitmap = ImageUtilitiesFactory.NewBinaryBitmap(bmpPreparadoInfo.Bitmap, 1)
         result = AgruparColoreando(utlTamConocidos, binBmpPreparado, distPixels)
         RaiseEvent Paso1Terminado_Agrupacion(bmpPreparadoInfo.FactorEscala, result)
@@ -259,7 +259,7 @@ lblSalirYAgruparlo:
 
             For x As Integer = left To System.Math.Min(bmp.Width - 1, right - 1)
                 For y As Integer = top To System.Math.Min(bmp.Height - 1, bottom - 1)
-                    If binBmpPreparado.Pixels(x, y) = PixelBinaryEnum.Black Then
+                    If binBmpPreparado.Pixels(x, y) = PixelBinaryEnum.Pintado Then
                         grupo.Pixels.Add(New IntPoint(x, y))
                     End If
                 Next
@@ -301,9 +301,9 @@ lblSalirYAgruparlo:
         ' asigno a cada punto negro un indice, el de su agrupacion.
         For yi As Integer = 0 To imHeight - 1
             For xi As Integer = 0 To imWidth - 1
-                If binBitmap.Pixels(xi, yi) <> PixelBinaryEnum.White Then
+                If binBitmap.Pixels(xi, yi) <> PixelBinaryEnum.Blanco Then
                     ' **** AGRUPADO DE PIXELS **** 
-                    Dim primerosAdherentes = _utlRaster.ApplyOffset(primerosY, xi, yi).Where(Function(d) Not (d.X = xi And d.Y = yi) AndAlso d.X >= 0 AndAlso d.X < imWidth AndAlso d.Y >= 0 AndAlso d.Y < imHeight AndAlso binBitmap.Pixels(d.X, d.Y) <> PixelBinaryEnum.White).ToList()
+                    Dim primerosAdherentes = _utlRaster.ApplyOffset(primerosY, xi, yi).Where(Function(d) Not (d.X = xi And d.Y = yi) AndAlso d.X >= 0 AndAlso d.X < imWidth AndAlso d.Y >= 0 AndAlso d.Y < imHeight AndAlso binBitmap.Pixels(d.X, d.Y) <> PixelBinaryEnum.Blanco).ToList()
                     Dim asdf As List(Of Integer) = New List(Of Integer)
                     primerosAdherentes.ForEach(
                         Sub(p)

@@ -147,16 +147,16 @@ Public Class ClsCalcularEsquinas
         ' threads and may run at the same time.
         If _conf.Paralelo Then
             Parallel.Invoke(
-                Sub() BordesOpt.BordeSuperior = OptimizarBorde(puntosBordes.PuntosSuperiores, SituacionPuntoRectaEnum.Superior),
-                Sub() BordesOpt.BordeInferior = OptimizarBorde(puntosBordes.PuntosInferiores, SituacionPuntoRectaEnum.Inferior),
-                Sub() BordesOpt.BordeIzquierdo = OptimizarBorde(puntosBordes.PuntosIzqda, SituacionPuntoRectaEnum.Izquierda),
-                Sub() BordesOpt.BordeDerecho = OptimizarBorde(puntosBordes.PuntosDcha, SituacionPuntoRectaEnum.Derecha)
+                Sub() BordesOpt.BordeSuperior = OptimizarBorde(puntosBordes.PuntosSuperiores, SituacionPuntoRectaEnum.PuntoEncimaRecta),
+                Sub() BordesOpt.BordeInferior = OptimizarBorde(puntosBordes.PuntosInferiores, SituacionPuntoRectaEnum.PuntoDebajorecta),
+                Sub() BordesOpt.BordeIzquierdo = OptimizarBorde(puntosBordes.PuntosIzqda, SituacionPuntoRectaEnum.PuntoIzquierdaRecta),
+                Sub() BordesOpt.BordeDerecho = OptimizarBorde(puntosBordes.PuntosDcha, SituacionPuntoRectaEnum.PuntoDerechaRecta)
             )
         Else
-            BordesOpt.BordeSuperior = OptimizarBorde(puntosBordes.PuntosSuperiores, SituacionPuntoRectaEnum.Superior)
-            BordesOpt.BordeInferior = OptimizarBorde(puntosBordes.PuntosInferiores, SituacionPuntoRectaEnum.Inferior)
-            BordesOpt.BordeIzquierdo = OptimizarBorde(puntosBordes.PuntosIzqda, SituacionPuntoRectaEnum.Izquierda)
-            BordesOpt.BordeDerecho = OptimizarBorde(puntosBordes.PuntosDcha, SituacionPuntoRectaEnum.Derecha)
+            BordesOpt.BordeSuperior = OptimizarBorde(puntosBordes.PuntosSuperiores, SituacionPuntoRectaEnum.PuntoEncimaRecta)
+            BordesOpt.BordeInferior = OptimizarBorde(puntosBordes.PuntosInferiores, SituacionPuntoRectaEnum.PuntoDebajorecta)
+            BordesOpt.BordeIzquierdo = OptimizarBorde(puntosBordes.PuntosIzqda, SituacionPuntoRectaEnum.PuntoIzquierdaRecta)
+            BordesOpt.BordeDerecho = OptimizarBorde(puntosBordes.PuntosDcha, SituacionPuntoRectaEnum.PuntoDerechaRecta)
         End If
 
         'Verificar que hay intersección entre los bordes
@@ -241,18 +241,18 @@ Public Class ClsCalcularEsquinas
         ' throws on a duplicate key.
         cjto = puntos.Distinct().ToList()
 
-        ' Checks run in this order, so a value with Superior set yields True even if other flags
+        ' Checks run in this order, so a value with PuntoEncimaRecta set yields True even if other flags
         ' are also set. Values with none of the four flags also yield True.
-        If (criterioRechazoPuntos And SituacionPuntoRectaEnum.Superior) = SituacionPuntoRectaEnum.Superior Then
+        If (criterioRechazoPuntos And SituacionPuntoRectaEnum.PuntoEncimaRecta) = SituacionPuntoRectaEnum.PuntoEncimaRecta Then
             situacionCentroRecta = True
 
-        ElseIf (criterioRechazoPuntos And SituacionPuntoRectaEnum.Inferior) = SituacionPuntoRectaEnum.Inferior Then
+        ElseIf (criterioRechazoPuntos And SituacionPuntoRectaEnum.PuntoDebajorecta) = SituacionPuntoRectaEnum.PuntoDebajorecta Then
             situacionCentroRecta = True
 
-        ElseIf (criterioRechazoPuntos And SituacionPuntoRectaEnum.Derecha) = SituacionPuntoRectaEnum.Derecha Then
+        ElseIf (criterioRechazoPuntos And SituacionPuntoRectaEnum.PuntoDerechaRecta) = SituacionPuntoRectaEnum.PuntoDerechaRecta Then
             situacionCentroRecta = False
 
-        ElseIf (criterioRechazoPuntos And SituacionPuntoRectaEnum.Izquierda) = SituacionPuntoRectaEnum.Izquierda Then
+        ElseIf (criterioRechazoPuntos And SituacionPuntoRectaEnum.PuntoIzquierdaRecta) = SituacionPuntoRectaEnum.PuntoIzquierdaRecta Then
             situacionCentroRecta = False
         Else
             situacionCentroRecta = True
@@ -401,8 +401,8 @@ Public Class ClsCalcularEsquinas
     End Function
 #End Region
 
-    Public Event HallarPuntosInteres_Iniciado(ByVal sender As ICalcularEsquinas, ByVal grupoTonos As IGrupoPixels) Implements Interfaces.Operaciones.ICalcularEsquinas.HallarPuntosInteres_Iniciado
-    Public Event HallarPuntosInteres_Terminado(ByVal sender As ICalcularEsquinas, ByVal grupoTonos As IGrupoPixels) Implements Interfaces.Operaciones.ICalcularEsquinas.HallarPuntosInteres_Terminado
+    Public Event HallarPuntosInteres_Iniciado(ByVal sender As ICalcularEsquinas) Implements Interfaces.Operaciones.ICalcularEsquinas.HallarPuntosInteres_Iniciado
+    Public Event HallarPuntosInteres_Terminado(ByVal sender As ICalcularEsquinas, ByVal listaPuntos As List(Of IntPoint)) Implements Interfaces.Operaciones.ICalcularEsquinas.HallarPuntosInteres_Terminado
 
     Public Event DistribuirPuntorPorBordes_Iniciado(ByVal sender As ICalcularEsquinas, ByVal puntosInteres As List(Of IntPoint),
                                                     ByVal esquinasReferencia As IEsquinas) Implements Interfaces.Operaciones.ICalcularEsquinas.DistribuirPuntorPorBordes_Iniciado

@@ -176,7 +176,7 @@ Public Class ClsDividir
         Return ExtraerImagenes(bmp, listaPartes)
     End Function
 
-    Public Function ExtraerImagenes(bmpEntrada As System.Drawing.Bitmap, listaLayoutItems As List(Of ILayoutItem)) As List(Of System.Drawing.Bitmap)
+    Public Function ExtraerImagenes(bmpEntrada As System.Drawing.Bitmap, listaLayoutItems As List(Of ILayoutItem)) As List(Of System.Drawing.Bitmap) Implements IDividir.ExtraerImagenes
         Dim listaBitmaps As New List(Of System.Drawing.Bitmap)
 
         ' This switch comes from the extraction settings. Both paths return one bitmap per
@@ -355,7 +355,7 @@ Public Class ClsDividir
         Return listaPartesPagina
     End Function
 
-    Public Function ObtenerInfoImagen(listaGruposPixels As List(Of IGrupoPixels)) As List(Of ILayoutItem)
+    Public Function ObtenerInfoImagen(listaGruposPixels As List(Of IGrupoPixels)) As List(Of ILayoutItem) Implements IDividir.ObtenerInfoImagen
 
         Dim listaPartesPagina As New List(Of ILayoutItem)
 

@@ -156,7 +156,7 @@ Public Class ClsExtraerEnderezar
     ''' This returns the bounding box of an image rotated about its centre. For 100x50 at 90
     ''' degrees, the half-extents become 25 and 50, giving 50x100.
     ''' </summary>
-    Public Function CalculateNewImageSize(ByVal originalSize As System.Drawing.Size, ByVal angle As Double) As System.Drawing.Size
+    Public Function CalculateNewImageSize(ByVal originalSize As System.Drawing.Size, ByVal angle As Double) As System.Drawing.Size Implements IExtraerEnderezar.CalculateNewImageSize
 
         Dim angleRad As Double = -angle * Math.PI / 180
         Dim angleCos As Double = Math.Cos(angleRad)

@@ -150,6 +150,8 @@ Public Class ClsPrepararImagen
             ' Copied out before the Finally unlocks, since uImgGris can be the view over the
             ' locked memory.
             bmpOut = uImgGris.ToManagedImage
+            ' The copy keeps the input's resolution, which Escalar scales and later steps read.
+            bmpOut.SetResolution(bmp.HorizontalResolution, bmp.VerticalResolution)
 
             ' uImgGris has its own memory only when the grayscale filter created it.
             If uImgGris IsNot uImg Then
@@ -192,19 +194,19 @@ Public Class ClsPrepararImagen
     Private Sub AplicarFiltroPrevio(ByVal imgInicial As UnmanagedImage)
 
         Select Case _conf.FiltroPrevio
-            Case Configuracion.PrepararImagen.FiltroPrevioEnum.Media
+            Case Configuracion.PrepararImagen.FiltroPrevioEnum.Mean
                 Dim filtro As New Mean
                 filtro.ApplyInPlace(imgInicial)
-            Case Configuracion.PrepararImagen.FiltroPrevioEnum.Mediana
+            Case Configuracion.PrepararImagen.FiltroPrevioEnum.Median
                 Dim filtro As New Median
                 filtro.ApplyInPlace(imgInicial)
-            Case Configuracion.PrepararImagen.FiltroPrevioEnum.Sharpening
+            Case Configuracion.PrepararImagen.FiltroPrevioEnum.Sharpen
                 Dim filtro As New Sharpen
                 filtro.ApplyInPlace(imgInicial)
             Case Configuracion.PrepararImagen.FiltroPrevioEnum.HistogramEqualization
                 Dim filtro As New HistogramEqualization()
                 filtro.ApplyInPlace(imgInicial)
-            Case Configuracion.PrepararImagen.FiltroPrevioEnum.Deteccion_Bordes
+            Case Configuracion.PrepararImagen.FiltroPrevioEnum.Edges
                 Dim filtro As New Edges
                 filtro.ApplyInPlace(imgInicial)
         End Select

@@ -46,7 +46,7 @@ Public Class ClsUtlPixels
         For x As Integer = r.Left To r.Right - 1
             For y As Integer = r.Top To r.Bottom - 1
                 ' Only Negro pixels are counted; Right and Bottom are exclusive.
-                If binBitmap.Pixels(x, y) = PixelBinaryEnum.Negro Then
+                If binBitmap.Pixels(x, y) = PixelBinaryEnum.Pintado Then
                     cont = cont + 1
                 End If
             Next
@@ -194,7 +194,7 @@ Public Class ClsUtlPixels
     Private Function EsPuntoNegro(p As IntPoint, binBitmap As IBinaryBitmap, intRadioInterior As Integer, intRadioExterior As Integer, utlRaster As IUtlRaster, rectanguloBordes As Rectangle) As Boolean Implements IUtlPixels.EsPuntoNegro
         ' Ring pixels are limited by rectanguloBordes; the pixel at p itself is not read here.
         Dim puntosFiltrados = (From punto In utlRaster.RasterAnilloExcluirOutOfBounds(p.X, p.Y, intRadioInterior, intRadioExterior, rectanguloBordes)
-                                                   Where binBitmap.Pixels(punto.X, punto.Y) = PixelBinaryEnum.Negro).Count()
+                                                   Where binBitmap.Pixels(punto.X, punto.Y) = PixelBinaryEnum.Pintado).Count()
 
         ' No black pixel in the ring, including an empty ring, makes p an isolated black
         ' point.

@@ -5,11 +5,20 @@ Public Class ClsUtlTamañosConocidos
     Implements IUtlTamañosConocidos
 
     Private _conf As Config = Nothing
-    Public Property dpi As Integer = 0
+    Private _tamaños As List(Of TamañoConocido) = Nothing
+    Public Property dpi As Integer = 0 Implements IUtlTamañosConocidos.dpi
 
     Sub New(dotsPerInch As Integer, conf As Config)
         dpi = dotsPerInch
         _conf = conf
+    End Sub
+
+    ''' <summary>
+    ''' Compara solo con los tamaños de la lista; el umbral es el de IdentificarEnMm.
+    ''' </summary>
+    Sub New(dotsPerInch As Integer, listaTamaños As List(Of TamañoConocido), valorUmbralTamañoConocido As Single)
+        Me.New(dotsPerInch, New Config With {.UmbralIdentificarTamañoConocido = valorUmbralTamañoConocido})
+        _tamaños = listaTamaños
     End Sub
 
     ''' <summary>
@@ -19,7 +28,7 @@ Public Class ClsUtlTamañosConocidos
     ''' <param name="lado2enMm"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function IdentificarEnMm(lado1enMm As Integer, lado2enMm As Integer) As TamañoConocido Implements IUtlTamañosConocidos.Identificar
+    Public Function IdentificarEnMm(lado1enMm As Integer, lado2enMm As Integer) As TamañoConocido Implements IUtlTamañosConocidos.IdentificarEnMm
         ' Only a single size above the threshold counts. No match or several matches give Nothing.
         Dim resultados As IEnumerable(Of TamañoConocidoMatch) = Me.TestMm(lado1enMm, lado2enMm).Where(Function(p) p.Similitud >= _conf.UmbralIdentificarTamañoConocido)
         If resultados.Count = 1 Then
@@ -29,12 +38,12 @@ Public Class ClsUtlTamañosConocidos
         End If
     End Function
 
-    Public Function BestMatchMm(lado1enMm As Integer, lado2enMm As Integer) As TamañoConocidoMatch Implements IUtlTamañosConocidos.BestMatch
+    Public Function BestMatchMm(lado1enMm As Integer, lado2enMm As Integer) As TamañoConocidoMatch Implements IUtlTamañosConocidos.BestMatchMm
         Dim tests = Me.TestMm(lado1enMm, lado2enMm)
         Return (From tamMatch In tests Order By tamMatch.Similitud Descending).FirstOrDefault
     End Function
 
-    Public Function TestMm(lado1enMm As Integer, lado2enMm As Integer) As List(Of TamañoConocidoMatch) Implements IUtlTamañosConocidos.Test
+    Public Function TestMm(lado1enMm As Integer, lado2enMm As Integer) As List(Of TamañoConocidoMatch) Implements IUtlTamañosConocidos.TestMm
         Dim listMatches As New List(Of TamañoConocidoMatch)
 
         ' Sorting the sides makes the match independent of page orientation.
@@ -43,7 +52,7 @@ Public Class ClsUtlTamañosConocidos
         Dim arealPasado As Integer = ladoLargoPasado * ladoCortoPasado
         Dim factorPenalizacion As Single = _conf.HallarPuntosInteres.FactorPenalizacionExcesoTamaño
 
-        For Each tamaño As TamañoConocido In _conf.TamañosConocidos
+        For Each tamaño As TamañoConocido In If(_tamaños, _conf.TamañosConocidos)
             Dim factorLargo As Double = 0
             Dim factorCorto As Double = 0
             Dim factorArea As Double = 0

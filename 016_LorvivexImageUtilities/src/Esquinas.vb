@@ -76,7 +76,7 @@ Public Class Esquinas
     ''' <summary>
     ''' This keeps the ToList order, not clockwise order.
     ''' </summary>
-    Public Function ToPointArray() As System.Drawing.Point()
+    Public Function ToPointArray() As System.Drawing.Point() Implements IEsquinas.ToPointArray
         Return New System.Drawing.Point() {New System.Drawing.Point(Me.Esquina11.X, Me.Esquina11.Y), New System.Drawing.Point(Me.Esquina12.X, Me.Esquina12.Y), New System.Drawing.Point(Me.Esquina21.X, Me.Esquina21.Y), New System.Drawing.Point(Me.Esquina22.X, Me.Esquina22.Y)}
     End Function
 
@@ -85,7 +85,7 @@ Public Class Esquinas
     ''' and the rest become Esquina11/12, each pair left to right. Points with equal Y keep their
     ''' input order.
     ''' </summary>
-    Sub FromList(listaPuntos As List(Of IntPoint))
+    Sub FromList(listaPuntos As List(Of IntPoint)) Implements IEsquinas.FromList
         ' http://stackoverflow.com/questions/5196793/xna-2d-rotate-a-rectangle-and-get-its-corners/10469094#10469094
         Dim top = (From punto In listaPuntos.ToList() Order By punto.Y Descending).Take(2).ToList()
         top = (From punto In top Order By punto.X).ToList()
@@ -103,7 +103,7 @@ Public Class Esquinas
     ''' <summary>
     ''' This uses the same ordering as FromList, so the array may come in any order.
     ''' </summary>
-    Sub FromPointArray(puntos() As System.Drawing.Point)
+    Sub FromPointArray(puntos() As System.Drawing.Point) Implements IEsquinas.FromPointArray
         ' http://stackoverflow.com/questions/5196793/xna-2d-rotate-a-rectangle-and-get-its-corners/10469094#10469094
         Dim top = (From punto In puntos.ToList() Order By punto.Y Descending).Take(2).ToList()
         top = (From punto In top Order By punto.X).ToList()

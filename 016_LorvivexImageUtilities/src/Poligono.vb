@@ -167,7 +167,7 @@ Public Class Poligono
 
     ''' <summary>Determina si el polígono es o no Convexo.</summary>
     ''' <returns></returns>
-    Public Function EsConvexo() As Boolean
+    Public Function EsConvexo() As Boolean Implements IPoligono.EsConvexo
         ' Zero cross products (collinear steps) are ignored; the polygon is convex if all
         ' non-zero turns share one sign, in either winding order.
         Dim esPositivo As Boolean = False

@@ -62,8 +62,9 @@ Public Class UtlGeometria
     Public Function SituacionPuntoRecta(recta As AForge.Math.Geometry.Line, punto As AForge.IntPoint) As SituacionPuntoRectaEnum Implements IUtlGeometria.SituacionPuntoRecta
 
         ' The result is a set of flags, and 0 means none yet. A non-vertical line adds
-        ' Superior or Inferior. A non-horizontal line adds Izquierda or Derecha. An oblique
-        ' line therefore yields one flag of each kind.
+        ' PuntoEncimaRecta or PuntoDebajorecta. A non-horizontal line adds PuntoIzquierdaRecta or
+        ' PuntoDerechaRecta. An oblique line therefore yields one flag of each kind. "Encima" is
+        ' the greater Y, as in Esquinas, whose Esquina21/22 (superior) have the greater Y.
         Dim Situacion As SituacionPuntoRectaEnum = 0
 
         If Not recta.IsVertical Then
@@ -76,14 +77,15 @@ Public Class UtlGeometria
                 yRecta = recta.Slope * punto.X + recta.Intercept
             End If
 
-            ' A point whose Y is greater than the line's Y at the same X is flagged Inferior.
+            ' A point whose Y is greater than the line's Y at the same X is flagged Encima.
             If (yRecta < punto.Y) Then
-                Situacion = Situacion Or SituacionPuntoRectaEnum.Inferior
+                Situacion = Situacion Or SituacionPuntoRectaEnum.PuntoEncimaRecta
             ElseIf (yRecta > punto.Y) Then
-                Situacion = Situacion Or SituacionPuntoRectaEnum.Superior
+                Situacion = Situacion Or SituacionPuntoRectaEnum.PuntoDebajorecta
             Else
-                ' A point lying exactly on the line returns Encima alone, with no other flag.
-                Return SituacionPuntoRectaEnum.Encima
+                ' A point lying exactly on the line returns PuntoPerteneceRecta alone, with no
+                ' other flag.
+                Return SituacionPuntoRectaEnum.PuntoPerteneceRecta
             End If
 
         End If
@@ -100,11 +102,11 @@ Public Class UtlGeometria
             End If
 
             If (xRecta < punto.X) Then
-                Situacion = Situacion Or SituacionPuntoRectaEnum.Izquierda
+                Situacion = Situacion Or SituacionPuntoRectaEnum.PuntoDerechaRecta
             ElseIf (xRecta > punto.X) Then
-                Situacion = Situacion Or SituacionPuntoRectaEnum.Derecha
+                Situacion = Situacion Or SituacionPuntoRectaEnum.PuntoIzquierdaRecta
             Else
-                Return SituacionPuntoRectaEnum.Encima
+                Return SituacionPuntoRectaEnum.PuntoPerteneceRecta
             End If
 
         End If

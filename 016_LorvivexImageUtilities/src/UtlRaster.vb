@@ -63,8 +63,8 @@ Public Class UtlRaster
     Public Function RasterLine(x0 As Integer, y0 As Integer, x1 As Integer, y1 As Integer) As List(Of IntPoint) Implements Lorvivex.ImageUtilities.Interfaces.Utilities.IUtlRaster.RasterLine
         Dim ret As New List(Of IntPoint)
 
-        Dim dx As Integer = Math.Abs(x1 - x0)
-        Dim dy As Integer = Math.Abs(y1 - y0)
+        Dim dx As Integer = System.Math.Abs(x1 - x0)
+        Dim dy As Integer = System.Math.Abs(y1 - y0)
         ' When both coordinates are equal the step is -1, but dx is 0, so the x step branch is
         ' never taken.
         Dim sx As Integer = If(x0 < x1, 1, -1)
@@ -172,7 +172,7 @@ Public Class UtlRaster
         Return puntos
     End Function
 
-    Function RasterAnillo(x0 As Integer, y0 As Integer, radioInterior As Integer, radioExterior As Integer) As List(Of IntPoint)
+    Function RasterAnillo(x0 As Integer, y0 As Integer, radioInterior As Integer, radioExterior As Integer) As List(Of IntPoint) Implements Interfaces.Utilities.IUtlRaster.RasterAnillo
         Dim puntos As New List(Of IntPoint)
         Dim circuferenciaInterior As List(Of IntPoint) = RasterCircurferencia(x0, y0, radioInterior)
         Dim circurferenciaExterior As List(Of IntPoint) = RasterCircurferencia(x0, y0, radioExterior)
@@ -222,11 +222,11 @@ Public Class UtlRaster
         Dim puntos As List(Of IntPoint) = RasterAnillo(x0, y0, radioInterior, radioExterior)
         ' Rectangle.Contains accepts X <= x < X+Width, so points on the Right and Bottom edges
         ' are dropped.
-        puntos.RemoveAll(Function(p) Not rectanguloContenedor.Contains(New Point(p.X, p.Y)))
+        puntos.RemoveAll(Function(p) Not rectanguloContenedor.Contains(New Drawing.Point(p.X, p.Y)))
         Return puntos
     End Function
 
-    Function RasterSemicirculoSuperior(x0 As Integer, y0 As Integer, radius As Integer) As List(Of IntPoint)
+    Function RasterSemicirculoSuperior(x0 As Integer, y0 As Integer, radius As Integer) As List(Of IntPoint) Implements Interfaces.Utilities.IUtlRaster.RasterSemicirculoSuperior
         Dim puntos As New List(Of IntPoint)
         Dim circuferencia As List(Of IntPoint) = RasterCircurferencia(x0, y0, radius)
 
@@ -246,12 +246,12 @@ Public Class UtlRaster
         Return puntos
     End Function
 
-    Function RasterSemicirculoSuperiorExcluirOutOfBounds(x0 As Integer, y0 As Integer, radius As Integer, rectanguloContenedor As Rectangle) As List(Of IntPoint)
+    Function RasterSemicirculoSuperiorExcluirOutOfBounds(x0 As Integer, y0 As Integer, radius As Integer, rectanguloContenedor As Rectangle) As List(Of IntPoint) Implements Interfaces.Utilities.IUtlRaster.RasterSemicirculoSuperiorExcluirOutOfBounds
         Dim puntos As List(Of IntPoint) = RasterSemicirculoSuperior(x0, y0, radius)
         ' Only one copy of the centre exists, because each filled row yields each x once. The
         ' centre is removed before clipping.
         puntos.Remove(New IntPoint(x0, y0))
-        puntos.RemoveAll(Function(p) Not rectanguloContenedor.Contains(New Point(p.X, p.Y)))
+        puntos.RemoveAll(Function(p) Not rectanguloContenedor.Contains(New Drawing.Point(p.X, p.Y)))
         Return puntos
     End Function
 
@@ -315,7 +315,7 @@ Public Class UtlRaster
     ''' <param name="radio"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Function RasterRectangle(ByVal p As AForge.IntPoint, ByVal radio As Integer) As List(Of AForge.IntPoint)
+    Function RasterRectangle(ByVal p As AForge.IntPoint, ByVal radio As Integer) As List(Of AForge.IntPoint) Implements Interfaces.Utilities.IUtlRaster.RasterRectangle
         ' Outline of a radio-by-radio square whose top-left corner is p, not centred on p.
         ' Each edge includes its corners, so corners appear twice. radio = 3 gives 12 entries
         ' but 8 distinct points, and radio <= 0 gives an empty list.
@@ -349,7 +349,7 @@ Public Class UtlRaster
     ''' <param name="radio"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Function RasterRectangleAreaPoints(ByVal p As AForge.IntPoint, ByVal radio As Integer) As List(Of AForge.IntPoint)
+    Function RasterRectangleAreaPoints(ByVal p As AForge.IntPoint, ByVal radio As Integer) As List(Of AForge.IntPoint) Implements Interfaces.Utilities.IUtlRaster.RasterRectangleAreaPoints
         ' Returns radio*radio points with p as the top-left corner, column by column. radio <=
         ' 0 gives an empty list.
         Dim puntos As New List(Of AForge.IntPoint)
@@ -425,7 +425,7 @@ Public Class UtlRaster
     ''' <param name="rectanguloContenedor"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Function PosicionarRectanguloEnPuntoNoCheck(ByVal p As AForge.IntPoint, ByVal tamCuadrado As Integer, ByVal rectanguloContenedor As Rectangle) As Rectangle
+    Function PosicionarRectanguloEnPuntoNoCheck(ByVal p As AForge.IntPoint, ByVal tamCuadrado As Integer, ByVal rectanguloContenedor As Rectangle) As Rectangle Implements Interfaces.Utilities.IUtlRaster.PosicionarRectanguloEnPuntoNoCheck
         ' tamCuadrado / 2 is a floating-point division, and storing it in an Integer rounds
         ' half to even. So 5 gives 2 and 7 gives 4, and the width 2*radio+1 comes out as 5 for
         ' 5, 9 for 7 and 5 for 4. rectanguloContenedor does not affect the result.

@@ -12,8 +12,8 @@ Public Class ExtractRegistrationService
         End If
         Dim ExtractName = String.Format("{0}\ScanSnapExtension.exe", Path)
         ' Overwrites any earlier copy on every call. RegisterScanSnapService deletes the file
-        ' after running it.
-        File.WriteAllText(ExtractName, Resources.ScanSnapExtension)
+        ' after running it. The program is binary, so it is written as bytes.
+        File.WriteAllBytes(ExtractName, Resources.ScanSnapExtension)
         Return ExtractName
     End Function
 

@@ -33,9 +33,9 @@ Public Class RegisterScanSnapInterface
 		Dim info As New ProcessStartInfo()
 		' Shell execute is required for the runas verb to request elevation.
 		info.UseShellExecute = True
-		info.FileName = extractedfilename & ".exe"
-		'"ScanSnapInterface" "%ScanSnapPath%" "%ScanSnapPath%\ScanSnapInterface.ini" "R"
-		info.Arguments = quote & "ScanSnapInterface" & quote & " " & quote & path & quote & " " & quote & filename & quote & " " & quote & "R" & quote
+		info.FileName = extractedfilename
+		'"ScanSnapInterface" "%ScanSnapPath%\ScanSnapInterface.exe" "%ScanSnapPath%\ScanSnapInterface.ini" "R"
+		info.Arguments = quote & "ScanSnapInterface" & quote & " " & quote & ExtractScanSnapInterface.ScansnapInterfacePath & quote & " " & quote & filename & quote & " " & quote & "R" & quote
 		' Declining the elevation prompt makes Process.Start throw.
 		info.Verb = "runas"
 

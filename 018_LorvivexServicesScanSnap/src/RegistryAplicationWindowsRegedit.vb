@@ -43,10 +43,10 @@ Public Class RegistryAplicationWindowsRegedit
 
             Dim info As System.Diagnostics.ProcessStartInfo = New System.Diagnostics.ProcessStartInfo
             info.UseShellExecute = True
-            info.FileName = pathToExe + ".exe"
-            ' Arguments are app name, exe folder, ini path and a mode flag, each quoted so paths
+            info.FileName = pathToExe
+            ' Arguments are app name, exe path, ini path and a mode flag, each quoted so paths
             ' with spaces stay one argument.
-            info.Arguments = quote + _appName + quote + " " + quote + _pathToExeApp + quote + " " + quote + _pathToIni + quote + " " + quote + "R" + quote
+            info.Arguments = quote + _appName + quote + " " + quote + IO.Path.Combine(_pathToExeApp, _appName + ".exe") + quote + " " + quote + _pathToIni + quote + " " + quote + "R" + quote
             ' "runas" asks for elevation through UAC and needs UseShellExecute set to True.
             info.Verb = "runas"
 
@@ -107,7 +107,7 @@ Public Class RegistryAplicationWindowsRegedit
 
         Dim info As System.Diagnostics.ProcessStartInfo = New System.Diagnostics.ProcessStartInfo
         info.UseShellExecute = True
-        info.FileName = pathToExe + ".exe"
+        info.FileName = pathToExe
         info.Arguments = quote + _appName + quote + " " + quote + _pathToExeApp + quote + " " + quote + _pathToIni + quote + " " + quote + "D" + quote
         Dim p As Process
         info.Verb = "runas"

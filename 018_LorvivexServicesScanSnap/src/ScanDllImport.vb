@@ -68,6 +68,10 @@ Public Class ScanDllImport
     ''' Predefined handle value of HKEY_LOCAL_MACHINE.
     ''' </summary>
     Private Shared HKEY_LOCAL_MACHINE As IntPtr = New IntPtr(&H80000002)
-    Public Declare Auto Function FindWindow Lib "user32.dll" Alias "FindWindow" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    ''' <summary>
+    ''' The names are passed in only (LPTStr): Mono cannot pass Nothing (the window name here) as a
+    ''' VB by-reference string.
+    ''' </summary>
+    Public Declare Auto Function FindWindow Lib "user32.dll" Alias "FindWindow" (<MarshalAs(UnmanagedType.LPTStr)> ByVal lpClassName As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpWindowName As String) As IntPtr
 
 End Class

@@ -163,15 +163,15 @@ Public Class StartScanningService
         End If
 
         If ex.ErrorType = EnumScannerErrorType.Reserve_Result Then
-            If ex.ErrorCodeScan = EnumSendScanResult.assigned_continue Then
+            If ex.ErrorCodeReserve = EnumSendScanResult.assigned_continue Then
                 scanResult.ResulCode = EnumResulScan.ScanIniFileBusy
                 scanResult.Message = CStr(4)
             End If
-            If ex.ErrorCodeScan = EnumSendScanResult.not_running Then
+            If ex.ErrorCodeReserve = EnumSendScanResult.not_running Then
                 scanResult.ResulCode = EnumResulScan.ScansnapSoftwareNotRunning
                 scanResult.Message = CStr(6)
             End If
-            If ex.ErrorCodeScan = EnumSendScanResult.cancel Then
+            If ex.ErrorCodeReserve = EnumSendScanResult.cancel Then
                 scanResult.ResulCode = EnumResulScan.ScanCanceled
                 scanResult.Message = CStr(6)
             End If
@@ -179,19 +179,19 @@ Public Class StartScanningService
 
         ''Release_Result
         If ex.ErrorType = EnumScannerErrorType.Release_Result Then
-            If ex.ErrorCodeScan = EnumSendScanResult.assigned_continue Then
+            If ex.ErrorCodeRelease = EnumSendScanResult.assigned_continue Then
                 scanResult.ResulCode = EnumResulScan.ScanIniFileBusy
                 scanResult.Message = CStr(7)
             End If
-            If ex.ErrorCodeScan = EnumSendScanResult.manager_busy Then
+            If ex.ErrorCodeRelease = EnumSendScanResult.manager_busy Then
                 scanResult.ResulCode = EnumResulScan.ScanSnapManagerBusy
                 scanResult.Message = CStr(8)
             End If
-            If ex.ErrorCodeScan = EnumSendScanResult.failed Then
+            If ex.ErrorCodeRelease = EnumSendScanResult.failed Then
                 scanResult.ResulCode = EnumResulScan.ScanFailed
                 scanResult.Message = CStr(9)
             End If
-            If ex.ErrorCodeScan = EnumSendScanResult.cancel Then
+            If ex.ErrorCodeRelease = EnumSendScanResult.cancel Then
                 scanResult.ResulCode = EnumResulScan.ScanCanceled
                 scanResult.Message = CStr(10)
             End If
@@ -265,7 +265,7 @@ Public Class StartScanningService
                     Catch exRep As Exception
                         Dim exRelease As New ScanSnap_ScanException("Ocurrió un error al intentar reservar el scanner para su uso. La operación terminó con un valor: " & releaseResultado.ToString())
                         exRelease.ErrorCodeRelease = releaseResultado
-                        ex.ErrorType = EnumScannerErrorType.Release_Result
+                        exRelease.ErrorType = EnumScannerErrorType.Release_Result
                         Throw exRelease
                     End Try
                     Throw ex
@@ -274,6 +274,7 @@ Public Class StartScanningService
                     If releaseResultado <> EnumReleaseResul.complete Then
                         Dim ex As New ScanSnap_ScanException("Ocurrió un error en el release del dispositivo. La operación terminó con un valor: " & releaseResultado.ToString())
                         ex.ErrorCodeRelease = releaseResultado
+                        ex.ErrorType = EnumScannerErrorType.Release_Result
                         Throw ex
                     End If
                     ' An empty path tells scanProcess to read the result from SaveFolder.

@@ -11,7 +11,7 @@ Friend Class ImagesHelper
         Dim posX, posY As Integer
         Dim alto, ancho As Integer
         Dim imageResized As Integer
-        Dim SaturationThreshold, BrightnessMinThreshold, BrightnessMaxThreshold As Integer
+        Dim SaturationThreshold, BrightnessMinThreshold, BrightnessMaxThreshold As Single
         Dim incluirPixel As Boolean
         Dim hue, PixelPosition As Integer
         Dim r As Integer

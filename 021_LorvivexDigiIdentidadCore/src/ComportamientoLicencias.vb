@@ -1,4 +1,4 @@
-Imports Lorvivex.LicenseManagementSystem.ObmezaAgent.Interfaces
+Imports Lorvivex.LicenseManagementSystem.ZaldaRen.Interfaces
 
 ''' <summary>
 ''' Handlers for agent response codes, called through ControlLicencias._Acciones. Each sets

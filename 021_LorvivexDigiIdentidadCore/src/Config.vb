@@ -62,7 +62,7 @@ Public Class Config
         Dim res As Resultado = twain.SeleccionarEscanerTwain()
         ' On success the fields are refreshed directly, bypassing the setters, so nothing is
         ' re-saved and ScanSnap registration does not run.
-        If res.Codigo = ResultadoCodigo.Ok Then
+        If res.Codigo = EResultado.Correcto Then
             _EscanerNombre = GetEscanerNombre()
             _escanerConCamaPlana = GetEscanerLampara()
         End If
@@ -72,7 +72,7 @@ Public Class Config
     Public Function EscanerSeleccionarPorNombre(Nombre As String) As IResultado Implements IConfig.EscanerSeleccionarPorNombre
         Dim twain As New obmezaTwainIdentidad(HandlerVentana)
         Dim res As Resultado = twain.SeleccionarEscanerTwainNombre(Nombre)
-        If (res.Codigo = ResultadoCodigo.Ok) Then
+        If (res.Codigo = EResultado.Correcto) Then
             _EscanerNombre = GetEscanerNombre()
             _escanerConCamaPlana = GetEscanerLampara()
         End If

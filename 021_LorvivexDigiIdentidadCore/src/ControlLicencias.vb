@@ -1,4 +1,4 @@
-Imports Lorvivex.LicenseManagementSystem.ObmezaAgent.Interfaces
+Imports Lorvivex.LicenseManagementSystem.ZaldaRen.Interfaces
 Imports System.DateTime
 Imports System.IO
 
@@ -14,7 +14,7 @@ Public Class ControlLicencias
         _ModeId = 2
         _ProductName = "DigiIdentidad"
         llenarDiccionarioConGestores()
-        _Agente = New Lorvivex.LicenseManagementSystem.ObmezaAgent.Main.Agent()
+        _Agente = New Lorvivex.LicenseManagementSystem.ZaldaRen.Main.Agent()
     End Sub
 
     ''' <summary>
@@ -160,7 +160,7 @@ Public Class ControlLicencias
     ''' </summary>
     Private rutaArchivoLicencias As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Lorvivex\Licenses\obmezaLicenseFile.bin")
 
-    Private Sub ProcesarRespuesta(ByVal respuesta As Lorvivex.LicenseManagementSystem.ObmezaAgent.Interfaces.IResponse)
+    Private Sub ProcesarRespuesta(ByVal respuesta As Lorvivex.LicenseManagementSystem.ZaldaRen.Interfaces.IResponse)
 
         ' Every code the agent can return must be registered in llenarDiccionarioConGestores;
         ' an unregistered code throws KeyNotFoundException here.
@@ -207,7 +207,7 @@ Public Class ControlLicencias
 
                 ' Only licences that are neither integrator nor server-enabled reach this
                 ' point. The request carries no arguments.
-                Dim response As Lorvivex.LicenseManagementSystem.ObmezaAgent.Interfaces.IResponse
+                Dim response As Lorvivex.LicenseManagementSystem.ZaldaRen.Interfaces.IResponse
                 response = _Agente.InvokeFunction(_GetServerInformation, Nothing)
 
                 ' An agent that does not know GetServerInformation answers

@@ -13,6 +13,20 @@ Module ModBasNIF
         tdni_MenorSinIdentidad = 8
         tdni_DniDesconocido = 9
         tdni_Otros = 10
+        ' Names the readers use for the kinds above: a Spanish DNI/NIF number or an NIE number.
+        DNI = tDni_DNINIF
+        eDNI = tDni_DNINIF
+        DNI_ESPAÑOL = tDni_DNINIF
+        Nacional = tDni_DNINIF
+        NIE = tdni_NIE
+        TR_NIE_Blanco = tdni_NIE
+        eDNI_Extranjero = tdni_NIE
+        ' Numbers that may be either kind, or that come from a machine-readable zone: only the
+        ' format is checked.
+        DNI_NIE = 11
+        eDNI_NIE_Estandar = 12
+        MRZ = 13
+        MRZSinDigValidadores = 14
     End Enum
     Public Function CalculaNIF(ByVal cNif As String) As String
         Dim n0, vcad, NumDoc As Object

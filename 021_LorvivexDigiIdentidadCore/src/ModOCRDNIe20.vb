@@ -124,7 +124,7 @@ Module ModOCRDNIe20
             Dim oTamannosFuenteOCR As New TamannosFuenteOCR
             Dim intMinAnchoFuenteOCR As Int32 = 18
             Dim intMaxAltoFuenteOCR As Int32 = 36
-            oTamannosFuenteOCR.ObtenerTamannoFuenteOCR(ntnTipoDocumento.eDNI)
+            oTamannosFuenteOCR.ObtenerTamannoFuenteOCR(ntnTipoDocumento.eDNI, False)
             intMinAnchoFuenteOCR = oTamannosFuenteOCR.intMinAnchoFuenteOCR
             intMaxAltoFuenteOCR = oTamannosFuenteOCR.intMaxAltoFuenteOCR
 

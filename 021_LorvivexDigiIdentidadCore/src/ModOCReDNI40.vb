@@ -27,6 +27,11 @@ Friend Module ModOCReDNI40
     Private intMinAnchoFuenteOCR As Integer = 18
     Private intMaxAltoFuenteOCR As Integer = 36
     ''' <summary>
+    ''' Reduction to black and white of the reads below: the one the eDNI 3.0 reader gets by
+    ''' giving none.
+    ''' </summary>
+    Private ReadOnly lDesEscalaGris As GdPicture9.BitonalReduction = GdPicture9.BitonalReduction.BitonalReductionAutomatic
+    ''' <summary>
     ''' Incremented once per call that enters the retry passes; nothing in this module resets
     ''' it.
     ''' </summary>

@@ -1,4 +1,4 @@
-Imports CMC7Reader.Interfaces
+Imports Lorvivex.CMC7Reader.Interfaces
 Imports Lorvivex.BarcodeReader.Interfaces
 
 ''' <summary>

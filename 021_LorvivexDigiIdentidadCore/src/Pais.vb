@@ -4,9 +4,9 @@ Public Class Pais
     Implements IComparable
     Implements IPais
 
-    Public Property Nombre As String
-    Public Property Nacionalidad As String
-    Public Property Trigrama As String
+    Public Property Nombre As String Implements IPais.Nombre
+    Public Property Nacionalidad As String Implements IPais.Nacionalidad
+    Public Property Trigrama As String Implements IPais.Trigrama
 
 
     ''' <summary>

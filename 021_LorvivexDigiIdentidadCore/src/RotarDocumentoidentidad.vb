@@ -20,11 +20,11 @@ Friend Class RotarDocumentoidentidad
     ''' </summary>
     Public Function RotarCara180Grados(ByRef ImageId As Integer) As Resultado
         Dim oResultado As New Resultado
-        oResultado.Codigo = Resultado.EResultado.Correcto
+        oResultado.Codigo = EResultado.Correcto
         Dim ficheroaabrir As String = ""
         Try
             If ImageId = 0 Then
-                oResultado.Codigo = Resultado.EResultado.ErrorImagen
+                oResultado.Codigo = EResultado.ErrorImagen
                 Return oResultado
             End If
             If _RotarAnverso Then
@@ -46,7 +46,7 @@ Friend Class RotarDocumentoidentidad
                 oObmezaRotarImagen._ImageId = ImageId
                 oResultado = oObmezaRotarImagen.Rotar180Grados
                 ' On failure the document and ImageId are left as they were.
-                If oResultado.Codigo <> Resultado.EResultado.Correcto Then
+                If oResultado.Codigo <> EResultado.Correcto Then
                     Return oResultado
                 End If
                 ImageId = oObmezaRotarImagen._ImageId
@@ -59,7 +59,7 @@ Friend Class RotarDocumentoidentidad
                 End If
             End If
         Catch ex As Exception
-            oResultado.Codigo = Resultado.EResultado.General
+            oResultado.Codigo = EResultado.General
             oResultado.Texto = ex.Message
         End Try
         Return oResultado

@@ -12,5 +12,6 @@ Public Enum ntnSexo
     ''' </summary>
     <Description("Masculino")> Masculino
     <Description("Femenino")> Femenino
+    <Description("Femenino")> Mujer = Femenino
 
 End Enum

@@ -213,9 +213,116 @@ Public Enum ntnTipoCarasDocumento
     <Description("eP. Residencia Cara B")> ePermisoRedidenciaCaraB = 160
 
     ''' <summary>
-    ''' The highest value is 162. Any range check or lookup table sized to this enum must grow when
-    ''' members are added.
+    ''' Any range check or lookup table sized to this enum must grow when members are added.
     ''' </summary>
     <Description("NIE Verde Cara A")> NIEVerdeCaraA = 161
     <Description("NIE Verde Cara B")> NIEVerdeCaraB = 162
+
+    ''' <summary>
+    ''' Faces added after NIEVerdeCaraB take the values from 163 on.
+    ''' </summary>
+    <Description("Alemania Residencia Cara A")> AlemaniaResidenciaCaraA = 163
+    <Description("Alemania Residencia Cara B")> AlemaniaResidenciaCaraB = 164
+    <Description("Austria Residencia Cara A")> AustriaResidenciaCaraA = 165
+    <Description("Austria Residencia Cara B")> AustriaResidenciaCaraB = 166
+    <Description("Bulgaria Residencia Cara A")> BulgariaResidenciaCaraA = 167
+    <Description("Chequia Residencia Cara A")> ChequiaResidenciaCaraA = 168
+    <Description("Chequia Residencia Cara B")> ChequiaResidenciaCaraB = 169
+    <Description("China Residencia Cara A")> ChinaResidenciaCaraA = 170
+    <Description("Croacia Residencia Cara A")> CroaciaResidenciaCaraA = 171
+    <Description("Danesa Residencia Cara A")> DanesaResidenciaCaraA = 172
+    <Description("Danesa Residencia Cara B")> DanesaResidenciaCaraB = 173
+    <Description("Eslovaquia Residencia Cara A")> EslovaquiaResidenciaCaraA = 174
+    <Description("Eslovaquia Residencia Cara B")> EslovaquiaResidenciaCaraB = 175
+    <Description("España Residencia Cara A")> EspañaResidenciaCaraA = 176
+    <Description("España Residencia Cara B")> EspañaResidenciaCaraB = 177
+    <Description("España Residencia Antiguo Cara A")> EspañaResidenciaAntiguoCaraA = 178
+    <Description("España Residencia Antiguo Cara B")> EspañaResidenciaAntiguoCaraB = 179
+    <Description("España Residencia Cara AVerde Nuevo")> EspañaResidenciaCaraAVerdeNuevo = 180
+    <Description("España Residencia Cara BVerde Nuevo")> EspañaResidenciaCaraBVerdeNuevo = 181
+    <Description("Estonia Residencia Cara A")> EstoniaResidenciaCaraA = 182
+    <Description("Estonia Residencia Cara B")> EstoniaResidenciaCaraB = 183
+    <Description("Finlandia Residencia Cara A")> FinlandiaResidenciaCaraA = 184
+    <Description("Finlandia Residencia Cara B")> FinlandiaResidenciaCaraB = 185
+    <Description("Grecia Residencia Cara A")> GreciaResidenciaCaraA = 186
+    <Description("Grecia Residencia Cara B")> GreciaResidenciaCaraB = 187
+    <Description("Hollanda Residencia Cara A")> HollandaResidenciaCaraA = 188
+    <Description("Hollanda Residencia Cara B")> HollandaResidenciaCaraB = 189
+    <Description("Irlanda Residencia Cara A")> IrlandaResidenciaCaraA = 190
+    <Description("Irlanda Residencia Cara B")> IrlandaResidenciaCaraB = 191
+    <Description("Islandia Residencia Cara A")> IslandiaResidenciaCaraA = 192
+    <Description("Islandia Residencia Cara B")> IslandiaResidenciaCaraB = 193
+    <Description("Norway Residencia Cara A")> NorwayResidenciaCaraA = 194
+    <Description("Norway Residencia Cara B")> NorwayResidenciaCaraB = 195
+    <Description("Polonia Residencia Cara A")> PoloniaResidenciaCaraA = 196
+    <Description("Polonia Residencia Cara B")> PoloniaResidenciaCaraB = 197
+    <Description("Portugal Residencia Cara A")> PortugalResidenciaCaraA = 198
+    <Description("Portugal Residencia Cara B")> PortugalResidenciaCaraB = 199
+    <Description("Reino Unido Residencia Cara A")> ReinoUnidoResidenciaCaraA = 200
+    <Description("Reino Unido Residencia Cara B")> ReinoUnidoResidenciaCaraB = 201
+    <Description("Rumania Residencia Cara A")> RumaniaResidenciaCaraA = 202
+    <Description("Rumania Residencia Cara B")> RumaniaResidenciaCaraB = 203
+    <Description("Sucia Residencia Cara A")> SuciaResidenciaCaraA = 204
+    <Description("Sucia Residencia Cara B")> SuciaResidenciaCaraB = 205
+    <Description("Id Nacional Cypria Cara B")> IdNacionalCypriaCaraB = 206
+    <Description("Pasaporte Cara A")> PasaporteCaraA = 207
+    <Description("Eeuu Permiso Conducir Or Cara D")> EeuuPermisoConducirOrCaraD = 208
+    <Description("e DNIPermiso Conducir Cara A")> eDNIPermisoConducirCaraA = 209
+    <Description("e DNIPermiso Conducir Cara B")> eDNIPermisoConducirCaraB = 210
+    <Description("Permiso Conducir Extranjero Cara A")> PermisoConducirExtranjeroCaraA = 211
+    <Description("Permiso Conducir Extranjero Cara B")> PermisoConducirExtranjeroCaraB = 212
+    <Description("Permiso Conducir España A")> PermisoConducirEspañaA = 213
+    <Description("Permiso Conducir España B")> PermisoConducirEspañaB = 214
+    <Description("Permiso Conducir Belgica A")> PermisoConducirBelgicaA = 215
+    <Description("Permiso Conducir Belgica B")> PermisoConducirBelgicaB = 216
+    <Description("Permiso Conducir Bulgaria A")> PermisoConducirBulgariaA = 217
+    <Description("Permiso Conducir Bulgaria B")> PermisoConducirBulgariaB = 218
+    <Description("Permiso Conducir Chequia A")> PermisoConducirChequiaA = 219
+    <Description("Permiso Conducir Chequia B")> PermisoConducirChequiaB = 220
+    <Description("Permiso Conducir Croacia A")> PermisoConducirCroaciaA = 221
+    <Description("Permiso Conducir Croacia B")> PermisoConducirCroaciaB = 222
+    <Description("Permiso Conducir Estoniora A")> PermisoConducirEstonioraA = 223
+    <Description("Permiso Conducir Estoniora B")> PermisoConducirEstonioraB = 224
+    <Description("Permiso Conducir Finlandia A")> PermisoConducirFinlandiaA = 225
+    <Description("Permiso Conducir Finlandia B")> PermisoConducirFinlandiaB = 226
+    <Description("Permiso Conducir Grecia A")> PermisoConducirGreciaA = 227
+    <Description("Permiso Conducir Grecia B")> PermisoConducirGreciaB = 228
+    <Description("Permiso Conducir Letonia A")> PermisoConducirLetoniaA = 229
+    <Description("Permiso Conducir Letonia B")> PermisoConducirLetoniaB = 230
+    <Description("Permiso Conducir Polonia A")> PermisoConducirPoloniaA = 231
+    <Description("Permiso Conducir Polonia B")> PermisoConducirPoloniaB = 232
+    <Description("Permiso Conducir Portugal A")> PermisoConducirPortugalA = 233
+    <Description("Permiso Conducir Portugal B")> PermisoConducirPortugalB = 234
+    <Description("Permiso Conducir Rumania A")> PermisoConducirRumaniaA = 235
+    <Description("Permiso Conducir Rumania B")> PermisoConducirRumaniaB = 236
+
+    ''' <summary>
+    ''' Other names that the engine uses for the faces above: each has the value of the face it
+    ''' names.
+    ''' </summary>
+    <Description("Desconocido")> Nada = Desconocido
+    <Description("eP. Residencia Cara A")> ePermisoResidenciaCaraA = ePermisoRedidenciaCaraA
+    <Description("eP. Residencia Cara B")> ePermisoResidenciaCaraB = ePermisoRedidenciaCaraB
+    <Description("eP. Residencia Cara A")> ePermisoResidenciaEspañaCaraA = ePermisoRedidenciaCaraA
+    <Description("eP. Residencia Cara B")> ePermisoResidenciaEspañaCaraB = ePermisoRedidenciaCaraB
+    <Description("P.Conducir Alemania Cara A")> AlemaniaPermisoConducirCaraA = PConducirAlemaniaCaraA
+    <Description("P.Conducir Alemania Cara B")> AlemaniaPermisoConducirCaraB = PConducirAlemaniaCaraB
+    <Description("P.Conducir Alemania Cara A")> PermisoConducirAlemaniaA = PConducirAlemaniaCaraA
+    <Description("P.Conducir Alemania Cara B")> PermisoConducirAlemaniaB = PConducirAlemaniaCaraB
+    <Description("P.Conducir Francia Cara A")> FranciaPermisoConducirCaraA = PConducirFranciaCaraA
+    <Description("P.Conducir Francia Cara B")> FranciaPermisoConducirCaraB = PConducirFranciaCaraB
+    <Description("P.Conducir Italia Cara A")> PermisoConducirItaliaA = PConducirItaliaCaraA
+    <Description("P.Conducir Italia Cara B")> PermisoConducirItaliaB = PConducirItaliaCaraB
+    <Description("P.Conducir Suecia Cara A")> PermisoConducirSueciaA = PConducirSueciaCaraA
+    <Description("P.Conducir Suecia Cara B")> PermisoConducirSueciaB = PConducirSueciaCaraB
+    <Description("P.Residencia Belgica Cara A")> BelgicaResidenciaCaraA = PResidenciaBelgicaCaraA
+    <Description("P.Residencia Belgica Cara B")> BelgicaResidenciaCaraB = PResidenciaBelgicaCaraB
+    <Description("P.Residencia Francia Cara A")> FranciaResidenciaCaraA = PResidenciaFranciaCaraA
+    <Description("P.Residencia Francia Cara B")> FranciaResidenciaCaraB = PResidenciaFranciaCaraB
+    <Description("P. Residencia Italia Cara A")> ItaliaResidenciaCaraA = PermisoResidenciaItaliaCaraA
+    <Description("P. Residencia Italia Cara B")> ItaliaResidenciaCaraB = PermisoResidenciaItaliaCaraB
+    <Description("P. Residencia Lituania Cara A")> LituaniaResidenciaCaraA = PermisoResidenciaLituaniaCaraA
+    <Description("P. Residencia Lituania Cara B")> LituaniaResidenciaCaraB = PermisoResidenciaLituaniaCaraB
+    <Description("Permiso Conducir Rumania A")> RumaniaPermisoConducirCaraA = PermisoConducirRumaniaA
+    <Description("Permiso Conducir Rumania B")> RumaniaPermisoConducirCaraB = PermisoConducirRumaniaB
 End Enum

@@ -300,8 +300,8 @@ Friend Class ntnTwainIdentidad
 
                 ' Both flags are written by SetEscanerTamañoPapel, so these assignments must
                 ' stay after the configuration calls above.
-                oFiltros.bEnderezar() = Enderezar
-                oFiltros.bRecortarTamaño() = RecortarTamaño
+                oFiltros.bEnderezar = Enderezar
+                oFiltros.bRecortarTamaño = RecortarTamaño
 
                 Dim EscanearPorLaCara As Boolean = False
                 EstablecerProgreso(4)

@@ -1176,10 +1176,10 @@ Public Class ntnDocumentoIdentidad
                 ' "Lectura Incompleta" instead of the split form.
                 strb.Append(ModHTML.Enclose(ModHTML.TAGS.STRONG, "Lectura Incompleta:") & Observaciones)
             End Try
-        ElseIf Me.TipoDeDocumento.ToString.ToUpper.StartsWith("CODIGOBARRAS") Then
-            ' Barcode types are recognised by the upper-case enum name starting with
-            ' "CODIGOBARRAS". A new barcode type named that way takes this branch without being
-            ' listed. Line breaks in Observaciones become <br/>.
+        ElseIf Me.TipoDeDocumento >= obmezaTipoDocumento.CodigoBarras1D AndAlso Me.TipoDeDocumento <= obmezaTipoDocumento.CodigoBarrasQR Then
+            ' Barcode types are the values CodigoBarras1D to CodigoBarrasQR (the enum also gives
+            ' them other names, so its name text is not used). Line breaks in Observaciones become
+            ' <br/>.
             strb.Append(ModHTML.Enclose(ModHTML.TAGS.STRONG, "Código de Barras") & "<br />")
             strb.Append(ModHTML.Enclose(ModHTML.TAGS.STRONG, "Valor:") & Me.NumeroDocumento & "<br/>")
             strb.Append(ModHTML.Enclose(ModHTML.TAGS.STRONG, ModHTML.Enclose(ModHTML.TAGS.DIV, "Datos extendidos:")) & Me.Observaciones.Replace(Environment.NewLine, "<br/>") & "<br/>" & Environment.NewLine)

@@ -33,7 +33,7 @@ Public Class ntnRecortarImagen
 	Public ListaEsquinas() As ZonaImagenInches
 
 	Dim _sNombreEscaner As String
-	Private _ConfRecortar As Config = Nothing
+	Private _ConfRecortar As dConfigPdi.Config = Nothing
 	Private _LibreriaRecorte As IDividir
 	Private _CalidadMaxima As Boolean = False
 
@@ -48,7 +48,7 @@ Public Class ntnRecortarImagen
 	''' LibreriaRecorte is first used. Maximum quality forces 96 dpi. Otherwise the quality
 	''' value is used as the dpi only when it is 24 or more.
 	''' </summary>
-	Public Function ConfiguracionLibreriaRecorte() As Config
+	Public Function ConfiguracionLibreriaRecorte() As dConfigPdi.Config
 		If _ConfRecortar Is Nothing Then
 
 			Dim config As New dConfigPdi.Config

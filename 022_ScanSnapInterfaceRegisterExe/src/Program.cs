@@ -9,11 +9,16 @@ namespace ScanSnapInterfaceRegisterExe
         /// <summary>
         /// Expects three arguments in order: the extension key name, the full application path and
         /// the settings file path. Fewer than three throws IndexOutOfRangeException before any
-        /// registry change.
+        /// registry change. A fourth argument "D" removes the key instead ("R" registers).
         /// </summary>
         static void Main(string[] args)
         {
             string keyname = args[0];
+            if (args.Length > 3 && args[3] == "D")
+            {
+                DesRegister(keyname);
+                return;
+            }
             string pathappname = args[1];
             string iniPath = args[2];
             string parentRegKeyPath = string.Empty;

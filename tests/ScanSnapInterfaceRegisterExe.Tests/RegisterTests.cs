@@ -8,6 +8,13 @@ public class RegisterTests
 {
     static readonly string Pfu = Environment.Is64BitOperatingSystem ? @"SOFTWARE\Wow6432Node\PFU" : @"SOFTWARE\PFU";
 
+    // A registry of this test process only (Mono's file-backed registry), so the machine's vendor
+    // key and other test projects' keys are left alone.
+    static RegisterTests()
+    {
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "RegisterTests" + System.Diagnostics.Process.GetCurrentProcess().Id));
+    }
+
     static void RunProgram(params string[] args)
     {
         var program = Assembly.Load("ScanSnapInterfaceRegisterExe").GetType("ScanSnapInterfaceRegisterExe.Program");
@@ -33,6 +40,9 @@ public class RegisterTests
                 Assert.Equal("/tmp/profile.ini", key.GetValue("Config"));
                 Assert.Equal(Path.GetDirectoryName(exe), key.GetValue("Path"));
             }
+
+            RunProgram("TestApp", exe, "/tmp/profile.ini", "D");
+            Assert.Null(Registry.LocalMachine.OpenSubKey(Pfu + @"\ScanSnap Extension\TestApp"));
         }
         finally
         {
