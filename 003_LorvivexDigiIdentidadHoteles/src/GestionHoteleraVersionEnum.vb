@@ -4,4 +4,12 @@
 Public Enum GestionHoteleraVersionEnum
     V1
     V2
+    ''' <summary>
+    ''' The other spellings the main program uses: each has the value of the version it names, and
+    ''' the configuration file keeps writing V1 or V2.
+    ''' </summary>
+    Version1 = V1
+    Version2 = V2
+    VERSION_1 = V1
+    VERSION_2 = V2
 End Enum

@@ -51,7 +51,9 @@ Public Module MM_DUpdater
 
                 File.Delete(PathInstaller)
 
-                Dim PathMyClassExe As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(PathInstaller), CStr(SolicitarUpdate))
+                ' The installer sits in the agent's per-user folder, beside that user's Updater.xml: once
+                ' deleted, the agent rebuilds it from the new version's template (with its VERSION).
+                Dim PathMyClassExe As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(PathInstaller), "Updater.xml")
                 File.Delete(PathMyClassExe)
 
                 If SolicitarUpdate Then

@@ -32,8 +32,8 @@ Friend Class ControlLicencias
     ''' Se instancia ControlLicencias para el agente de Actualización
     ''' </summary>
     Friend Sub New()
-        _VersionId = 68
-        _MayorVersion = 3
+        _VersionId = 96
+        _MayorVersion = 6
         _ModeId = 2
         _ProductName = "DigiIdentidad"
 

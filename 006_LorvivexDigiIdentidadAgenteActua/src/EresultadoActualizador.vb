@@ -6,4 +6,5 @@ Public Enum EResultadoActualizador
     RC_NOT_CAMBIO_PERIODO_ESPERA
     RC_NOT_PERMISO_LICENCIA
     RC_CADUCADO
+    RC_OK = Correcto
 End Enum

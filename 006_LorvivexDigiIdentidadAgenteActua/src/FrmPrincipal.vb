@@ -1,4 +1,4 @@
-Imports NtnAgent
+Imports Lorvivex.DigiIdentidad.AgenteActualizacion
 Imports Lorvivex.DigiIdentidad.AgenteActualizacion.Configuracion
 
 Public Class FrmPrincipal

@@ -193,6 +193,16 @@ Public Class Repositorio
 
     End Sub
 
+    ''' <summary>
+    ''' Deletes the front and back stored under the document's number in its folder.
+    ''' </summary>
+    Private Sub BorrarImagenesPrevias(ByVal strPathBaseDoc As String, ByVal strNumeroDocumento As String)
+        For Each sufijo In {_ColetillaAnverso, _ColetillaReverso}
+            Dim _PathImagen = Path.Combine(strPathBaseDoc, strNumeroDocumento & sufijo & _ExtensionArchivoDefecto)
+            If File.Exists(_PathImagen) Then File.Delete(_PathImagen)
+        Next
+    End Sub
+
     Private Function GetSufijoCara(ByVal pInfo As PropertyInfo) As String
         ' Only the two face properties are accepted. Any other name throws, which stops the save
         ' before anything is copied into the repository.
@@ -493,6 +503,10 @@ L1:
             RenombrarImagenesPrevias(listaItemsACopiar)
         End If
 
+        If (ComportamientoSiExisteImagen = ComportamientoExisteImagen.Borrar) Then
+            BorrarImagenesPrevias(strPathBaseDoc, docCopia.NumeroDocumento)
+        End If
+
         ''
         ''' Copy all prepared files
         For Each fileparawrite In listaItemsACopiar
@@ -671,9 +685,9 @@ L1:
         CrearDirectorios(directory)
 
         ' If the destination is absent, the temp file is moved. If it exists and the mode is
-        ' Sobrescribir, the temp file is copied over it and deleted. If it exists and the mode is
-        ' Renombrar, the old INI is kept as "<number>.z.<timestamp>.ini" and the new one is moved
-        ' in.
+        ' Sobrescribir or Borrar, the temp file is copied over it and deleted. If it exists and
+        ' the mode is Renombrar, the old INI is kept as "<number>.z.<timestamp>.ini" and the new
+        ' one is moved in.
         If (Not File.Exists(realPathFileIni)) Then
             SimpleLog.Log("Moviendo archivo temporal a destino", False)
             SimpleLog.Log(tmpFileIni & " -> " & realPathFileIni, False)
@@ -681,7 +695,7 @@ L1:
             SimpleLog.Log("Archivo movido", False)
         Else
 
-            If (ComportamientoSiExisteImagen = ComportamientoExisteImagen.Sobrescribir) Then
+            If (ComportamientoSiExisteImagen = ComportamientoExisteImagen.Sobrescribir OrElse ComportamientoSiExisteImagen = ComportamientoExisteImagen.Borrar) Then
                 SimpleLog.Log("Copiando archivo temporal a destino con Overwrite = True", False)
                 SimpleLog.Log(tmpFileIni & " -> " & realPathFileIni, False)
                 File.Copy(tmpFileIni, realPathFileIni, True)
@@ -762,6 +776,17 @@ L1:
     Public Enum ComportamientoExisteImagen
         Sobrescribir
         Renombrar
+        ''' <summary>
+        ''' The document's images already in the repository, front and back, are deleted before the
+        ''' new ones are stored, so no face of the old document stays beside the new one.
+        ''' </summary>
+        Borrar
+        ''' <summary>
+        ''' Other names the main program uses, each with the value of the behaviour it names.
+        ''' </summary>
+        Sobreescribir = Sobrescribir
+        OverWrite = Sobrescribir
+        Rename = Renombrar
     End Enum
 
     Private Enum EscanIdentidadTipoDniEnum
@@ -780,9 +805,10 @@ L1:
 
     ''' <summary>
     ''' The ANSI entry point converts every string to the system code page, so characters outside it
-    ''' may be replaced.
+    ''' may be replaced. The strings are passed in only (LPStr): Mono cannot pass Nothing as a VB
+    ''' by-reference string, and Nothing is how a key is deleted.
     ''' </summary>
-    Private Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+    Private Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpApplicationName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpString As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
 
     ''' <summary>
     ''' Returns Nothing both when the XML file is missing (after a message box) and when

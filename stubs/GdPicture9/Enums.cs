@@ -76,10 +76,7 @@ namespace GdPicture9
         Barcode1DReaderCode128 = 128,
         Barcode1DReaderCODE93 = 256,
         BarcodeITF = 512,
-        BarcodeQRCode = 1024,
-        Barcode1DReaderRSS14 = 2048,
-        Barcode1DReaderRSSExpanded = 4096,
-        Barcode1DReaderMSI = 8192
+        BarcodeQRCode = 1024
     }
 
     public enum Barcode1DReaderScanMode
@@ -97,9 +94,7 @@ namespace GdPicture9
     public enum ViewerZoomMode
     {
         ZoomMode100 = 0,
-        ZoomModeFitToViewer = 1,
-        ZoomModeWidthViewer = 2,
-        ZoomModeHeightViewer = 3
+        ZoomModeFitToViewer = 1
     }
 
     public enum ViewerMouseMode
@@ -132,20 +127,13 @@ namespace GdPicture9
 
     public enum TwainCapabilities
     {
-        CAP_FEEDERENABLED = 1,
-        CAP_DUPLEXENABLED = 2,
-        CAP_PAPERDETECTABLE = 3,
-        CAP_FEEDERLOADED = 4
+        CAP_PAPERDETECTABLE = 1
     }
 
     /// <summary>Item type of a TWAIN capability value.</summary>
     public enum TwainItemType
     {
-        TWTY_INT16 = 1,
-        TWTY_INT32 = 2,
-        TWTY_UINT16 = 4,
-        TWTY_BOOL = 6,
-        TWTY_FIX32 = 7
+        TWTY_BOOL = 6
     }
 
     /// <summary>The TWAIN session states 1 to 7 of the TWAIN specification.</summary>
@@ -164,10 +152,8 @@ namespace GdPicture9
     {
         TWRC_SUCCESS = 0,
         TWRC_FAILURE = 1,
-        TWRC_CHECKSTATUS = 2,
         TWRC_CANCEL = 3,
         TWRC_XFERDONE = 6,
-        TWRC_ENDOFLIST = 7,
         /// <summary>The source has no more paper (the scanner stand-in's folder is used up).</summary>
         TWRC_NOPAPER = 100
     }
@@ -181,14 +167,11 @@ namespace GdPicture9
     public enum PdfMeasurementUnit
     {
         PdfMeasurementUnitPoint = 0,
-        PdfMeasurementUnitInch = 1,
-        PdfMeasurementUnitMillimeter = 2,
-        PdfMeasurementUnitCentimeter = 3
+        PdfMeasurementUnitInch = 1
     }
 
     public enum PdfCompression
     {
-        PdfCompressionNONE = 0,
         PdfCompressionFlate = 1,
         PdfCompressionJPEG = 2
     }
@@ -197,8 +180,7 @@ namespace GdPicture9
     public enum ForegroundMixMode
     {
         ForegroundMixModeCOPYPEN = 0,
-        ForegroundMixModeXORPEN = 1,
-        ForegroundMixModeMASKPEN = 2
+        ForegroundMixModeXORPEN = 1
     }
 
     public enum OMRMode

@@ -35,10 +35,7 @@ namespace GdPicture9
             { Barcode1DReaderType.Barcode1DReaderCodabar, BarcodeFormat.CODABAR },
             { Barcode1DReaderType.Barcode1DReaderCode128, BarcodeFormat.CODE_128 },
             { Barcode1DReaderType.Barcode1DReaderCODE93, BarcodeFormat.CODE_93 },
-            { Barcode1DReaderType.BarcodeQRCode, BarcodeFormat.QR_CODE },
-            { Barcode1DReaderType.Barcode1DReaderRSS14, BarcodeFormat.RSS_14 },
-            { Barcode1DReaderType.Barcode1DReaderRSSExpanded, BarcodeFormat.RSS_EXPANDED },
-            { Barcode1DReaderType.Barcode1DReaderMSI, BarcodeFormat.MSI }
+            { Barcode1DReaderType.BarcodeQRCode, BarcodeFormat.QR_CODE }
         };
 
         /// <summary>

@@ -4,7 +4,7 @@
 // (--tessdata-dir), character whitelist (tessedit_char_whitelist) and the page segmentation
 // that the OCR context stands for. Only the region of interest is read when one is set.
 // The minimum/maximum character height and minimum character width drop the words whose
-// boxes fall outside them. Tesseract makes its own passes, so the pass count is only kept.
+// boxes (tesseract's TSV output) fall outside them. Tesseract makes its own passes, so the pass count is only kept.
 // Status 801: the dictionary folder or the language's .traineddata is missing; 802: the
 // tesseract program failed or could not be started.
 using System;
@@ -24,16 +24,6 @@ namespace GdPicture9
         private OCRContext _ocrContext = OCRContext.OCRContextGlobalImage;
         private int _ocrPassCount = 1;
         private int _ocrMinCharHeight, _ocrMaxCharHeight, _ocrMinCharWidth;
-
-        /// <summary>The tesseract program to run; TESSERACT_PATH may name another one.</summary>
-        private static string TesseractProgram
-        {
-            get
-            {
-                string p = Environment.GetEnvironmentVariable("TESSERACT_PATH");
-                return string.IsNullOrEmpty(p) ? "tesseract" : p;
-            }
-        }
 
         public GdPictureStatus OCRTesseractReinit()
         {
@@ -227,7 +217,7 @@ namespace GdPicture9
 
         private static int RunTesseract(List<string> args, out string output, out string error)
         {
-            ProcessStartInfo psi = new ProcessStartInfo(TesseractProgram, string.Join(" ", args.Select(Quote)))
+            ProcessStartInfo psi = new ProcessStartInfo("tesseract", string.Join(" ", args.Select(Quote)))
             {
                 UseShellExecute = false,
                 RedirectStandardOutput = true,
@@ -266,7 +256,9 @@ namespace GdPicture9
                 if (text.Trim().Length == 0) continue;
                 int width = Int(f[8]), height = Int(f[9]);
                 if (_ocrMinCharHeight > 0 && height < _ocrMinCharHeight) continue;
-                if (_ocrMaxCharHeight > 0 && height > _ocrMaxCharHeight) continue;
+                // A word's box spans ascenders and descenders together: up to 30 % over the
+                // highest character allowed.
+                if (_ocrMaxCharHeight > 0 && height > _ocrMaxCharHeight * 1.3) continue;
                 if (_ocrMinCharWidth > 0 && width < _ocrMinCharWidth * text.Length) continue;
                 string key = f[2] + "." + f[3] + "." + f[4];
                 if (key != lastKey)

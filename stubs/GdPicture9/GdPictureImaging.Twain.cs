@@ -28,9 +28,8 @@ namespace GdPicture9
         private float _twainResolution = 300;
         private TwainPixelType _twainPixelType = TwainPixelType.TWPT_RGB;
         private int _twainBitDepth = 8;
-        private bool _twainFeeder = true, _twainDuplex;
+        private bool _twainFeeder = true;
         private RectangleF _twainLayout = RectangleF.Empty;
-        private TwainPaperSize _twainPaperSize = TwainPaperSize.A4;
 
         private static string TwainFolder
         {
@@ -272,9 +271,9 @@ namespace GdPicture9
             return 1;
         }
 
+        /// <summary>Both faces come as separate files of the folder, so duplex changes nothing here.</summary>
         public bool TwainEnableDuplex(bool duplex)
         {
-            _twainDuplex = duplex;
             return TwainOk(true);
         }
 
@@ -381,9 +380,7 @@ namespace GdPicture9
 
         public bool TwainSetPaperSize(TwainPaperSize paperSize)
         {
-            bool ok = paperSize == TwainPaperSize.MAXSIZE || PaperSizes.Contains(paperSize);
-            if (ok) _twainPaperSize = paperSize;
-            return TwainOk(ok);
+            return TwainOk(paperSize == TwainPaperSize.MAXSIZE || PaperSizes.Contains(paperSize));
         }
 
         /// <summary>Values a capability can take: the paper detection of this scanner is on (1).</summary>
@@ -397,18 +394,7 @@ namespace GdPicture9
         {
             bool ok = valueNo == 1;
             TwainOk(ok);
-            if (!ok) return 0;
-            switch (capability)
-            {
-                case TwainCapabilities.CAP_FEEDERENABLED: return _twainFeeder ? 1 : 0;
-                case TwainCapabilities.CAP_DUPLEXENABLED: return _twainDuplex ? 1 : 0;
-                case TwainCapabilities.CAP_FEEDERLOADED:
-                    {
-                        string f = TwainFolder;
-                        lock (HandedOut) return f != null && PendingPages(f).Any() ? 1 : 0;
-                    }
-                default: return 1;
-            }
+            return ok ? 1 : 0;
         }
 
         public TwainItemType TwainGetCapItemType(TwainCapabilities capability)
@@ -417,14 +403,10 @@ namespace GdPicture9
             return TwainItemType.TWTY_BOOL;
         }
 
+        /// <summary>Paper detection is a fixed feature of this scanner: it cannot be set.</summary>
         public bool TwainSetCapCurrentNumeric(TwainCapabilities capability, TwainItemType itemType, double value)
         {
-            switch (capability)
-            {
-                case TwainCapabilities.CAP_FEEDERENABLED: _twainFeeder = value != 0; return TwainOk(true);
-                case TwainCapabilities.CAP_DUPLEXENABLED: _twainDuplex = value != 0; return TwainOk(true);
-                default: return TwainOk(false);
-            }
+            return TwainOk(false);
         }
     }
 }

@@ -17,18 +17,10 @@ using System.Runtime.InteropServices;
 
 namespace GdPicture9
 {
-    public partial class GdPictureImaging : IDisposable
+    public partial class GdPictureImaging
     {
         private GdPictureStatus _stat = GdPictureStatus.OK;
         private Rectangle _roi = Rectangle.Empty;
-
-        public GdPictureImaging()
-        {
-        }
-
-        public void Dispose()
-        {
-        }
 
         /// <summary>Status of the last call made on this instance.</summary>
         public GdPictureStatus GetStat()
@@ -133,10 +125,10 @@ namespace GdPicture9
                 Fail(GdPictureStatus.OK);
                 return ImageStore.Add(e);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                Fail(ex is ArgumentException ? (Exception)new InvalidDataException() : ex);
-                if (_stat == GdPictureStatus.GenericError) _stat = GdPictureStatus.UnsupportedFormat;
+                // System.Drawing reports a file it cannot decode as a bad argument or as out of memory.
+                Fail(GdPictureStatus.UnsupportedFormat);
                 return 0;
             }
         }
@@ -237,7 +229,7 @@ namespace GdPicture9
                     Fail(GdPictureStatus.InvalidParameter);
                     return 0;
                 }
-                Pix p = Pixels.Crop(Pixels.Read(b), left, top, width, height);
+                Pix p = Pixels.Read(b, new Rectangle(left, top, width, height));
                 ImageEntry c = new ImageEntry { Compression = e.Compression };
                 c.Pages.Add(Pixels.Write(p, Pixels.KindOf(b)));
                 return ImageStore.Add(c);

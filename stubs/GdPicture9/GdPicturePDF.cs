@@ -63,8 +63,6 @@ namespace GdPicture9
             switch (_unit)
             {
                 case PdfMeasurementUnit.PdfMeasurementUnitInch: return v * 72;
-                case PdfMeasurementUnit.PdfMeasurementUnitMillimeter: return v * 72 / 25.4;
-                case PdfMeasurementUnit.PdfMeasurementUnitCentimeter: return v * 72 / 2.54;
                 default: return v;
             }
         }

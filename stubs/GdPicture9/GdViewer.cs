@@ -350,8 +350,6 @@ namespace GdPicture9
             if (b == null) return false;
             RectangleF v = ViewOf(b);
             if (ZoomMode == ViewerZoomMode.ZoomMode100 && _view.IsEmpty) scale = 1;
-            else if (ZoomMode == ViewerZoomMode.ZoomModeWidthViewer && _view.IsEmpty) scale = ClientSize.Width / v.Width;
-            else if (ZoomMode == ViewerZoomMode.ZoomModeHeightViewer && _view.IsEmpty) scale = ClientSize.Height / v.Height;
             else scale = Math.Min(ClientSize.Width / v.Width, ClientSize.Height / v.Height);
             if (scale <= 0) scale = 1;
             offset = new PointF((ClientSize.Width - v.Width * scale) / 2 - v.X * scale, (ClientSize.Height - v.Height * scale) / 2 - v.Y * scale);

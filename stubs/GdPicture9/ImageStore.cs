@@ -209,9 +209,15 @@ namespace GdPicture9
 
         public static Pix Read(Bitmap b)
         {
-            int w = b.Width, h = b.Height;
+            return Read(b, new Rectangle(0, 0, b.Width, b.Height));
+        }
+
+        /// <summary>Reads only the given area (already inside the bitmap).</summary>
+        public static Pix Read(Bitmap b, Rectangle area)
+        {
+            int w = area.Width, h = area.Height, left = area.X;
             Pix p = new Pix(w, h) { DpiX = b.HorizontalResolution, DpiY = b.VerticalResolution };
-            Rectangle r = new Rectangle(0, 0, w, h);
+            Rectangle r = new Rectangle(0, 0, b.Width, area.Bottom);
             if (b.PixelFormat == PixelFormat.Format1bppIndexed || b.PixelFormat == PixelFormat.Format8bppIndexed
                 || b.PixelFormat == PixelFormat.Format4bppIndexed)
             {
@@ -223,9 +229,9 @@ namespace GdPicture9
                     byte[] row = new byte[Math.Abs(bd.Stride)];
                     for (int y = 0; y < h; y++)
                     {
-                        Marshal.Copy(IntPtr.Add(bd.Scan0, y * bd.Stride), row, 0, row.Length);
+                        Marshal.Copy(IntPtr.Add(bd.Scan0, (area.Y + y) * bd.Stride), row, 0, row.Length);
                         int o = y * w * 4;
-                        for (int x = 0; x < w; x++, o += 4)
+                        for (int x = left; x < left + w; x++, o += 4)
                         {
                             int idx;
                             if (bpp == 8) idx = row[x];
@@ -241,7 +247,7 @@ namespace GdPicture9
             }
             try
             {
-                BitmapData bd = b.LockBits(r, ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb);
+                BitmapData bd = b.LockBits(area, ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb);
                 try
                 {
                     for (int y = 0; y < h; y++)
@@ -254,8 +260,8 @@ namespace GdPicture9
                 using (Bitmap tmp = new Bitmap(w, h, PixelFormat.Format32bppArgb))
                 {
                     using (Graphics g = Graphics.FromImage(tmp))
-                        g.DrawImage(b, new Rectangle(0, 0, w, h));
-                    BitmapData bd = tmp.LockBits(r, ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb);
+                        g.DrawImage(b, new Rectangle(0, 0, w, h), area, GraphicsUnit.Pixel);
+                    BitmapData bd = tmp.LockBits(new Rectangle(0, 0, w, h), ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb);
                     try
                     {
                         for (int y = 0; y < h; y++)

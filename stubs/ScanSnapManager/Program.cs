@@ -50,8 +50,11 @@ namespace ScanSnapManager
                 try { window.Connect(new UnixEndPoint(path)); Console.Error.WriteLine("ScanSnap Manager is already running"); return 1; }
                 catch (SocketException) { File.Delete(path); window = new Socket(AddressFamily.Unix, SocketType.Stream, ProtocolType.IP); }
             }
-            window.Bind(new UnixEndPoint(path));
+            // Bound under another name and renamed once listening, so the window appears ready.
+            File.Delete(path + ".new");
+            window.Bind(new UnixEndPoint(path + ".new"));
             window.Listen(5);
+            File.Move(path + ".new", path);
             Console.CancelKeyPress += (s, e) => File.Delete(path);
             Console.WriteLine("ScanSnap Manager stand-in: window {0}, feeder {1}", path, Environment.GetEnvironmentVariable("SCANSNAP_IMAGES"));
             while (true)
@@ -63,7 +66,9 @@ namespace ScanSnapManager
                     int msg = BitConverter.ToInt32(header, 0), dwData = BitConverter.ToInt32(header, 8), cbData = BitConverter.ToInt32(header, 12);
                     byte[] data = Receive(client, cbData);
                     if (data == null) continue;
-                    int answer = msg == WM_COPYDATA ? Handle(dwData, data) : 0;
+                    int answer;
+                    try { answer = msg == WM_COPYDATA ? Handle(dwData, data) : 0; }
+                    catch (Exception e) { Console.Error.WriteLine(e.Message); answer = 5; }
                     client.Send(BitConverter.GetBytes(answer));
                 }
             }

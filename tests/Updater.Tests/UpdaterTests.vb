@@ -28,6 +28,9 @@ Public Class UpdaterTests
         CrearPrograma(Path.Combine(instalacion, "Lorvivex.DigiIdentidad.DigiIdentidad.exe"), log)
         Dim nucleo = Path.Combine(instalacion, "Lorvivex.DigiIdentidad.Core.dll")
         File.WriteAllText(nucleo, "")
+        ' The agent downloads the installer into the user's folder that holds their Updater.xml.
+        Dim ajustes = Path.Combine(instalacion, "Updater.xml")
+        File.WriteAllText(ajustes, "<ACTUALIZADOR/>")
 
         Dim anterior = Registry.LocalMachine.CreateSubKey(ClaveProducto).GetValue("PATH")
         Registry.LocalMachine.CreateSubKey(ClaveProducto).SetValue("PATH", instalacion)
@@ -42,6 +45,7 @@ Public Class UpdaterTests
             Assert.True(actualizador.Join(10000))
 
             Assert.False(File.Exists(instalador))
+            Assert.False(File.Exists(ajustes))
             Assert.True(Esperar(Function() File.Exists(log) AndAlso File.ReadAllLines(log).Length = 2))
             Assert.Equal({"setup.sh /S", "Lorvivex.DigiIdentidad.DigiIdentidad.exe"}, File.ReadAllLines(log).Select(Function(l) l.Trim()).ToArray())
         Finally

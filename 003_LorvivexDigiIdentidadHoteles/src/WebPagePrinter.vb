@@ -1,0 +1,71 @@
+' A copy of the main program's WebPagePrinter (009), which this library cannot reference: it prints
+' the traveller form's HTML page through a print preview.
+Imports System.Threading
+
+Friend Class WebPagePrinter
+
+    Dim frmPrint As Windows.Forms.Form
+    Dim frmPrintControl As Windows.Forms.WebBrowser
+    ''' <summary>
+    ''' Allows one page at a time. Print takes the signal, and it is given back after the preview is
+    ''' opened or when the URL is rejected.
+    ''' </summary>
+    Dim ThreadTicketer As New AutoResetEvent(True)
+    ''' <summary>
+    ''' The first DocumentCompleted comes from the about:blank load in the constructor. It only
+    ''' releases the signal and prints nothing.
+    ''' </summary>
+    Dim DryRun As Boolean = True
+
+    Public Sub New()
+        frmPrint = New Windows.Forms.Form()
+        frmPrint.Width = 800
+        frmPrint.Height = 600
+        frmPrint.StartPosition = Windows.Forms.FormStartPosition.CenterScreen
+        frmPrintControl = New Windows.Forms.WebBrowser
+        frmPrintControl.Width = 1024
+        frmPrintControl.Height = 600
+        AddHandler frmPrintControl.DocumentCompleted, AddressOf printDocumentStage2
+        frmPrint.Controls.Add(frmPrintControl)
+        frmPrintControl.Parent = frmPrint
+        frmPrintControl.Url = New Uri("about:blank")
+    End Sub
+
+    ''' <summary>
+    ''' True means only that navigation started. Printing happens later, in DocumentCompleted.
+    ''' </summary>
+    Public Function Print(ByVal URL As String) As Boolean
+        ThreadTicketer.WaitOne()
+        Try
+            frmPrintControl.Url = New System.Uri(URL)
+        Catch ex As Exception
+            ' A malformed URL makes the Uri constructor throw. The signal is released here so
+            ' later calls do not wait forever.
+            ThreadTicketer.Set()
+            Return False
+        End Try
+
+        Return True
+    End Function
+
+    Private Sub printDocumentStage2(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs)
+        If DryRun Then
+            DryRun = False
+            ThreadTicketer.Set()
+            Return
+        End If
+
+        Dim ie As Windows.Forms.WebBrowser = DirectCast(sender, System.Windows.Forms.WebBrowser)
+
+        frmPrint.WindowState = Windows.Forms.FormWindowState.Maximized
+        ' A new Shown handler is added for every page printed, and each one hides the form.
+        AddHandler frmPrint.Shown, Sub()
+                                       frmPrint.Hide()
+                                   End Sub
+        frmPrint.Show()
+
+        ie.ShowPrintPreviewDialog()
+
+        ThreadTicketer.Set()
+    End Sub
+End Class
