@@ -47,6 +47,7 @@ public class RegisterTests
         finally
         {
             Registry.LocalMachine.DeleteSubKeyTree(Pfu, false);
+            Directory.Delete(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), true);
         }
     }
 }

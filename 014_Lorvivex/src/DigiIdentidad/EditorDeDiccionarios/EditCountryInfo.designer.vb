@@ -94,7 +94,7 @@ Partial Class EditCountryInfo
         'CancelIcon
         '
         Me.CancelIcon.BackColor = System.Drawing.Color.Transparent
-        Me.CancelIcon.Image = My.Resources.Resources.LoginCancelIcon
+        Me.CancelIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginCancelIcon
         Me.CancelIcon.Location = New System.Drawing.Point(15, 193)
         Me.CancelIcon.Name = "CancelIcon"
         Me.CancelIcon.Size = New System.Drawing.Size(48, 50)
@@ -105,7 +105,7 @@ Partial Class EditCountryInfo
         'AcceptIcon
         '
         Me.AcceptIcon.BackColor = System.Drawing.Color.Transparent
-        Me.AcceptIcon.Image = My.Resources.Resources.LoginAcceptIcon
+        Me.AcceptIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginAcceptIcon
         Me.AcceptIcon.Location = New System.Drawing.Point(341, 193)
         Me.AcceptIcon.Name = "AcceptIcon"
         Me.AcceptIcon.Size = New System.Drawing.Size(48, 50)
@@ -161,7 +161,7 @@ Partial Class EditCountryInfo
         Me.AcceptButton = Me.cmdAccept
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.BackgroundImage = My.Resources.Resources.promptBackgroundblue
+        Me.BackgroundImage = Global.Lorvivex.My.Resources.Resources.promptBackgroundblue
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
         Me.CancelButton = Me.cmdCancel
         Me.ClientSize = New System.Drawing.Size(401, 245)

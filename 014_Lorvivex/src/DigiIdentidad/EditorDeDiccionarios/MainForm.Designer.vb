@@ -169,7 +169,7 @@ Partial Class MainForm
         Me.Button2.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.Button2.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.Button2.ForeColor = System.Drawing.Color.White
-        Me.Button2.Image = My.Resources.Resources.text
+        Me.Button2.Image = Global.Lorvivex.My.Resources.Resources.text
         Me.Button2.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.Button2.Location = New System.Drawing.Point(37, 698)
         Me.Button2.Name = "Button2"
@@ -190,7 +190,7 @@ Partial Class MainForm
         Me.CmdCombineDicc.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.CmdCombineDicc.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CmdCombineDicc.ForeColor = System.Drawing.Color.White
-        Me.CmdCombineDicc.Image = My.Resources.Resources.text
+        Me.CmdCombineDicc.Image = Global.Lorvivex.My.Resources.Resources.text
         Me.CmdCombineDicc.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.CmdCombineDicc.Location = New System.Drawing.Point(37, 232)
         Me.CmdCombineDicc.Name = "CmdCombineDicc"
@@ -210,7 +210,7 @@ Partial Class MainForm
         Me.Button1.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.Button1.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.Button1.ForeColor = System.Drawing.Color.White
-        Me.Button1.Image = My.Resources.Resources.text
+        Me.Button1.Image = Global.Lorvivex.My.Resources.Resources.text
         Me.Button1.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.Button1.Location = New System.Drawing.Point(37, 158)
         Me.Button1.Name = "Button1"
@@ -252,7 +252,7 @@ Partial Class MainForm
         Me.CmdMassiveCorrection.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.CmdMassiveCorrection.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CmdMassiveCorrection.ForeColor = System.Drawing.Color.White
-        Me.CmdMassiveCorrection.Image = My.Resources.Resources.text
+        Me.CmdMassiveCorrection.Image = Global.Lorvivex.My.Resources.Resources.text
         Me.CmdMassiveCorrection.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.CmdMassiveCorrection.Location = New System.Drawing.Point(37, 81)
         Me.CmdMassiveCorrection.Name = "CmdMassiveCorrection"
@@ -286,7 +286,7 @@ Partial Class MainForm
         'Panel4
         '
         Me.Panel4.BackColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(126, Byte), Integer), CType(CType(194, Byte), Integer))
-        Me.Panel4.BackgroundImage = My.Resources.Resources.BackgroundRightblue
+        Me.Panel4.BackgroundImage = Global.Lorvivex.My.Resources.Resources.BackgroundRightblue
         Me.Panel4.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.Panel4.Dock = System.Windows.Forms.DockStyle.Right
         Me.Panel4.Location = New System.Drawing.Point(811, 0)
@@ -296,7 +296,7 @@ Partial Class MainForm
         '
         'pnlLeft
         '
-        Me.pnlLeft.BackgroundImage = My.Resources.Resources.BackgroundLeftBlue
+        Me.pnlLeft.BackgroundImage = Global.Lorvivex.My.Resources.Resources.BackgroundLeftBlue
         Me.pnlLeft.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.pnlLeft.Controls.Add(Me.CmdSaveClient)
         Me.pnlLeft.Controls.Add(Me.CmdLoadClient)
@@ -347,7 +347,7 @@ Partial Class MainForm
         Me.CmdLoadClient.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.CmdLoadClient.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CmdLoadClient.ForeColor = System.Drawing.Color.White
-        Me.CmdLoadClient.Image = My.Resources.Resources.Book
+        Me.CmdLoadClient.Image = Global.Lorvivex.My.Resources.Resources.Book
         Me.CmdLoadClient.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.CmdLoadClient.Location = New System.Drawing.Point(44, 23)
         Me.CmdLoadClient.Name = "CmdLoadClient"
@@ -373,7 +373,7 @@ Partial Class MainForm
         Me.CmdAcercaDe.FlatAppearance.BorderSize = 0
         Me.CmdAcercaDe.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CmdAcercaDe.ForeColor = System.Drawing.Color.White
-        Me.CmdAcercaDe.Image = My.Resources.Resources.information
+        Me.CmdAcercaDe.Image = Global.Lorvivex.My.Resources.Resources.information
         Me.CmdAcercaDe.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.CmdAcercaDe.Location = New System.Drawing.Point(22, 15)
         Me.CmdAcercaDe.Name = "CmdAcercaDe"
@@ -437,7 +437,7 @@ Partial Class MainForm
         Me.CmdDeleteCorrection.FlatAppearance.BorderSize = 0
         Me.CmdDeleteCorrection.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CmdDeleteCorrection.ForeColor = System.Drawing.Color.White
-        Me.CmdDeleteCorrection.Image = My.Resources.Resources.Delete
+        Me.CmdDeleteCorrection.Image = Global.Lorvivex.My.Resources.Resources.Delete
         Me.CmdDeleteCorrection.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.CmdDeleteCorrection.Location = New System.Drawing.Point(22, 485)
         Me.CmdDeleteCorrection.Name = "CmdDeleteCorrection"
@@ -453,7 +453,7 @@ Partial Class MainForm
         Me.CmdAddTerm.FlatAppearance.BorderSize = 0
         Me.CmdAddTerm.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CmdAddTerm.ForeColor = System.Drawing.Color.White
-        Me.CmdAddTerm.Image = My.Resources.Resources.Add
+        Me.CmdAddTerm.Image = Global.Lorvivex.My.Resources.Resources.Add
         Me.CmdAddTerm.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.CmdAddTerm.Location = New System.Drawing.Point(22, 232)
         Me.CmdAddTerm.Name = "CmdAddTerm"
@@ -469,7 +469,7 @@ Partial Class MainForm
         Me.CmdAddCorrection.FlatAppearance.BorderSize = 0
         Me.CmdAddCorrection.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CmdAddCorrection.ForeColor = System.Drawing.Color.White
-        Me.CmdAddCorrection.Image = My.Resources.Resources.Add
+        Me.CmdAddCorrection.Image = Global.Lorvivex.My.Resources.Resources.Add
         Me.CmdAddCorrection.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.CmdAddCorrection.Location = New System.Drawing.Point(22, 424)
         Me.CmdAddCorrection.Name = "CmdAddCorrection"
@@ -485,7 +485,7 @@ Partial Class MainForm
         Me.CmdDeleteTerm.FlatAppearance.BorderSize = 0
         Me.CmdDeleteTerm.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CmdDeleteTerm.ForeColor = System.Drawing.Color.White
-        Me.CmdDeleteTerm.Image = My.Resources.Resources.Delete
+        Me.CmdDeleteTerm.Image = Global.Lorvivex.My.Resources.Resources.Delete
         Me.CmdDeleteTerm.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.CmdDeleteTerm.Location = New System.Drawing.Point(22, 290)
         Me.CmdDeleteTerm.Name = "CmdDeleteTerm"
@@ -501,7 +501,7 @@ Partial Class MainForm
         Me.CmdEditTerm.FlatAppearance.BorderSize = 0
         Me.CmdEditTerm.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CmdEditTerm.ForeColor = System.Drawing.Color.White
-        Me.CmdEditTerm.Image = My.Resources.Resources.Edit2
+        Me.CmdEditTerm.Image = Global.Lorvivex.My.Resources.Resources.Edit2
         Me.CmdEditTerm.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.CmdEditTerm.Location = New System.Drawing.Point(22, 174)
         Me.CmdEditTerm.Name = "CmdEditTerm"
@@ -532,7 +532,7 @@ Partial Class MainForm
         Me.cmdLoad.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.cmdLoad.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.cmdLoad.ForeColor = System.Drawing.Color.White
-        Me.cmdLoad.Image = My.Resources.Resources.Book
+        Me.cmdLoad.Image = Global.Lorvivex.My.Resources.Resources.Book
         Me.cmdLoad.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.cmdLoad.Location = New System.Drawing.Point(22, 43)
         Me.cmdLoad.Name = "cmdLoad"
@@ -548,7 +548,7 @@ Partial Class MainForm
         Me.CmdEditCorrection.FlatAppearance.BorderSize = 0
         Me.CmdEditCorrection.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CmdEditCorrection.ForeColor = System.Drawing.Color.White
-        Me.CmdEditCorrection.Image = My.Resources.Resources.Edit2
+        Me.CmdEditCorrection.Image = Global.Lorvivex.My.Resources.Resources.Edit2
         Me.CmdEditCorrection.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.CmdEditCorrection.Location = New System.Drawing.Point(22, 364)
         Me.CmdEditCorrection.Name = "CmdEditCorrection"

@@ -379,11 +379,11 @@ Public Class MainForm
     ''' leaves.
     ''' </summary>
     Private Sub Button_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdSaveClient.MouseLeave, cmdLoad.MouseLeave, CmdSave.MouseLeave, CmdLoadClient.MouseLeave, CmdEditCorrection.MouseLeave, CmdDeleteCorrection.MouseLeave, CmdDeleteTerm.MouseLeave, CmdEditTerm.MouseLeave, CmdAddTerm.MouseLeave, CmdAddCorrection.MouseLeave, CmdAcercaDe.MouseLeave
-        sender.BackgroundImage = My.Resources.blankBlueLight
+        sender.BackgroundImage = Global.Lorvivex.My.Resources.blankBlueLight
     End Sub
 
     Private Sub Button_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdSaveClient.MouseEnter, cmdLoad.MouseEnter, CmdSave.MouseEnter, CmdLoadClient.MouseEnter, CmdEditCorrection.MouseEnter, CmdDeleteCorrection.MouseEnter, CmdDeleteTerm.MouseEnter, CmdEditTerm.MouseEnter, CmdAddTerm.MouseEnter, CmdAddCorrection.MouseEnter, CmdAcercaDe.MouseEnter
-        sender.BackgroundImage = My.Resources.blankBlue
+        sender.BackgroundImage = Global.Lorvivex.My.Resources.blankBlue
     End Sub
 
     ''' <summary>

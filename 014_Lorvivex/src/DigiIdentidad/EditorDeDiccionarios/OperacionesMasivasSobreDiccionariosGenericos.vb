@@ -42,11 +42,11 @@ Friend Class OperacionesMasivasSobreDiccionariosGenericos
             For Each correccion In Me.Dicc.ObtenerArrayDeCorrecciones(klave)
 
                 'Obtenemos las combinaciones a partir del caracter que estamos sustituyendo.
-                For Each combinacion In CalcularPosibles(caracter1, caracter2, klave)
+                For Each combinacion In CalcularPosibles(caracter1, caracter2, correccion)
 
                     'No podemos donodear correccion con correccion,
                     'eso provocaria añadir como correccion la propia entrada del diccionario
-                    If correccion <> klave Then
+                    If combinacion <> klave Then
                         'Esta nueva combinacion es efectivamente una nueva correccion
                         Me.Dicc.AnadirNuevaCorreccion(klave, combinacion)
 

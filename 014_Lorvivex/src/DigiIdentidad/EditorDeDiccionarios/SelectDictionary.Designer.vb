@@ -49,7 +49,7 @@ Partial Class SelectDictionary
         'CancelIcon
         '
         Me.CancelIcon.BackColor = System.Drawing.Color.Transparent
-        Me.CancelIcon.Image = My.Resources.Resources.LoginCancelIcon
+        Me.CancelIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginCancelIcon
         Me.CancelIcon.Location = New System.Drawing.Point(-1, 191)
         Me.CancelIcon.Name = "CancelIcon"
         Me.CancelIcon.Size = New System.Drawing.Size(48, 50)
@@ -60,7 +60,7 @@ Partial Class SelectDictionary
         'AcceptIcon
         '
         Me.AcceptIcon.BackColor = System.Drawing.Color.Transparent
-        Me.AcceptIcon.Image = My.Resources.Resources.LoginAcceptIcon
+        Me.AcceptIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginAcceptIcon
         Me.AcceptIcon.Location = New System.Drawing.Point(331, 190)
         Me.AcceptIcon.Name = "AcceptIcon"
         Me.AcceptIcon.Size = New System.Drawing.Size(48, 50)
@@ -116,7 +116,7 @@ Partial Class SelectDictionary
         Me.AcceptButton = Me.cmdAccept
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.BackgroundImage = My.Resources.Resources.promptBackgroundblue
+        Me.BackgroundImage = Global.Lorvivex.My.Resources.Resources.promptBackgroundblue
         Me.CancelButton = Me.cmdCancel
         Me.ClientSize = New System.Drawing.Size(401, 248)
         Me.Controls.Add(Me.CmbDiccionarios)

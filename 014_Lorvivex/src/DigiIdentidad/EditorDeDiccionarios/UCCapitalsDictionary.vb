@@ -29,7 +29,7 @@ Public Class UCCapitalsDictionary
         End Set
     End Property
 
-    Public Property CurrentPath() As String
+    Public Property CurrentPath() As String Implements IDictionary.CurrentPath
         Get
             Return _CurrentPath
         End Get
@@ -198,8 +198,8 @@ Public Class UCCapitalsDictionary
         Return New GridConfig() With {.HeaderRowsBrushColor1 = Color.DarkGray, .HeaderRowsBrushColor2 = Color.Gainsboro, .HeaderRowsBrushGradientMode = Drawing2D.LinearGradientMode.Vertical, .SelectedRowsBrushColor1 = SRSelectedColor, .SelectedRowsBrushColor2 = SRSelectedColor, .SelectedRowsBrushGradientMode = Drawing2D.LinearGradientMode.Vertical, .UnSelectedRowsBrushColor1 = Color.White, .UnSelectedRowsBrushColor2 = Color.White, .UnSelectedRowsBrushGradientMode = Drawing2D.LinearGradientMode.Vertical}
     End Function
 
-    Private Function GetBindingList() As BindingList(Of Pais)
-        Return DirectCast(grdTerms.DataSource, BindingList(Of Pais))
+    Private Function GetBindingList() As BindingList(Of CiudadProvincia)
+        Return DirectCast(grdTerms.DataSource, BindingList(Of CiudadProvincia))
     End Function
 
     Private Sub ConfigureGrids()

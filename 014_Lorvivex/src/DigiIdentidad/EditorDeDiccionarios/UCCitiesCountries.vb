@@ -4,7 +4,7 @@ Namespace DigiIdentidad.EditorDeDiccionarios
 Public Class UCCitiesCountries
     Implements IDictionary
 
-    Public Property CurrentDictionary As IDiccionarioCiudadesPaises Implements IDictionary.CurrentDictionary
+    Public Property CurrentDictionary As IDiccionarioCiudadesPaises
     Public Property CiudadPaisLists As System.ComponentModel.BindingList(Of CiudadPais)
     Public Property CurrentPath As String Implements IDictionary.CurrentPath
 

@@ -50,7 +50,7 @@ Public Class UCCountriesDictionary
     ''' <summary>
     ''' Recarga los datos contenidos en el UserControl
     ''' </summary>
-    Public Sub ReloadData()
+    Public Sub ReloadData() Implements IDictionary.ReloadData
 
         ' CurrentPath must be set before reloading, because the dictionary is read from that path.
         If String.IsNullOrWhiteSpace(CurrentPath) Then Throw New ConstraintException(LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.UCCountriesDictionary_ReloadData_ConstraintException))

@@ -12,7 +12,7 @@ Public Class UCGenericDictionary
     Private EnhanceLookAndField As GridConfig
 
     Public Property CurrentDictionary As DiccionarioGenerico
-    Public Property CurrentPath As String
+    Public Property CurrentPath As String Implements IDictionary.CurrentPath
 
     Private Property _GridHelper As New GridHelper
 
@@ -39,7 +39,7 @@ Public Class UCGenericDictionary
 
     End Sub
 
-    Public Sub ReloadData()
+    Public Sub ReloadData() Implements IDictionary.ReloadData
 
         ' A new DiccionarioGenerico is built from CurrentPath and loaded again, so any edits not
         ' yet saved are dropped. A blank or missing path throws before anything is replaced.
@@ -84,7 +84,7 @@ Public Class UCGenericDictionary
 
     End Sub
 
-    Public Sub EditCurrentTerm()
+    Public Sub EditCurrentTerm() Implements IDictionary.EditCurrentTerm
 
         If _GridHelper.ThereIsARowSelected(grdTerms) Then
 
@@ -136,7 +136,7 @@ Public Class UCGenericDictionary
 
     End Sub
 
-    Public Sub AddNewTerm()
+    Public Sub AddNewTerm() Implements IDictionary.AddNewTerm
 
         If Not IsNothing(CurrentDictionary) Then
 
@@ -188,7 +188,7 @@ Public Class UCGenericDictionary
 
     End Sub
 
-    Public Sub DelTerm()
+    Public Sub DelTerm() Implements IDictionary.DelTerm
 
         If _GridHelper.ThereIsARowSelected(grdTerms) Then
 
@@ -224,7 +224,7 @@ Public Class UCGenericDictionary
     End Sub
 
 
-    Public Sub EditCurrentCorrection()
+    Public Sub EditCurrentCorrection() Implements IDictionary.EditCurrentCorrection
 
         ' True only when both grids have a selected row. For example, a term selected with no
         ' correction selected gives Not (False Or True), which is False.
@@ -269,7 +269,7 @@ Public Class UCGenericDictionary
 
     End Sub
 
-    Public Sub AddNewCorrection()
+    Public Sub AddNewCorrection() Implements IDictionary.AddNewCorrection
 
         If _GridHelper.ThereIsARowSelected(grdTerms) Then
             Dim CurrentTerm As String = _GridHelper.ColumnValue(grdTerms, "Name")
@@ -330,7 +330,7 @@ Public Class UCGenericDictionary
 
     End Sub
 
-    Public Sub DeleteCorrection()
+    Public Sub DeleteCorrection() Implements IDictionary.DeleteCorrection
 
         If Not (Not _GridHelper.ThereIsARowSelected(grdTerms) Or Not _GridHelper.ThereIsARowSelected(grdCorrections)) Then
 
@@ -402,7 +402,7 @@ Public Class UCGenericDictionary
     ''' Writes to the given path only. CurrentPath is not changed, so a later ReloadData still reads
     ''' the previous file.
     ''' </summary>
-    Public Sub SaveAs(Path As String)
+    Public Sub SaveAs(Path As String) Implements IDictionary.SaveAs
         CurrentDictionary.GuardarComo(Path)
     End Sub
 

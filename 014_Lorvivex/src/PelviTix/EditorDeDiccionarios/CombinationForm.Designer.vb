@@ -1,4 +1,4 @@
-Namespace PelviTix.EditorDeDiccionarios
+Namespace DigiIdentidad.EditorDeDiccionarios
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class CombinationForm
     Inherits System.Windows.Forms.Form
@@ -36,7 +36,7 @@ Partial Class CombinationForm
         'CancelIcon
         '
         Me.CancelIcon.BackColor = System.Drawing.Color.Transparent
-        Me.CancelIcon.Image = My.Resources.Resources.LoginCancelIcon
+        Me.CancelIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginCancelIcon
         Me.CancelIcon.Location = New System.Drawing.Point(39, 552)
         Me.CancelIcon.Name = "CancelIcon"
         Me.CancelIcon.Size = New System.Drawing.Size(48, 50)
@@ -47,7 +47,7 @@ Partial Class CombinationForm
         'AcceptIcon
         '
         Me.AcceptIcon.BackColor = System.Drawing.Color.Transparent
-        Me.AcceptIcon.Image = My.Resources.Resources.LoginAcceptIcon
+        Me.AcceptIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginAcceptIcon
         Me.AcceptIcon.Location = New System.Drawing.Point(752, 552)
         Me.AcceptIcon.Name = "AcceptIcon"
         Me.AcceptIcon.Size = New System.Drawing.Size(48, 50)
@@ -102,7 +102,7 @@ Partial Class CombinationForm
         Me.AcceptButton = Me.cmdAccept
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.BackgroundImage = My.Resources.Resources.BlueFilterBG
+        Me.BackgroundImage = Global.Lorvivex.My.Resources.Resources.BlueFilterBG
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.CancelButton = Me.cmdCancel
         Me.ClientSize = New System.Drawing.Size(859, 603)

@@ -1,4 +1,4 @@
-Namespace PelviTix.EditorDeDiccionarios
+Namespace DigiIdentidad.EditorDeDiccionarios
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ConfirmationForm
     Inherits System.Windows.Forms.Form
@@ -37,7 +37,7 @@ Partial Class ConfirmationForm
         'CancelIcon
         '
         Me.CancelIcon.BackColor = System.Drawing.Color.Transparent
-        Me.CancelIcon.Image = My.Resources.Resources.LoginCancelIcon
+        Me.CancelIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginCancelIcon
         Me.CancelIcon.Location = New System.Drawing.Point(12, 187)
         Me.CancelIcon.Name = "CancelIcon"
         Me.CancelIcon.Size = New System.Drawing.Size(48, 50)
@@ -48,7 +48,7 @@ Partial Class ConfirmationForm
         'AcceptIcon
         '
         Me.AcceptIcon.BackColor = System.Drawing.Color.Transparent
-        Me.AcceptIcon.Image = My.Resources.Resources.LoginAcceptIcon
+        Me.AcceptIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginAcceptIcon
         Me.AcceptIcon.Location = New System.Drawing.Point(340, 187)
         Me.AcceptIcon.Name = "AcceptIcon"
         Me.AcceptIcon.Size = New System.Drawing.Size(48, 50)
@@ -114,7 +114,7 @@ Partial Class ConfirmationForm
         Me.AcceptButton = Me.cmdAccept
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.BackgroundImage = My.Resources.Resources.promptBackgroundblue
+        Me.BackgroundImage = Global.Lorvivex.My.Resources.Resources.promptBackgroundblue
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
         Me.CancelButton = Me.cmdCancel
         Me.ClientSize = New System.Drawing.Size(397, 245)

@@ -1,6 +1,6 @@
-Imports Lorvivex.PelviTix.Localization.EditorDeDiccionarios
+Imports Lorvivex.DigiIdentidad.Localization.EditorDeDiccionarios
 
-Namespace PelviTix.EditorDeDiccionarios
+Namespace DigiIdentidad.EditorDeDiccionarios
 ''' <summary>
 ''' Formulario de confirmación
 ''' </summary>

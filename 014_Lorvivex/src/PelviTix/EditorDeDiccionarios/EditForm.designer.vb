@@ -1,4 +1,4 @@
-Namespace PelviTix.EditorDeDiccionarios
+Namespace DigiIdentidad.EditorDeDiccionarios
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class EditForm
     Inherits System.Windows.Forms.Form
@@ -70,7 +70,7 @@ Partial Class EditForm
         'CancelIcon
         '
         Me.CancelIcon.BackColor = System.Drawing.Color.Transparent
-        Me.CancelIcon.Image = My.Resources.Resources.LoginCancelIcon
+        Me.CancelIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginCancelIcon
         Me.CancelIcon.Location = New System.Drawing.Point(12, 187)
         Me.CancelIcon.Name = "CancelIcon"
         Me.CancelIcon.Size = New System.Drawing.Size(48, 50)
@@ -81,7 +81,7 @@ Partial Class EditForm
         'AcceptIcon
         '
         Me.AcceptIcon.BackColor = System.Drawing.Color.Transparent
-        Me.AcceptIcon.Image = My.Resources.Resources.LoginAcceptIcon
+        Me.AcceptIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginAcceptIcon
         Me.AcceptIcon.Location = New System.Drawing.Point(340, 187)
         Me.AcceptIcon.Name = "AcceptIcon"
         Me.AcceptIcon.Size = New System.Drawing.Size(48, 50)
@@ -113,7 +113,7 @@ Partial Class EditForm
         Me.AcceptButton = Me.cmdAccept
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.BackgroundImage = My.Resources.Resources.promptBackgroundblue
+        Me.BackgroundImage = Global.Lorvivex.My.Resources.Resources.promptBackgroundblue
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
         Me.CancelButton = Me.cmdCancel
         Me.ClientSize = New System.Drawing.Size(397, 245)

@@ -1,4 +1,4 @@
-Namespace PelviTix.EditorDeDiccionarios
+Namespace DigiIdentidad.EditorDeDiccionarios
 Public Class EditForm
     Property CurrentValue() As String
     Public Sub New()
@@ -9,7 +9,7 @@ Public Class EditForm
         cmdAccept.Left = -1000
         cmdCancel.Left = -1000
 
-        TitleField.Text = Global.Lorvivex.PelviTix.Localization.EditorDeDiccionarios.LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.EditForm_New_TitleField)
+        TitleField.Text = Global.Lorvivex.DigiIdentidad.Localization.EditorDeDiccionarios.LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.EditForm_New_TitleField)
     End Sub
     Private Sub AcceptIcon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AcceptIcon.Click
         cmdAccept_Click(AcceptIcon, e)

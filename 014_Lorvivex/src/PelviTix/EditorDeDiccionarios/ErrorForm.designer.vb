@@ -1,4 +1,4 @@
-Namespace PelviTix.EditorDeDiccionarios
+Namespace DigiIdentidad.EditorDeDiccionarios
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ErrorForm
     Inherits System.Windows.Forms.Form
@@ -57,7 +57,7 @@ Partial Class ErrorForm
         'AcceptIcon
         '
         Me.AcceptIcon.BackColor = System.Drawing.Color.Transparent
-        Me.AcceptIcon.Image = My.Resources.Resources.LoginAcceptIcon
+        Me.AcceptIcon.Image = Global.Lorvivex.My.Resources.Resources.LoginAcceptIcon
         Me.AcceptIcon.Location = New System.Drawing.Point(402, 246)
         Me.AcceptIcon.Name = "AcceptIcon"
         Me.AcceptIcon.Size = New System.Drawing.Size(48, 50)
@@ -102,7 +102,7 @@ Partial Class ErrorForm
         Me.AcceptButton = Me.cmdAccept
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.BackgroundImage = My.Resources.Resources.promptBackgroundblue
+        Me.BackgroundImage = Global.Lorvivex.My.Resources.Resources.promptBackgroundblue
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.ClientSize = New System.Drawing.Size(457, 310)
         Me.Controls.Add(Me.Label1)

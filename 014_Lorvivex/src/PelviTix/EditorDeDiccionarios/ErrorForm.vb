@@ -1,4 +1,4 @@
-Namespace PelviTix.EditorDeDiccionarios
+Namespace DigiIdentidad.EditorDeDiccionarios
 Public Class ErrorForm
 
     Public Sub New()
