@@ -274,7 +274,7 @@ Public Class ntnProcess
             Return Me.innerProcess.EscanerRecortePorTamano
         End Get
         Set(ByVal value As Boolean)
-            Me.innerProcess.EscanerRecortePorTamano = True
+            Me.innerProcess.EscanerRecortePorTamano = value
         End Set
     End Property
 
@@ -817,5 +817,5 @@ Public Enum EnumGender As Integer
     ''' text, which is separate from the member name.
     ''' </summary>
     <Description("Male")> Male
-    <Description("Male")> Female
+    <Description("Female")> Female
 End Enum

@@ -9,6 +9,9 @@ Public Class DictionaryCapitalCities
     Sub New(LoadPath As String)
         Me.InnerDic = New Global.Lorvivex.DigiIdentidad.Core.DiccionarioCiudadesPaises(LoadPath)
     End Sub
+    Friend Sub New(Inner As Global.Lorvivex.DigiIdentidad.Core.IDiccionarioCiudadesPaises)
+        Me.InnerDic = Inner
+    End Sub
     ''' <summary>
     ''' Argument order is the city first, then its nation; both are strings, so a swap still
     ''' compiles.

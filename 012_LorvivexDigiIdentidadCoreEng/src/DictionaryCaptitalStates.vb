@@ -16,6 +16,9 @@ Public Class DictionaryCaptitalStates
     Sub New(LoadPath As String)
         innerDic = New DiccionarioCiudadesProvincias(LoadPath)
     End Sub
+    Friend Sub New(Inner As IDiccionarioCiudadesProvincias)
+        innerDic = Inner
+    End Sub
     Public Sub CreateCaptitalState(City As String, State As String) Implements IDictionaryCaptitalStates.CreateCaptitalState
         innerDic.CrearNuevaCiudadProvincia(City, State)
     End Sub

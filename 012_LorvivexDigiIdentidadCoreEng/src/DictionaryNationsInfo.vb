@@ -6,6 +6,9 @@ Public Class DictionaryNationsInfo
     Sub New(LoadPath As String)
         Me.InnerDic = New Global.Lorvivex.DigiIdentidad.Core.DiccionarioInformacionPaises(LoadPath)
     End Sub
+    Friend Sub New(Inner As Global.Lorvivex.DigiIdentidad.Core.IDiccionarioInformacionPaises)
+        Me.InnerDic = Inner
+    End Sub
     ''' <summary>
     ''' Order is name, trigram, nationality; all three are strings, so a swap still compiles.
     ''' </summary>

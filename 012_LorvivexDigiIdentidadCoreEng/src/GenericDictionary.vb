@@ -14,6 +14,12 @@ Public Class GenericDictionary
         InnerGenericDictionary = New Global.Lorvivex.DigiIdentidad.Core.DiccionarioGenerico(LoadPath)
     End Sub
     ''' <summary>
+    ''' Wraps a dictionary the engine already holds (Dictionaries over Diccionarios).
+    ''' </summary>
+    Friend Sub New(ByVal Inner As Global.Lorvivex.DigiIdentidad.Core.IDiccionarioGenerico)
+        InnerGenericDictionary = DirectCast(Inner, Global.Lorvivex.DigiIdentidad.Core.DiccionarioGenerico)
+    End Sub
+    ''' <summary>
     ''' The correct form comes first, then the wrong form it corrects; both are strings, so a swap
     ''' still compiles.
     ''' </summary>

@@ -722,12 +722,13 @@ Public Class ntnLicenseStatusChecker
     End Sub
 
     ''' <summary>
-    ''' Uses Consultar, whereas JustCheck uses CheckearLicencia; only the inner call differs. If
-    ''' the inner call returns Nothing, building the status throws NullReferenceException.
+    ''' Uses Checkear, which asks the licence agent first, whereas JustCheck uses Consultar, which
+    ''' only reads the stored state; only the inner call differs. If the inner call returns
+    ''' Nothing, building the status throws NullReferenceException.
     ''' </summary>
     Public Function CheckAndAskForLicenseIfNeeded() As IntnLicenseStatus Implements IntnLicenseStatusChecker.CheckAndAskForLicenseIfNeeded
         Dim val As IntnInformacionLicencia
-        val = _Checker.Consultar()
+        val = _Checker.Checkear()
         ' The returned status is a snapshot taken at this call. Later changes to the licence
         ' are not reflected in it, so call again for a fresh status.
         Return New ntnLicenseStatus With {.CaducityDate = val.FechaCaducidad, .CanExecute = val.PermisoEjecutar, .IntegratorMessage = val.TextoParaIntegrador, .IsDemoVersion = val.EsDemo}
@@ -736,8 +737,8 @@ Public Class ntnLicenseStatusChecker
     Public Function JustCheck() As IntnLicenseStatus Implements IntnLicenseStatusChecker.JustCheck
         Dim val As IntnInformacionLicencia
         ' Same mapping as CheckAndAskForLicenseIfNeeded, with the same NullReferenceException
-        ' if CheckearLicencia returns Nothing.
-        val = _Checker.CheckearLicencia()
+        ' if Consultar returns Nothing.
+        val = _Checker.Consultar()
         Return New ntnLicenseStatus With {.CaducityDate = val.FechaCaducidad, .CanExecute = val.PermisoEjecutar, .IntegratorMessage = val.TextoParaIntegrador, .IsDemoVersion = val.EsDemo}
     End Function
 End Class
