@@ -1,4 +1,4 @@
-Imports Lorvivex.DigiIdentidad.AgenteActualizacion
+Imports NtnAgent
 Imports Lorvivex.DigiIdentidad.AgenteActualizacion.Configuracion
 
 Public Class FrmPrincipal

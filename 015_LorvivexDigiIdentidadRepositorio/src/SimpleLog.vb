@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Text
-
 ''' <summary>
 ''' The repository's log: its lines go to the program's log file (Configuracion.RutaDelArchivoDeLog),
 ''' in the main program's SimpleLog format, "[now][Assembly.Type.Method] message" in UTF-16. The

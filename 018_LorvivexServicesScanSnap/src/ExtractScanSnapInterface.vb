@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' Where the ScanSnapInterface program is expected: a ScanSnapInterface folder beside the
 ''' application. The program does not ship with this library.

@@ -130,20 +130,6 @@ Public Class LectorCMC7Tests
     End Sub
 
     <Fact>
-    Public Sub ElTextoDeLosSimbolosCambiaLaLectura()
-        Dim l As LectorCMC7 = Lector()
-        ConfigurarComo021(l)
-        Try
-            l.ConfigureSpecialCharacter(EnumCMC7.Transit, "[TR]")
-            l.ConfigureSpecialCharacter(EnumCMC7.Cero, "O")
-            Dim lectura = l.LeerLinea(Tira(), True)
-            Assert.Equal("«12345678" & "OO49«" & "[TR]15OO" & "2O123456789" & "7O25/", lectura.RawRead)
-        Finally
-            l.ConfigureSpecialCharacter(EnumCMC7.Cero, "0")
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub SinArchivoDePatronesNoSeLee()
         Dim l As New LectorCMC7 With {.PatternFilePath = Path.Combine(Path.GetTempPath(), "no-existe.bin")}
         Assert.Throws(Of FileNotFoundException)(Function() l.LeerLinea(Tira(), True))

@@ -5,6 +5,11 @@ Public Class LauncherTests
     Private Const Programa As String = "Lorvivex.DigiIdentidad.DigiIdentidad.exe"
     Private Shared ReadOnly ClaveInstalacion As String = If(Environment.Is64BitOperatingSystem, "Software\Wow6432Node\LORVIVEX\DigiIdentidad", "Software\LORVIVEX\DigiIdentidad")
 
+    ' A registry of this test process only (Mono's file-backed registry), so the machine's keys are left alone.
+    Shared Sub New()
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "LauncherTests" & Process.GetCurrentProcess().Id))
+    End Sub
+
     ' A throw-away main program: it writes the arguments it gets to argumentos.txt beside itself.
     Private Shared Function CrearPrograma(carpeta As String) As String
         Directory.CreateDirectory(carpeta)

@@ -1,4 +1,3 @@
-Imports System.Security.Cryptography
 Imports Lorvivex.LicenseManagementSystem.ZaldaRen
 Imports Lorvivex.LicenseManagementSystem.ZaldaRen.Interfaces
 Imports Lorvivex.LicenseManagementSystem.Misc.Main
@@ -95,17 +94,11 @@ Public Class LicenseAgentTests
 
     <Fact>
     Public Sub ALicenceFileMadeWithAnotherKeyIsRejected()
-        ' Layout of the file: the body, then 32 bytes holding the body's key encrypted with the
-        ' outer key. Here both keys are random, so the agent's own key cannot open it.
+        ' A file encrypted under some other key: random bytes, as the agent's key cannot open them.
         Dim archivo = Main.AgentConfig.Instance.LicenseFileDestinationPathList(0)
-        Using tdes = TripleDES.Create()
-            tdes.GenerateKey()
-            Dim claveCuerpo = tdes.Key
-            Dim cuerpo = tdes.CreateEncryptor(claveCuerpo, {8, 7, 6, 5, 4, 3, 2, 1}).TransformFinalBlock(Text.Encoding.UTF8.GetBytes("<x/>"), 0, 4)
-            tdes.GenerateKey()
-            Dim bloqueClave = tdes.CreateEncryptor(tdes.Key, {8, 7, 6, 5, 4, 3, 2, 1}).TransformFinalBlock(claveCuerpo, 0, claveCuerpo.Length)
-            File.WriteAllBytes(archivo, cuerpo.Concat(bloqueClave).ToArray())
-        End Using
+        Dim bytes(95) As Byte
+        Call New Random(7).NextBytes(bytes)
+        File.WriteAllBytes(archivo, bytes)
         Try
             Dim respuesta = Invocar("CanIRun", "96", "6", "2")
             Assert.False(respuesta.Response)

@@ -4,6 +4,11 @@ Imports Lorvivex.DigiIdentidad.Updater
 Public Class UpdaterTests
     Private Const ClaveProducto As String = "SOFTWARE\LorviVex\DigiIdentidad"
 
+    ' A registry of this test process only (Mono's file-backed registry), so the machine's keys are left alone.
+    Shared Sub New()
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "UpdaterTests" & Process.GetCurrentProcess().Id))
+    End Sub
+
     ' A throw-away program: it appends its name and arguments to a log in its own folder.
     Private Shared Sub CrearPrograma(ruta As String, log As String)
         File.WriteAllText(ruta, "#!/bin/sh" & vbLf & "echo ""$(basename ""$0"") $@"" >> """ & log & """" & vbLf)

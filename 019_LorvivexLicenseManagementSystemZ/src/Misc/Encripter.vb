@@ -1,5 +1,3 @@
-Imports System.Text
-
 Namespace Global.Lorvivex.LicenseManagementSystem.Misc
     ''' <summary>
     ''' Ofusca los archivos locales del agente (el histórico IdH.bin) para que no se lean ni se

@@ -1,5 +1,4 @@
 Imports System.Security.Cryptography
-Imports System.Text
 
 Namespace Global.Lorvivex.LicenseManagementSystem.Misc
     Public Class HashCalculator

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.Xml.Serialization
 

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports Microsoft.Win32
 
 Namespace Global.Lorvivex.LicenseManagementSystem.Misc

@@ -28,8 +28,6 @@ namespace AForge.Imaging
 
         public BlobCounter() { }
 
-        public int ObjectsCount { get { return blobs.Length; } }
-
         /// <summary>Finds the 8-connected areas of pixels that are not black. Blobs are numbered
         /// from 1 in the order their first pixel is met, scanning rows top to bottom.</summary>
         public unsafe void ProcessImage(UnmanagedImage image)

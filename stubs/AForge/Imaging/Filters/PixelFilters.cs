@@ -12,8 +12,6 @@ namespace AForge.Imaging.Filters
         public static class CommonAlgorithms
         {
             public static readonly Grayscale BT709 = new Grayscale(0.2125, 0.7154, 0.0721);
-            public static readonly Grayscale RMY = new Grayscale(0.5, 0.419, 0.081);
-            public static readonly Grayscale Y = new Grayscale(0.299, 0.587, 0.114);
         }
 
         public readonly double RedCoefficient;

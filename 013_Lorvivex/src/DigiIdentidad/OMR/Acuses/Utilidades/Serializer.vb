@@ -1,5 +1,4 @@
 Imports System.Xml.Serialization
-Imports System.IO
 
 Namespace DigiIdentidad.OMR.Acuses.Utilidades
 ''' <summary>
