@@ -90,7 +90,7 @@ Public Enum ntnTipoDocumento
     <Description("NIF")> NIF = 23
     <Description("NIE NT")> NIE_NT = 24
     <Description("DNI Español")> DNI_ESPANYOL = 25
-    <Description("DNI Orientativo")> DNIOrientativo = 26
+    <Description("DNI")> DNIOrientativo = DNI
     <Description("Lectura DNI Electrónico")> LECTURA_DNI_ELECTRONICO = 27
     <Description("Pasaporte Internacional")> InternationalPassport = 28
     <Description("Pasaporte Europeo")> PasaporteEuropeo = 29

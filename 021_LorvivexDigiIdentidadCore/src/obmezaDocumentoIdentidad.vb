@@ -1341,16 +1341,16 @@ Public Class ntnDocumentoIdentidad
             ' "C:\o\doc" gives "C:\o\doc.Foto.jpg". The source is then deleted and the property
             ' updated.
             If Not String.IsNullOrEmpty(RutaImagenFoto) Then
-                ' With OnlyErrorDialogs and DoNothing, no dialog appears on success and a
-                ' cancelled operation does not throw. Other errors fall into the catch below and
-                ' are logged.
-                My.Computer.FileSystem.CopyFile(RutaImagenFoto, sNuevaRutaArchivo & ".Foto.jpg", FileIO.UIOption.OnlyErrorDialogs, FileIO.UICancelOption.DoNothing)
+                ' The copy overwrites without the shell's dialogs (Mono's runtime fails the dialog
+                ' form of CopyFile for files). With OnlyErrorDialogs and DoNothing the delete shows
+                ' no dialog on success. Errors fall into the catch below and are logged.
+                My.Computer.FileSystem.CopyFile(RutaImagenFoto, sNuevaRutaArchivo & ".Foto.jpg", True)
                 My.Computer.FileSystem.DeleteFile(RutaImagenFoto, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                 RutaImagenFoto = sNuevaRutaArchivo & ".Foto.jpg"
 
             End If
             If Not String.IsNullOrEmpty(RutaImagenFirma) Then
-                My.Computer.FileSystem.CopyFile(RutaImagenFirma, sNuevaRutaArchivo & ".Firma.jpg", FileIO.UIOption.OnlyErrorDialogs, FileIO.UICancelOption.DoNothing)
+                My.Computer.FileSystem.CopyFile(RutaImagenFirma, sNuevaRutaArchivo & ".Firma.jpg", True)
                 My.Computer.FileSystem.DeleteFile(RutaImagenFirma, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                 RutaImagenFirma = sNuevaRutaArchivo & ".Firma.jpg"
 

@@ -683,8 +683,8 @@ Public Class ntnRecortarImagen
 	End Function
 
 	''' <summary>
-	''' Only zones whose Ok is False are measured and kept; zones with Ok True are not copied
-	''' into the list that replaces ListaDevuelta. A measured zone passes when one side is at
+	''' Only zones whose corners were found (Ok True) are measured and kept; the others are not
+	''' copied into the list that replaces ListaDevuelta. A measured zone passes when one side is at
 	''' least 7.2 cm and the other at least 4.2 cm, in either orientation. For example, a 1000
 	''' px top edge at 300 dpi gives 1000 / 300 * 2.54 = 8.47 cm. The result is False if any
 	''' measured zone is rejected or if nothing is kept.
@@ -694,7 +694,7 @@ Public Class ntnRecortarImagen
 
 		Dim Valido As Boolean = True
 		For Each ItemZona In ListaDevuelta
-			If Not ItemZona.Ok Then
+			If ItemZona.Ok Then
 				Dim resx As Single = ModComponenteGdPicture.oGdPictureImaging.GetVerticalResolution(_ImageId)
 				Dim resy As Single = ModComponenteGdPicture.oGdPictureImaging.GetHorizontalResolution(_ImageId)
 

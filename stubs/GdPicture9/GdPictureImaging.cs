@@ -419,7 +419,18 @@ namespace GdPicture9
                 using (EncoderParameters ps = new EncoderParameters(1))
                 {
                     ps.Param[0] = new EncoderParameter(System.Drawing.Imaging.Encoder.Quality, (long)Math.Max(1, Math.Min(100, quality)));
-                    using (Bitmap b = AsColor(e.Bitmap)) WriteFile(filePath, ms => b.Save(ms, codec, ps));
+                    using (Bitmap b = AsColor(e.Bitmap))
+                        WriteFile(filePath, ms =>
+                        {
+                            b.Save(ms, codec, ps);
+                            // libgdiplus writes the JFIF header without the resolution: set it (dots per inch).
+                            byte[] h = ((MemoryStream)ms).GetBuffer();
+                            if (ms.Length > 18 && h[6] == 'J' && h[7] == 'F' && h[8] == 'I' && h[9] == 'F')
+                            {
+                                int x = (int)Math.Round(e.Bitmap.HorizontalResolution), y = (int)Math.Round(e.Bitmap.VerticalResolution);
+                                h[13] = 1; h[14] = (byte)(x >> 8); h[15] = (byte)x; h[16] = (byte)(y >> 8); h[17] = (byte)y;
+                            }
+                        });
                 }
                 return Fail(GdPictureStatus.OK);
             }

@@ -311,7 +311,7 @@ Namespace Configuracion
 
         Public Function LeerClavePersonalizada(ByVal seccion As String, ByVal clave As String) As String
             If Not _SistemaDeConfiguracion.ExisteSeccionDeConfiguracion(seccion) Then
-                _SistemaDeConfiguracion.CrearNuevaSeccionDeConfiguración(seccion, "")
+                _SistemaDeConfiguracion.CrearNuevaSeccionDeConfiguración(seccion, "Generada en tiempo de ejecución")
             End If
             If Not _SistemaDeConfiguracion.ExisteValorDeConfiguracion(seccion, clave) Then
                 _SistemaDeConfiguracion.AnadirNuevoValorDeConfiguracion(seccion, clave, "", "Generada en tiempo de ejecución", String.Empty)
@@ -323,7 +323,7 @@ Namespace Configuracion
 
         Public Sub CambiarClavePersonalizada(ByVal seccion As String, ByVal clave As String, ByVal NuevoValor As String)
             If Not _SistemaDeConfiguracion.ExisteSeccionDeConfiguracion(seccion) Then
-                _SistemaDeConfiguracion.CrearNuevaSeccionDeConfiguración(seccion, "")
+                _SistemaDeConfiguracion.CrearNuevaSeccionDeConfiguración(seccion, "Generada en tiempo de ejecución")
             End If
             If Not _SistemaDeConfiguracion.ExisteValorDeConfiguracion(seccion, clave) Then
                 _SistemaDeConfiguracion.AnadirNuevoValorDeConfiguracion(seccion, clave, NuevoValor, "Generada en tiempo de ejecución", String.Empty)

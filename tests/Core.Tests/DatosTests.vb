@@ -1,0 +1,54 @@
+''' <summary>
+''' The data the engine keeps and hands out: export of a document, the dictionaries, the licence
+''' status.
+''' </summary>
+Public Class DatosTests
+
+    <Fact>
+    Public Sub UnDocumentoExportadoAXmlSeLeeIgual()
+        Dim documento As New ntnDocumentoIdentidad With {
+            .TipoDeDocumento = ntnTipoDocumento.eDNI, .TipoDeDocumentoAnverso = ntnTipoCarasDocumento.eDNICaraA,
+            .NumeroDocumento = "12345678Z", .NumeroDocumentoConfianza = 100, .NombrePropio = "MARIA CARMEN",
+            .NombreApellidoPrimero = "FERNANDEZ", .NombreApellidoSegundo = "NUÑEZ", .Sexo = ntnSexo.Femenino,
+            .FechaNacimiento = "12/03/1985", .FechaCaducidad = "15/06/2029", .CodigoPais = "ESP", .Nacionalidad = "ESPAÑOLA",
+            .Domicilio = "C MAYOR 1", .Localidad = "MOSTOLES", .Provincia = "MADRID",
+            .MRZ = "IDESPBAA123456212345678Z<<<<<<" & vbLf & "8503127F2906151ESP<<<<<<<<<<<3"}
+        Dim archivo = Path.Combine(Raiz, "documento.xml")
+
+        documento.SerializaraXML(archivo)
+        Dim leido As New ntnDocumentoIdentidad
+        leido.DeserializarDesdeXML(archivo)
+
+        Assert.True(documento.DatosDefinitivosIguales(leido))
+        Assert.Equal("NUÑEZ", leido.NombreApellidoSegundo)
+        Assert.Equal(ntnTipoCarasDocumento.eDNICaraA, leido.TipoDeDocumentoAnverso)
+        Assert.Equal(ntnSexo.Femenino, leido.Sexo)
+        Assert.Equal(documento.MRZ, leido.MRZ)
+    End Sub
+
+    <Fact>
+    Public Sub LosDiccionariosCorrigenUnaProvinciaMalEscrita()
+        ' A misspelling the dictionary lists.
+        Dim provincia = "MADRlD"
+        Assert.Equal(100, ModTomaDecisionesGeneral.CorregirUnaProvincia(provincia, "MOSTOLES"))
+        Assert.Equal("MADRID", provincia)
+
+        ' No province read: the locality's province.
+        provincia = ""
+        Assert.Equal(100, ModTomaDecisionesGeneral.CorregirUnaProvincia(provincia, "DOS HERMANAS"))
+        Assert.Equal("SEVILLA", provincia)
+
+        ' A read that no dictionary knows stays as it was, with less confidence.
+        provincia = "XQWZ"
+        Assert.Equal(50, ModTomaDecisionesGeneral.CorregirUnaProvincia(provincia, ""))
+        Assert.Equal("XQWZ", provincia)
+    End Sub
+
+    <Fact>
+    Public Sub ElAgenteDeLicenciasNoConcedeLicencia()
+        Dim estado = New ntnFactoria().CrearIntnConsultarEstadoLicencia().Checkear()
+
+        Assert.False(estado.PermisoEjecutar)
+    End Sub
+
+End Class

@@ -1,0 +1,96 @@
+''' <summary>
+''' Reading a document from its images (Procesar.ProcesarArchivo once the licence is granted).
+''' </summary>
+Public Class LecturaTests
+
+    ''' <summary>
+    ''' A passport data page, 12.5 x 8.8 cm at 300 dpi, with its two MRZ lines.
+    ''' </summary>
+    Private Shared Function Pasaporte(numero As String, apellidos As String, nombre As String, nacimiento As String, sexo As String, caducidad As String) As Bitmap
+        Dim linea1 = ("P<ESP" & apellidos.Replace(" ", "<") & "<<" & nombre.Replace(" ", "<")).PadRight(44, "<"c)
+        Dim personal = New String("<"c, 14)
+        Dim datos = numero & Digito(numero) & "ESP" & nacimiento & Digito(nacimiento) & sexo & caducidad & Digito(caducidad) & personal & Digito(personal)
+        Dim linea2 = datos & Digito(numero & Digito(numero) & nacimiento & Digito(nacimiento) & caducidad & Digito(caducidad) & personal & Digito(personal))
+        Dim pagina = Entorno.Pagina(1476, 1039, Color.White)
+        Escribir(pagina, "PASAPORTE   ESPAÑA", 420, 60, 40, FontStyle.Bold)
+        Using g = Graphics.FromImage(pagina)
+            g.FillRectangle(Brushes.Gray, 60, 180, 330, 420)
+        End Using
+        Escribir(pagina, linea1, 45, 880, 44)
+        Escribir(pagina, linea2, 45, 950, 44)
+        Return pagina
+    End Function
+
+    <Fact>
+    Public Sub UnPasaporteSeLeeDeSuMRZ()
+        Dim documento As New ntnDocumentoIdentidad With {
+            .RutaImagenAnverso = Guardar(Pasaporte("PAB123456", "FERNANDEZ RODRIGUEZ", "MARIA CARMEN", "850312", "F", "290615"), "pasaporte.tif")}
+
+        Dim resultado = Leer(documento)
+
+        Assert.Equal(EResultado.Correcto, resultado.Codigo)
+        Assert.Equal(ntnTipoDocumento.Pasaporte, documento.TipoDeDocumento)
+        Assert.Equal("PAB123456", documento.NumeroDocumento)
+        Assert.Equal("MARIA CARMEN", documento.NombrePropio)
+        Assert.Equal("FERNANDEZ", documento.NombreApellidoPrimero)
+        Assert.Equal("RODRIGUEZ", documento.NombreApellidoSegundo)
+        Assert.Equal("ESP", documento.CodigoPais)
+        Assert.Equal("ESPAÑOLA", documento.Nacionalidad)
+        Assert.Equal("12/03/1985", documento.FechaNacimiento)
+        Assert.Equal("15/06/2029", documento.FechaCaducidad)
+        Assert.Equal(ntnSexo.Femenino, documento.Sexo)
+    End Sub
+
+    ''' <summary>
+    ''' An eDNI card, 85.6 x 54 mm at 300 dpi, in the colours of the type patterns shipped with the
+    ''' engine: the front with the holder's data and number, the back with the birthplace, address
+    ''' and the three MRZ lines.
+    ''' </summary>
+    Private Shared Function Tarjeta(fondo As Color, zona As RectangleF, colorZona As Color) As Bitmap
+        Dim cara = Entorno.Pagina(1011, 638, fondo)
+        Using g = Graphics.FromImage(cara), pincel As New SolidBrush(colorZona)
+            g.FillRectangle(pincel, zona.X * 1011, zona.Y * 638, zona.Width * 1011, zona.Height * 638)
+        End Using
+        Return cara
+    End Function
+
+    <Fact>
+    Public Sub UnDniDaSuNumeroConLaLetraDeControl()
+        Dim numero = "12345678"
+        Dim letra = "TRWAGMYFPDXBNJZSQVHLCKE"(CInt(numero) Mod 23)
+        Dim anverso = Tarjeta(Color.FromArgb(40, 180, 200), New RectangleF(0, 0, 0.35, 0.6), Color.FromArgb(140, 60, 200))
+        Escribir(anverso, "FERNANDEZ", 360, 90, 34, FontStyle.Bold)
+        Escribir(anverso, "RODRIGUEZ", 360, 160, 34, FontStyle.Bold)
+        Escribir(anverso, "CARMEN", 360, 230, 34, FontStyle.Bold)
+        Escribir(anverso, "F  ESP", 360, 300, 34, FontStyle.Bold)
+        Escribir(anverso, "12 03 1985", 360, 370, 34, FontStyle.Bold)
+        Escribir(anverso, "BAA123456", 360, 440, 34, FontStyle.Bold)
+        Escribir(anverso, "15 06 2029", 360, 510, 34, FontStyle.Bold)
+        Escribir(anverso, numero & letra, 20, 560, 40, FontStyle.Bold)
+        Dim reverso = Tarjeta(Color.FromArgb(200, 60, 160), New RectangleF(0.5, 0.5, 0.5, 0.5), Color.FromArgb(120, 200, 40))
+        Escribir(reverso, "MADRID", 40, 40, 30, FontStyle.Bold)
+        Escribir(reverso, "MADRID", 40, 90, 30, FontStyle.Bold)
+        Escribir(reverso, "JUAN / MARIA", 40, 140, 30, FontStyle.Bold)
+        Escribir(reverso, "C. MAYOR 1", 40, 190, 30, FontStyle.Bold)
+        Escribir(reverso, "MOSTOLES", 40, 240, 30, FontStyle.Bold)
+        Escribir(reverso, "MADRID", 40, 290, 30, FontStyle.Bold)
+        Dim linea1 = ("IDESPBAA123456" & Digito("BAA123456") & numero & letra).PadRight(30, "<"c)
+        Dim linea2 = ("850312" & Digito("850312") & "F" & "290615" & Digito("290615") & "ESP").PadRight(29, "<"c)
+        linea2 &= Digito(linea1.Substring(5) & linea2.Substring(0, 7) & linea2.Substring(8, 7) & linea2.Substring(18))
+        Escribir(reverso, linea1, 30, 400, 44, FontStyle.Bold)
+        Escribir(reverso, linea2, 30, 470, 44, FontStyle.Bold)
+        Escribir(reverso, "FERNANDEZ<RODRIGUEZ<<CARMEN<<<", 30, 540, 44, FontStyle.Bold)
+        Dim documento As New ntnDocumentoIdentidad With {.RutaImagenAnverso = Guardar(anverso, "dni-anverso.tif"), .RutaImagenReverso = Guardar(reverso, "dni-reverso.tif")}
+
+        Dim resultado = Leer(documento)
+
+        Assert.Equal(EResultado.Correcto, resultado.Codigo)
+        Assert.Equal(ntnTipoDocumento.eDNI, documento.TipoDeDocumento)
+        Assert.Equal("12345678Z", documento.NumeroDocumento)
+        Assert.Equal("FERNANDEZ", documento.NombreApellidoPrimero)
+        Assert.Equal("CARMEN", documento.NombrePropio)
+        Assert.Equal("MOSTOLES", documento.Localidad)
+        Assert.Equal("MADRID", documento.Provincia)
+    End Sub
+
+End Class
