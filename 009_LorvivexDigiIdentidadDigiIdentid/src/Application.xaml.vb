@@ -130,6 +130,11 @@ Partial Public Class Application
         nfi.ShortDatePattern = "dd/MM/yyyy"
         newCulture.DateTimeFormat = nfi
 
+        ' The views' keys given without "assembly:dictionary:" ({lex:Loc Key}) are texts of the
+        ' localization library's LocationSet.
+        LocalizeDictionary.DefaultAssembly = "Lorvivex.DigiIdentidad.Localization"
+        LocalizeDictionary.DefaultDictionary = "LocationSet"
+
         ' Setting InvariantCulture first makes the next assignment a real change, even when
         ' newCulture equals the current culture.
         LocalizeDictionary.Instance.Culture = Globalization.CultureInfo.InvariantCulture

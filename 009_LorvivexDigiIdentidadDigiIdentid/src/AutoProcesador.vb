@@ -30,8 +30,8 @@ Public Class AutoProcesador
             Dim ListaAutoprocesados As New List(Of IntnDocumentoIdentidad)
             Dim EvaluadorDudosos As New EvaluadorDocumentosDudosos
             Dim RutaGuardado As String = String.Empty
-            Dim NtnFactory As New NtnDocumentoIdentidadExternalProcessingFactory
-            Dim NtnService As INtnDocumentoIdentidadExternalProcessing = NtnFactory.GetNtnDocumentoIdentidadExternalProcessing
+            Dim NtnFactory As New ObmezaDocumentoIdentidadExternalProcessingFactory
+            Dim NtnService As IObmezaDocumentoIdentidadExternalProcessing = NtnFactory.GetObmezaDocumentoIdentidadExternalProcessing
 
             ' When the scanner and viewer option are on, the caller's helper is replaced by a new
             ' one, so earlier queued numbers are not carried over. The SVED helper is never
@@ -137,8 +137,8 @@ Public Class AutoProcesador
         End If
         SimpleLog.Log(String.Format("Autoprocesando {0}", elemento.RutaImagenAnverso), False)
         Dim EvaluadorDudosos As New EvaluadorDocumentosDudosos
-        Dim NtnFactory As New NtnDocumentoIdentidadExternalProcessingFactory
-        Dim NtnService As INtnDocumentoIdentidadExternalProcessing = NtnFactory.GetNtnDocumentoIdentidadExternalProcessing
+        Dim NtnFactory As New ObmezaDocumentoIdentidadExternalProcessingFactory
+        Dim NtnService As IObmezaDocumentoIdentidadExternalProcessing = NtnFactory.GetObmezaDocumentoIdentidadExternalProcessing
         Dim RutaGuardado As String = String.Empty
         Dim ResultadoProcesado As ResultadoAutoprocesarElemento
 

@@ -39,9 +39,9 @@ Friend Class ControladorGestionHotelera
         If Information.IsNothing(configuracionHotel) Then
             resultadoTratamiento = True
         Else
-            If configuracionHotel.GestionHoteleraVersion = Hoteles.GestionHoteleraVersionEnum.Version1 Then
+            If configuracionHotel.GestionHoteleraVersion = Hoteles.GestionHoteleraVersionEnum.V1 Then
                 RealizarGestionHoteleraV1(Documento)
-            ElseIf configuracionHotel.GestionHoteleraVersion = Hoteles.GestionHoteleraVersionEnum.Version2 Then
+            ElseIf configuracionHotel.GestionHoteleraVersion = Hoteles.GestionHoteleraVersionEnum.V2 Then
                 RealizarGestionHoteleraV2(Documento)
             Else
                 ' An unknown version is only logged and the result stays True.
@@ -171,9 +171,9 @@ label_resultado:
                     If configuracionHotel.ImprimirParteViajeros Then
                         ' This checks the version of the configuration read in this method, not
                         ' the one read in RealizarGestionHotelera.
-                        If configuracionHotel.GestionHoteleraVersion = Hoteles.GestionHoteleraVersionEnum.Version1 Then
+                        If configuracionHotel.GestionHoteleraVersion = Hoteles.GestionHoteleraVersionEnum.V1 Then
                             PrintReport(documento, fechaEntrada.Value, configuracionHotel.MostrarPrevisualizacionParteViajeros)
-                        ElseIf configuracionHotel.GestionHoteleraVersion = Hoteles.GestionHoteleraVersionEnum.Version2 Then
+                        ElseIf configuracionHotel.GestionHoteleraVersion = Hoteles.GestionHoteleraVersionEnum.V2 Then
                             PrintReportV2(documento, fechaEntrada.Value, configuracionHotel.MostrarPrevisualizacionParteViajeros)
                         End If
 

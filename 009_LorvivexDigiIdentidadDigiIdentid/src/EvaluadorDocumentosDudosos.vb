@@ -72,7 +72,7 @@ Public Class EvaluadorDocumentosDudosos
             documento.ResultadoAcuseRecibo.ValidarAcuseRecibo()
             'Si el acuse es inválido, obtenemos la información del error
             'Es posible que el límite del OMR haya sido inferior al rasgo del ruido (#28718)
-            If documento.ResultadoAcuseRecibo.Casillas.Resultado = CasillaTypeEnum.CasillaIncorrecta Then
+            If documento.ResultadoAcuseRecibo.Casillas.Resultado = CasillaTypeEnum.No_definida Then
                 documento.ResultadoAcuseRecibo.LastErrorMessage = documento.ResultadoAcuseRecibo.LastErrorMessage
             End If
             ' Any stops at the first rule that returns True, so rule order matters: each earlier
@@ -152,7 +152,7 @@ Public Class EvaluadorDocumentosDudosos
         ReglasDudosoAcuseRecibo.Add(Function(f)
                                         ' Casillas.Resultado is read after the ValidarAcuseRecibo
                                         ' call in EsDudoso.
-                                        If f.ResultadoAcuseRecibo.Casillas.Resultado = CasillaTypeEnum.CasillaIncorrecta Then
+                                        If f.ResultadoAcuseRecibo.Casillas.Resultado = CasillaTypeEnum.No_definida Then
                                             SimpleLog.Log(String.Format("{0} El OMR no ha conseguido evaluar el resultado: {1}", f.RutaImagenAnverso, f.ResultadoAcuseRecibo.LastErrorMessage), False)
                                             Return True
                                         End If

@@ -38,10 +38,10 @@ Public Class FactoriaRepositorio
 	''' EscanIdentidad.
 	''' </summary>
 	Private Shared Function IntegracionActivadaByNameSpace(ByVal nameSpaceIntegracion As String) As Boolean
-		' Both keys are read from the NtnDocumentoIdentidadExternalProcessing section.
-		Dim keyActivated = Core.Configuracion.Configuracion.BoolFromStr(Core.Configuracion.Configuracion.LeerClavePersonalizada("NtnDocumentoIdentidadExternalProcessing", "Activated"))
+		' Both keys are read from the external processing section, under either of its spellings.
+		Dim keyActivated = Core.Configuracion.Configuracion.BoolFromStr(ObmezaDocumentoIdentidadExternalProcessingFactory.LeerClave("Activated"))
 		If keyActivated Then
-			Dim keyClassName = Core.Configuracion.Configuracion.LeerClavePersonalizada("NtnDocumentoIdentidadExternalProcessing", "ClassName")
+			Dim keyClassName = ObmezaDocumentoIdentidadExternalProcessingFactory.LeerClave("ClassName")
 			If keyClassName.ToLower.StartsWith(nameSpaceIntegracion.ToLower) Then
 				Return True
 			End If

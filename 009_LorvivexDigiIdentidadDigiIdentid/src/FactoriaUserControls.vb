@@ -17,6 +17,8 @@ Module FactoriaUserControls
     'Standar
     Private Property _ntnOpcionesCarpetas As ntnOpcionesCarpetas
     Private Property _ntnOpcionesColores As ntnOpcionesColores
+    Private Property _ntnOpcionesColorTerapiaCintas As ntnOpcionesColorterapiaCintas
+    Private Property _ntnOpcionesColorTerapiaPaneles As ntnOpcionesColorterapiaPaneles
     Private Property _ntnOpcionesDiccionarios As ntnOpcionesDiccionarios
     Private Property _ntnOpcionesDigitalizacion As ntnOpcionesDigitalizacion
     Private Property _ntnOpcionesFormatoSalida As ntnOpcionesFormatoSalida
@@ -25,7 +27,7 @@ Module FactoriaUserControls
     Private Property _ntnOpcionesCMC7 As ntnOpcionesCMC7
     Private Property _ntnOpcionesBarcode As ntnOpcionesBarcode
     Private Property _ntnOpcionesHoteles As ntnOpcionesHoteles
-    Private Property _ntnOpcionesAcuseRecibo As ntnOpcionesAcuseRecibo
+    Private Property _ntnOpcionesAcuseRecibo As obmezaOpcionesAcuseRecibo
     Private Property _ntnOpcionesSVED As ntnOpcionesSVED
     Private Property _ntnOpcionesLopd As ntnOpcionesLopd
 #End Region
@@ -91,6 +93,20 @@ Module FactoriaUserControls
             _ntnOpcionesColores = New ntnOpcionesColores
         End If
         Return _ntnOpcionesColores
+    End Function
+
+    Friend Function GetntnOpcionesColorTerapiaCintas() As ntnOpcionesColorterapiaCintas
+        If IsNothing(_ntnOpcionesColorTerapiaCintas) Then
+            _ntnOpcionesColorTerapiaCintas = New ntnOpcionesColorterapiaCintas
+        End If
+        Return _ntnOpcionesColorTerapiaCintas
+    End Function
+
+    Friend Function GetntnOpcionesColorTerapiaPaneles() As ntnOpcionesColorterapiaPaneles
+        If IsNothing(_ntnOpcionesColorTerapiaPaneles) Then
+            _ntnOpcionesColorTerapiaPaneles = New ntnOpcionesColorterapiaPaneles
+        End If
+        Return _ntnOpcionesColorTerapiaPaneles
     End Function
 
     Friend Function GetntnOpcionesDiccionarios() As ntnOpcionesDiccionarios
@@ -159,9 +175,9 @@ Module FactoriaUserControls
         Return _ntnOpcionesHoteles
     End Function
 
-    Public Function GetntnOpcionesAcuseRecibo() As UIElement
+    Public Function GetntnOpcionesAcuseRecibo() As obmezaOpcionesAcuseRecibo
         If IsNothing(_ntnOpcionesAcuseRecibo) Then
-            _ntnOpcionesAcuseRecibo = New ntnOpcionesAcuseRecibo
+            _ntnOpcionesAcuseRecibo = New obmezaOpcionesAcuseRecibo
         End If
         Return _ntnOpcionesAcuseRecibo
     End Function

@@ -1,5 +1,5 @@
 Partial Class Main
-    Inherits Microsoft.Windows.Controls.Ribbon.RibbonWindow
+    Inherits System.Windows.Controls.Ribbon.RibbonWindow
 
 
 End Class

@@ -16,7 +16,7 @@ Imports Lorvivex.OMRAcuses
 ''' </summary>
 ''' <remarks></remarks>
 Partial Public Class Main
-    Inherits Microsoft.Windows.Controls.Ribbon.RibbonWindow
+    Inherits System.Windows.Controls.Ribbon.RibbonWindow
 
 #Region "Variables y eventos a nivel de toda la aplicación"
     Public Shared ShowImageInfoCommand As ICommand = MainCommands.ShowImageInfoCommand

@@ -26,7 +26,7 @@ Imports Lorvivex.DigiIdentidad.OMR.Acuses
 
 
 Partial Public Class Main
-    Inherits Microsoft.Windows.Controls.Ribbon.RibbonWindow
+    Inherits System.Windows.Controls.Ribbon.RibbonWindow
 
 #Region "Métodos de IO"
 
@@ -492,9 +492,9 @@ Partial Public Class Main
 
 
                 ' With AcuseReciboActivado, an accept is rejected while Casillas.Resultado is
-                ' NoContestada or the number, Sede, Notificador or FechaResultado is empty.
+                ' No_definida or the number, Sede, Notificador or FechaResultado is empty.
                 If CurrentConfig.AcuseReciboActivado Then
-                    If docIdentidad.ResultadoAcuseRecibo.Casillas.Resultado = CasillaTypeEnum.NoContestada OrElse
+                    If docIdentidad.ResultadoAcuseRecibo.Casillas.Resultado = CasillaTypeEnum.No_definida OrElse
                         String.IsNullOrEmpty(docIdentidad.NumeroDocumento) OrElse
                        String.IsNullOrEmpty(docIdentidad.ResultadoAcuseRecibo.Sede) OrElse
                        String.IsNullOrEmpty(docIdentidad.ResultadoAcuseRecibo.Notificador) OrElse
@@ -521,11 +521,11 @@ Partial Public Class Main
 
                 Dim strError As String = String.Empty
 
-                Dim facPID As New NtnDocumentoIdentidadExternalProcessingFactory()
+                Dim facPID As New ObmezaDocumentoIdentidadExternalProcessingFactory()
 
                 ' On failure strError carries the description and nothing after this runs, so the
                 ' queue, the counter and the helpers stay as they were.
-                If Not facPID.GetNtnDocumentoIdentidadExternalProcessing().GuardarDocumento(docIdentidad, strError) Then
+                If Not facPID.GetObmezaDocumentoIdentidadExternalProcessing().GuardarDocumento(docIdentidad, strError) Then
 
                     MessageBox.Show(LocalizeResources.GetString(ResourceKeys.MainCodeBehind_EditorDocIdentidad_Aceptar_MsgBoxSeHa) + System.Environment.NewLine +
                                     LocalizeResources.GetString(ResourceKeys.MainCodeBehind_EditorDocIdentidad_Aceptar_MsgBoxLaDescripcion) + System.Environment.NewLine +

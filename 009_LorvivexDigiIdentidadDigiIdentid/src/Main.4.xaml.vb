@@ -7,7 +7,7 @@ Imports Lorvivex.DigiIdentidad.Core
 Imports Lorvivex.DigiIdentidad.Localization
 
 Partial Public Class Main
-    Inherits Microsoft.Windows.Controls.Ribbon.RibbonWindow
+    Inherits System.Windows.Controls.Ribbon.RibbonWindow
 
     '*** Pasar al siguiente Documento ***
 

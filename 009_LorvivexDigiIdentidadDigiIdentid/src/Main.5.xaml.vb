@@ -23,7 +23,7 @@ Imports System.Windows.Interop
 Imports System.Drawing.Printing
 
 Partial Class Main
-    Inherits Microsoft.Windows.Controls.Ribbon.RibbonWindow
+    Inherits System.Windows.Controls.Ribbon.RibbonWindow
 
     Public Sub ProcesarCarpetaAcuseReciboSolo()
         Try

@@ -15,7 +15,7 @@ Imports Lorvivex.DigiIdentidad.Repositorio
 Imports WPFLocalizeExtension.Engine
 
 Partial Public Class Main
-    Inherits Microsoft.Windows.Controls.Ribbon.RibbonWindow
+    Inherits System.Windows.Controls.Ribbon.RibbonWindow
 
 #Region "PROPIEDADES PRIVADAS "
 
@@ -108,12 +108,12 @@ Partial Public Class Main
     '----------------------------------------------------------------------------------------
     Private Sub btnSeleccionarTipoDocumento(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
 
-        Dim src As Microsoft.Windows.Controls.Ribbon.RibbonButton = sender
+        Dim src As System.Windows.Controls.Ribbon.RibbonButton = sender
 
         ' The split button takes the picked item's label and image, so it shows the current
         ' document type.
-        DirectCast(BtnObtenerTipoDOCSplit, Microsoft.Windows.Controls.Ribbon.RibbonMenuButton).Label = src.Label
-        DirectCast(BtnObtenerTipoDOCSplit, Microsoft.Windows.Controls.Ribbon.RibbonMenuButton).LargeImageSource = src.LargeImageSource
+        DirectCast(BtnObtenerTipoDOCSplit, System.Windows.Controls.Ribbon.RibbonMenuButton).Label = src.Label
+        DirectCast(BtnObtenerTipoDOCSplit, System.Windows.Controls.Ribbon.RibbonMenuButton).LargeImageSource = src.LargeImageSource
         ' CInt of a missing Tag gives 0. Each document-type button needs an integer Tag.
         LeerTipoDocEspecifico = CInt(src.Tag)
         EstablecerLabelBotonOCR(LeerTipoDocEspecifico)
@@ -247,12 +247,12 @@ Partial Public Class Main
     ''' under different properties, hence the two branches.
     ''' </summary>
     Private Sub AsociateBehaviourToRotateSplitButton(ByVal sender As Object, ByVal delegado As RoutedEventHandler)
-        If (TypeOf sender Is Microsoft.Windows.Controls.Ribbon.RibbonMenuItem) Then
-            Dim rmi As Microsoft.Windows.Controls.Ribbon.RibbonMenuItem = DirectCast(sender, Microsoft.Windows.Controls.Ribbon.RibbonMenuItem)
+        If (TypeOf sender Is System.Windows.Controls.Ribbon.RibbonMenuItem) Then
+            Dim rmi As System.Windows.Controls.Ribbon.RibbonMenuItem = DirectCast(sender, System.Windows.Controls.Ribbon.RibbonMenuItem)
             Dim padre As DependencyObject = rmi.Parent
 
-            If (TypeOf padre Is Microsoft.Windows.Controls.Ribbon.RibbonSplitButton) Then
-                Dim rsb As Microsoft.Windows.Controls.Ribbon.RibbonSplitButton = DirectCast(padre, Microsoft.Windows.Controls.Ribbon.RibbonSplitButton)
+            If (TypeOf padre Is System.Windows.Controls.Ribbon.RibbonSplitButton) Then
+                Dim rsb As System.Windows.Controls.Ribbon.RibbonSplitButton = DirectCast(padre, System.Windows.Controls.Ribbon.RibbonSplitButton)
                 'Borrar las suscripciones
                 ClearRotateSplitButtonHandlers(rsb)
                 'Suscribir el delegado
@@ -261,12 +261,12 @@ Partial Public Class Main
                 rsb.Label = CType(rmi.Header, String)
             End If
         End If
-        If (TypeOf sender Is Microsoft.Windows.Controls.Ribbon.RibbonButton) Then
-            Dim rmi As Microsoft.Windows.Controls.Ribbon.RibbonButton = DirectCast(sender, Microsoft.Windows.Controls.Ribbon.RibbonButton)
+        If (TypeOf sender Is System.Windows.Controls.Ribbon.RibbonButton) Then
+            Dim rmi As System.Windows.Controls.Ribbon.RibbonButton = DirectCast(sender, System.Windows.Controls.Ribbon.RibbonButton)
             Dim padre As DependencyObject = rmi.Parent
 
-            If (TypeOf padre Is Microsoft.Windows.Controls.Ribbon.RibbonSplitButton) Then
-                Dim rsb As Microsoft.Windows.Controls.Ribbon.RibbonSplitButton = DirectCast(padre, Microsoft.Windows.Controls.Ribbon.RibbonSplitButton)
+            If (TypeOf padre Is System.Windows.Controls.Ribbon.RibbonSplitButton) Then
+                Dim rsb As System.Windows.Controls.Ribbon.RibbonSplitButton = DirectCast(padre, System.Windows.Controls.Ribbon.RibbonSplitButton)
                 'Borrar las suscripciones
                 ClearRotateSplitButtonHandlers(rsb)
                 'Suscribir el delegado
@@ -282,7 +282,7 @@ Partial Public Class Main
     ''' Removing with a new delegate works because delegates compare equal by target and method. Any
     ''' new rotation handler must be added to this list, or it will pile up on the button.
     ''' </summary>
-    Private Sub ClearRotateSplitButtonHandlers(ByVal splitbutton As Microsoft.Windows.Controls.Ribbon.RibbonSplitButton)
+    Private Sub ClearRotateSplitButtonHandlers(ByVal splitbutton As System.Windows.Controls.Ribbon.RibbonSplitButton)
         RemoveHandler splitbutton.Click, New RoutedEventHandler(AddressOf RibbonButton_Click_Rotate180)
         RemoveHandler splitbutton.Click, New RoutedEventHandler(AddressOf RibbonButton_Click_Rotate270)
         RemoveHandler splitbutton.Click, New RoutedEventHandler(AddressOf RibbonButton_Click_Rotate90)

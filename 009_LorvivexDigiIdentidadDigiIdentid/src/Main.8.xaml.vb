@@ -299,7 +299,7 @@ Partial Public Class Main
         Dim evento As EventHandler
         ' IsMinimized has no change event of its own, so a value-changed callback is added through
         ' the property descriptor.
-        DescriptorPropiedad = DependencyPropertyDescriptor.FromProperty(Ribbon.IsMinimizedProperty, GetType(Ribbon))
+        DescriptorPropiedad = DependencyPropertyDescriptor.FromProperty(System.Windows.Controls.Ribbon.Ribbon.IsMinimizedProperty, GetType(System.Windows.Controls.Ribbon.Ribbon))
         If IsNothing(DescriptorPropiedad) = False Then
             evento = AddressOf OnRibbonMinimizeChanged
             DescriptorPropiedad.AddValueChanged(Ribbon1, evento)

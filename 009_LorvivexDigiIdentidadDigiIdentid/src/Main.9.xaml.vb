@@ -21,12 +21,12 @@ Partial Public Class Main
 #Region "Cosas de Acudes de Recibo"
 
     Private Property CurrentConfig As AcuseReciboConfigVM
-    Private Property AcuseReciboController As ConfiguracionDigiIdentidadAcuseRecibo
+    Private Property AcuseReciboController As New ConfiguracionDigiIdentidadAcuseRecibo
     ''' <summary>
     ''' Filled lazily by GetModelos and kept for the life of the window.
     ''' </summary>
     Private Property AcuseReciboModelos As List(Of AcuseRecibo)
-    Public Property AcuseReciboUltimaInfoSolicitada As AcuseReciboInfo
+    Public Property AcuseReciboUltimaInfoSolicitada As New AcuseReciboInfo
     ' Ultima información que ha sido procesada en el visor de Acueses de Recibo
     Public Property AcuseReciboSeleccionado As AcuseRecibo
     Private Property OMR As Lorvivex.DigiIdentidad.OMR.Acuses.OMR
@@ -42,8 +42,8 @@ Partial Public Class Main
         ' ======= Cargamos el ajuste de acudes de recibo desde configuración a esta pantalla ========
         If CurrentConfig.AcuseReciboActivado Then ' Si está activado
             ' The form selector and the document-type split button are never visible together.
-            AcuseReciboSelector.Visibility = Windows.Visibility.Visible
-            btnObtenerTipoDOCSplit_VisibilityContainer.Visibility = Windows.Visibility.Collapsed
+            AcuseReciboSelector.Visibility = System.Windows.Visibility.Visible
+            btnObtenerTipoDOCSplit_VisibilityContainer.Visibility = System.Windows.Visibility.Collapsed
 
             VisibilityController.ConfigurarParaAcuseRecibo(Me)
 
@@ -73,7 +73,7 @@ Partial Public Class Main
                 EstablecerSeleccion(loModeloPorDefecto)
             End If
         Else ' Si no está activado
-            AcuseReciboSelector.Visibility = Windows.Visibility.Collapsed
+            AcuseReciboSelector.Visibility = System.Windows.Visibility.Collapsed
             btnObtenerTipoDOCSplit_VisibilityContainer.Visibility = System.Windows.Visibility.Visible
 
             EditorDocIdentidad.SalirDeModoAcudeDeRecibo()

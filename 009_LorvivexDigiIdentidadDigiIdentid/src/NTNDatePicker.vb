@@ -47,7 +47,7 @@ Friend Class NtnDatePicker
     Public Shared ReadOnly OnHighlightChangeEvent As RoutedEvent = EventManager.RegisterRoutedEvent("OnHighlightChange", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(NtnDatePicker))
 
     <DefaultValue(False)>
-    Public Property IsHighlighted As Boolean
+    Public Property IsHighlighted As Boolean Implements IHighligh.IsHighlighted
         Get
             Return GetValue(IsHighlightedProperty)
         End Get
@@ -162,4 +162,34 @@ Friend Class NtnDatePicker
         tb.BorderBrush = Me.p_BorderBrush
         tb.FontWeight = Me.p_FontWeight
     End Sub
+
+#Region " IndicadoresAceptar/IndicadoresDescartar "
+
+    ''' <summary>
+    ''' What the document editor's XAML binds for this field under the names *Aceptar and
+    ''' *Descartar; kept as given.
+    ''' </summary>
+    Public Shared ReadOnly IndicadoresAceptarProperty As DependencyProperty = DependencyProperty.Register("IndicadoresAceptar", GetType(Object), GetType(NtnDatePicker))
+    Public Shared ReadOnly IndicadoresDescartarProperty As DependencyProperty = DependencyProperty.Register("IndicadoresDescartar", GetType(Object), GetType(NtnDatePicker))
+
+    Public Property IndicadoresAceptar As Object
+        Get
+            Return GetValue(IndicadoresAceptarProperty)
+        End Get
+        Set(ByVal value As Object)
+            SetValue(IndicadoresAceptarProperty, value)
+        End Set
+    End Property
+
+    Public Property IndicadoresDescartar As Object
+        Get
+            Return GetValue(IndicadoresDescartarProperty)
+        End Get
+        Set(ByVal value As Object)
+            SetValue(IndicadoresDescartarProperty, value)
+        End Set
+    End Property
+
+#End Region
+
 End Class

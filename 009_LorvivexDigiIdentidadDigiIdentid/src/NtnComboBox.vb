@@ -140,4 +140,33 @@ Class NtnComboBox
         Return (os.Platform = PlatformID.Win32NT) And ((os.Version.Major > 6) Or ((os.Version.Major = 6) And (os.Version.Minor >= 2)))
     End Function
 
+#Region " IndicadoresAceptar/IndicadoresDescartar "
+
+    ''' <summary>
+    ''' What the document editor's XAML binds for this field under the names *Aceptar and
+    ''' *Descartar; kept as given.
+    ''' </summary>
+    Public Shared ReadOnly IndicadoresAceptarProperty As DependencyProperty = DependencyProperty.Register("IndicadoresAceptar", GetType(Object), GetType(NtnComboBox))
+    Public Shared ReadOnly IndicadoresDescartarProperty As DependencyProperty = DependencyProperty.Register("IndicadoresDescartar", GetType(Object), GetType(NtnComboBox))
+
+    Public Property IndicadoresAceptar As Object
+        Get
+            Return GetValue(IndicadoresAceptarProperty)
+        End Get
+        Set(ByVal value As Object)
+            SetValue(IndicadoresAceptarProperty, value)
+        End Set
+    End Property
+
+    Public Property IndicadoresDescartar As Object
+        Get
+            Return GetValue(IndicadoresDescartarProperty)
+        End Get
+        Set(ByVal value As Object)
+            SetValue(IndicadoresDescartarProperty, value)
+        End Set
+    End Property
+
+#End Region
+
 End Class

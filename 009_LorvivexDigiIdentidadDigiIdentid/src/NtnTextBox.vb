@@ -78,4 +78,33 @@ Class NtnTextBox
 
 #End Region
 
+#Region " IndicadoresAceptar/IndicadoresDescartar "
+
+    ''' <summary>
+    ''' What the document editor's XAML binds for this field under the names *Aceptar and
+    ''' *Descartar; kept as given.
+    ''' </summary>
+    Public Shared ReadOnly IndicadoresAceptarProperty As DependencyProperty = DependencyProperty.Register("IndicadoresAceptar", GetType(Object), GetType(NtnTextBox))
+    Public Shared ReadOnly IndicadoresDescartarProperty As DependencyProperty = DependencyProperty.Register("IndicadoresDescartar", GetType(Object), GetType(NtnTextBox))
+
+    Public Property IndicadoresAceptar As Object
+        Get
+            Return GetValue(IndicadoresAceptarProperty)
+        End Get
+        Set(ByVal value As Object)
+            SetValue(IndicadoresAceptarProperty, value)
+        End Set
+    End Property
+
+    Public Property IndicadoresDescartar As Object
+        Get
+            Return GetValue(IndicadoresDescartarProperty)
+        End Get
+        Set(ByVal value As Object)
+            SetValue(IndicadoresDescartarProperty, value)
+        End Set
+    End Property
+
+#End Region
+
 End Class

@@ -13,7 +13,7 @@ Public Class ObmezaDocumentoIdentidadExternalProcessing
     ''' Any failure returns False with strMensajeError set. Exceptions are logged here and never
     ''' rethrown.
     ''' </summary>
-    Public Function GuardarDocumento(currentDoc As obmezaDocumentoIdentidad, ByRef strMensajeError As String) As Boolean Implements IObmezaDocumentoIdentidadExternalProcessing.GuardarDocumento
+    Public Function GuardarDocumento(currentDoc As ntnDocumentoIdentidad, ByRef strMensajeError As String) As Boolean Implements IObmezaDocumentoIdentidadExternalProcessing.GuardarDocumento
 
         Try
             Dim estadoAR As EstadoAcuseRecibo = New EstadoAcuseRecibo()
@@ -128,7 +128,7 @@ Public Class ObmezaDocumentoIdentidadExternalProcessing
     ''' <summary>
     ''' True when the front image's path is held in AlmacenDudosos.
     ''' </summary>
-    Private Function DocumentoEstaEnDudosos(currentDoc As obmezaDocumentoIdentidad)
+    Private Function DocumentoEstaEnDudosos(currentDoc As ntnDocumentoIdentidad)
         Return AlmacenDudosos.PathEnDudosos(currentDoc.RutaImagenAnverso)
     End Function
 

@@ -12,17 +12,28 @@ Imports Lorvivex.DigiIdentidad.Localization
 Public Class ObmezaDocumentoIdentidadExternalProcessingFactory
 
     Const _cteSeccionConf = "ObmezaDocumentoIdentidadExternalProcessing"
+    Const _cteSeccionConfNtn = "NtnDocumentoIdentidadExternalProcessing"
     Const _cteClaveActivated = "Activated"
     Const _cteClaveFile = "FilenameWithoutPath"
     Const _cteClaveClase = "ClassName"
 
-    Public Property Filename As String = Configuracion.Configuracion.LeerClavePersonalizada(_cteSeccionConf, _cteClaveFile)
-    Public Property Classname As String = Configuracion.Configuracion.LeerClavePersonalizada(_cteSeccionConf, _cteClaveClase)
+    Public Property Filename As String = LeerClave(_cteClaveFile)
+    Public Property Classname As String = LeerClave(_cteClaveClase)
     ''' <summary>
     ''' Settings are read once, when the factory is built. Only the exact, case-sensitive text
     ''' "True" activates the external processor.
     ''' </summary>
-    Public Property Activated As Boolean = Configuracion.Configuracion.LeerClavePersonalizada(_cteSeccionConf, _cteClaveActivated).Equals("True")
+    Public Property Activated As Boolean = LeerClave(_cteClaveActivated).Equals("True")
+
+    ''' <summary>
+    ''' The section is written under either spelling: a key empty under the first is read under the
+    ''' second. FactoriaRepositorio reads the same keys.
+    ''' </summary>
+    Friend Shared Function LeerClave(clave As String) As String
+        Dim valor = Configuracion.Configuracion.LeerClavePersonalizada(_cteSeccionConf, clave)
+        If String.IsNullOrEmpty(valor) Then valor = Configuracion.Configuracion.LeerClavePersonalizada(_cteSeccionConfNtn, clave)
+        Return valor
+    End Function
 
     Public Function GetObmezaDocumentoIdentidadExternalProcessing() As IObmezaDocumentoIdentidadExternalProcessing
         If Activated Then

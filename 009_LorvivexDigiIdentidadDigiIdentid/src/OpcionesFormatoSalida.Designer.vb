@@ -54,9 +54,9 @@ Partial Public NotInheritable Class OpcionesFormatoSalida
     <Global.System.Configuration.UserScopedSettingAttribute(),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
      Global.System.Configuration.DefaultSettingValueAttribute("Baja")>  _
-    Public Property NivelCompresion() As Global.Lorvivex.DigiIdentidad.Core.EnumCompresion
+    Public Property NivelCompresion() As Global.Lorvivex.ImageUtilities.Interfaces.EnumCompresion
         Get
-            Return CType(Me("NivelCompresion"),Global.Lorvivex.DigiIdentidad.Core.EnumCompresion)
+            Return CType(Me("NivelCompresion"),Global.Lorvivex.ImageUtilities.Interfaces.EnumCompresion)
         End Get
         Set
             Me("NivelCompresion") = value
@@ -78,9 +78,9 @@ Partial Public NotInheritable Class OpcionesFormatoSalida
     <Global.System.Configuration.UserScopedSettingAttribute(),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
      Global.System.Configuration.DefaultSettingValueAttribute("JPEG")>  _
-    Public Property FormatoImagen() As Global.Lorvivex.DigiIdentidad.Core.EnumFormatosImagen
+    Public Property FormatoImagen() As Global.Lorvivex.ImageUtilities.Interfaces.EnumFormatosImagen
         Get
-            Return CType(Me("FormatoImagen"),Global.Lorvivex.DigiIdentidad.Core.EnumFormatosImagen)
+            Return CType(Me("FormatoImagen"),Global.Lorvivex.ImageUtilities.Interfaces.EnumFormatosImagen)
         End Get
         Set
             Me("FormatoImagen") = value

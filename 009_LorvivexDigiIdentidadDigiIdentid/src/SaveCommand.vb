@@ -51,8 +51,8 @@ Public Class SaveCommand
 
                 ' Rename is the default. Only the option value "Sobrescribir" switches to
                 ' overwrite, so any other value, including empty, keeps Rename.
-                Dim duplicados As Repositorio.Repositorio.ComportamientoExisteImagen = Repositorio.Repositorio.ComportamientoExisteImagen.Rename
-                If OpcionesGeneral.Default.Duplicados = "Sobrescribir" Then duplicados = Repositorio.Repositorio.ComportamientoExisteImagen.OverWrite
+                Dim duplicados As Repositorio.Repositorio.ComportamientoExisteImagen = Repositorio.Repositorio.ComportamientoExisteImagen.Renombrar
+                If OpcionesGeneral.Default.Duplicados = "Sobrescribir" Then duplicados = Repositorio.Repositorio.ComportamientoExisteImagen.Sobrescribir
 
                 XmlRepository.GenerarIni(identidad, duplicados)
 

@@ -305,15 +305,15 @@ Public Class UsrCtrlAcuseRecibos
 
                     For Each kvCvCasilla As KeyValuePair(Of CheckBox, Casilla) In dicCkChBoxCasilla
                         Select Case kvCvCasilla.Value.EstadoMarca
-                            Case EstadoMarcaEnum.Marcado
+                            Case EstadoMarcaEnum.Marcada
                                 kvCvCasilla.Key.Background = Brushes.GreenYellow
                                 kvCvCasilla.Key.IsChecked = True
                             ' A doubtful mark is shown unchecked but yellow. Checking it sets it
                             ' to Marcado.
-                            Case EstadoMarcaEnum.Dudoso
+                            Case EstadoMarcaEnum.Dudosa
                                 kvCvCasilla.Key.Background = Brushes.Yellow
                                 kvCvCasilla.Key.IsChecked = False
-                            Case EstadoMarcaEnum.NoMarcado
+                            Case EstadoMarcaEnum.NoMarcada
                                 kvCvCasilla.Key.Background = Brushes.White
                                 kvCvCasilla.Key.IsChecked = False
                             Case Else
@@ -454,7 +454,7 @@ Public Class UsrCtrlAcuseRecibos
                 ' Obtener la casilla
                 Dim casillaOMR As Casilla = chk.Tag
                 If marca Then
-                    casillaOMR.EstadoMarca = EstadoMarcaEnum.Marcado
+                    casillaOMR.EstadoMarca = EstadoMarcaEnum.Marcada
 
 
                     ' Marking any box by hand sets OmrOk and clears the stored error. Unmarking
@@ -464,7 +464,7 @@ Public Class UsrCtrlAcuseRecibos
                         acuseCargado.LastErrorMessage = String.Empty
                     End If
                 Else
-                    casillaOMR.EstadoMarca = EstadoMarcaEnum.NoMarcado
+                    casillaOMR.EstadoMarca = EstadoMarcaEnum.NoMarcada
 
                 End If
 
@@ -472,14 +472,14 @@ Public Class UsrCtrlAcuseRecibos
                 ' ProcesarMarca only ever sets Marcado or NoMarcado, so the box state here follows
                 ' the click.
                 Select Case casillaOMR.EstadoMarca
-                    Case EstadoMarcaEnum.Marcado
+                    Case EstadoMarcaEnum.Marcada
                         chk.Background = Brushes.GreenYellow
                         chk.IsChecked = True
-                    Case EstadoMarcaEnum.Dudoso
+                    Case EstadoMarcaEnum.Dudosa
                         chk.Background = Brushes.Yellow
                         chk.IsChecked = True
 
-                    Case EstadoMarcaEnum.NoMarcado
+                    Case EstadoMarcaEnum.NoMarcada
                         chk.Background = Brushes.White
                         chk.IsChecked = False
                     Case Else

@@ -38,9 +38,9 @@ Partial Public Class UsrCtrlDocIdentidadVertical
         New AyudaEnumerado() With {.ID = ntnSexo.Femenino, .TextoDescriptivo = GetString(ResourceKeys.ntnSexoFemenino)}
     }
 
-    Private Shared Property GenreDic As Dictionary(Of EnumCompresion, String) = New Dictionary(Of EnumCompresion, String) From {
-        {EnumCompresion.Masculino, ResourceKeys.ntnSexoMasculino},
-        {EnumCompresion.Femenino, ResourceKeys.ntnSexoFemenino}
+    Private Shared Property GenreDic As Dictionary(Of ntnSexo, String) = New Dictionary(Of ntnSexo, String) From {
+        {ntnSexo.Masculino, ResourceKeys.ntnSexoMasculino},
+        {ntnSexo.Femenino, ResourceKeys.ntnSexoFemenino}
     }
     Public Sub LocalizeGenreCombox()
         For Each element In ContentComboGenre

@@ -1,5 +1,5 @@
 Imports Lorvivex.DigiIdentidad.Core
-Imports DigiIdentidad.Integracion.SVED.Nexo
+Imports Lorvivex.DigiIdentidad.Integracion.SVED.Nexo
 Public Class ValidarFoxIdHelper
 
 

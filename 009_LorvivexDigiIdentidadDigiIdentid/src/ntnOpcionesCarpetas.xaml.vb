@@ -13,7 +13,7 @@ Partial Public Class ntnOpcionesCarpetas
         Try
             ' Any exception is swallowed, leaving both boxes with the values from their XAML
             ' bindings.
-            If (New Integracion.EstadoEscanIdentidad().EstaActivado()) Then
+            If (New EstadoEscanIdentidad().EstaActivado()) Then
                 txtImgProc.Text = basConf.ConfEN.Carpetas.DocUni.Identidad
                 txtImgSinProc.Text = basConf.ConfEN.Carpetas.DocUni.IdentidadSinProcesar
             End If
@@ -41,7 +41,7 @@ Partial Public Class ntnOpcionesCarpetas
         Configuracion.CambiarClavePersonalizada("Integracion_DigiIdentidad",
                                   "RutaCarpetaSinProcesarIntegracionDigiIdentidad", txtImgSinProc.Text)
         OpcionesCarpetas.Default.PathImagenesSinProcesar = txtImgSinProc.Text
-        If (New Integracion.EstadoEscanIdentidad().EstaActivado()) Then
+        If (New EstadoEscanIdentidad().EstaActivado()) Then
             basConf.ConfEN.Carpetas.DocUni.IdentidadSinProcesar = txtImgSinProc.Text
         End If
     End Sub
@@ -49,7 +49,7 @@ Partial Public Class ntnOpcionesCarpetas
     Private Sub btnSelImgProc_Click(sender As Object, e As System.Windows.RoutedEventArgs)
         txtImgProc.Text = ObtenerCarpetaSeleccionada(txtImgProc.Text)
         Try
-            If (New Integracion.EstadoEscanIdentidad().EstaActivado()) Then
+            If (New EstadoEscanIdentidad().EstaActivado()) Then
                 basConf.ConfEN.Carpetas.DocUni.Identidad = txtImgProc.Text
             End If
         Catch ex As Exception
@@ -92,7 +92,7 @@ Partial Public Class ntnOpcionesCarpetas
         txtImgSinProc.Text = ModOpcionesCarpetas.RutaCarpetasImagenesSinProcesar(True)
         ' With any integration active, the XML path is copied from the processed-images path on
         ' every load and its panel is hidden.
-        If New Integracion.EstadoEscanIdentidad().EstaActivado() OrElse FactoriaRepositorio.IntegracionNexoLorvivexActivada() OrElse FactoriaRepositorio.IntegracionEscanIdentidadActivada() Then
+        If New EstadoEscanIdentidad().EstaActivado() OrElse FactoriaRepositorio.IntegracionNexoLorvivexActivada() OrElse FactoriaRepositorio.IntegracionEscanIdentidadActivada() Then
             OpcionesCarpetas.Default.PathCarpetaXML = OpcionesCarpetas.Default.PathImagenesProcesadas
             pnlXML.Visibility = Windows.Visibility.Collapsed
         Else

@@ -134,13 +134,13 @@ Partial Public Class ntnOpcionesColorterapiaCintas
         Dim opciones = OpcionesColores.Default
         opciones.Reset()
 
-        perfilesColores.ObtenerDeConfiguracionActual()
-        FactoriaUserControls.GetntnOpcionesColores.cmbPerfilesColores.SelectedItem = perfilesColores.NombrePerfil
+        Main.perfilesColores.ObtenerDeConfiguracionActual()
+        FactoriaUserControls.GetntnOpcionesColores.cmbPerfilesColores.SelectedItem = Main.perfilesColores.NombrePerfil
         ' A profile that does not exist yet is created from the current options instead of loaded.
-        If perfilesColores.ExistePerfil(perfilesColores.NombrePerfil) Then
-            perfilesColores.CargarPerfil(perfilesColores.NombrePerfil, True)
+        If Main.perfilesColores.ExistePerfil(Main.perfilesColores.NombrePerfil) Then
+            Main.perfilesColores.CargarPerfil(Main.perfilesColores.NombrePerfil, True)
         Else
-            perfilesColores.GuardarPerfilActual(perfilesColores.NombrePerfil, True)
+            Main.perfilesColores.GuardarPerfilActual(Main.perfilesColores.NombrePerfil, True)
         End If
     End Sub
 
@@ -150,13 +150,13 @@ Partial Public Class ntnOpcionesColorterapiaCintas
 "Se restablecerán las últimas opciones guardadas", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "¿Desea Continuar?") = MsgBoxResult.No Then Exit Sub
         Dim opciones = OpcionesColores.Default
         opciones.Reload()
-        perfilesColores.ObtenerDeConfiguracionActual()
-        FactoriaUserControls.GetntnOpcionesColores.cmbPerfilesColores.SelectedItem = perfilesColores.NombrePerfil
+        Main.perfilesColores.ObtenerDeConfiguracionActual()
+        FactoriaUserControls.GetntnOpcionesColores.cmbPerfilesColores.SelectedItem = Main.perfilesColores.NombrePerfil
 
-        If perfilesColores.ExistePerfil(perfilesColores.NombrePerfil) Then
-            perfilesColores.CargarPerfil(perfilesColores.NombrePerfil, True)
+        If Main.perfilesColores.ExistePerfil(Main.perfilesColores.NombrePerfil) Then
+            Main.perfilesColores.CargarPerfil(Main.perfilesColores.NombrePerfil, True)
         Else
-            perfilesColores.GuardarPerfilActual(perfilesColores.NombrePerfil, True)
+            Main.perfilesColores.GuardarPerfilActual(Main.perfilesColores.NombrePerfil, True)
         End If
     End Sub
 

@@ -10,17 +10,17 @@ Partial Public Class ntnOpcionesDigitalizacion
 
     Public Property ContentComboPaperSource As List(Of AyudaEnumerado)
 
-    Private Shared Property PaperSourceDic As Dictionary(Of Core.EnumCompresion, String)
+    Private Shared Property PaperSourceDic As Dictionary(Of Core.eEscanerOrigenPapel, String)
 
     Friend Shared inicializado As Boolean = False
 
     Shared Sub New()
-        PaperSourceDic = New Dictionary(Of Core.EnumCompresion, String) From {
+        PaperSourceDic = New Dictionary(Of Core.eEscanerOrigenPapel, String) From {
             {Core.eEscanerOrigenPapel.ADF, ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_ADF},
             {Core.eEscanerOrigenPapel.ADF_DUPLEX, ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_ADF_DUPLEX},
             {Core.eEscanerOrigenPapel.Automatico, ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_Automatico},
             {Core.eEscanerOrigenPapel.CamaPlana, ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_CamaPlana},
-            {Core.eEscanerOrigenPapel.CamaPlanaManual, ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_CamaPlanaManual}
+            {Core.eEscanerOrigenPapel.CamaPlana_Manual, ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_CamaPlanaManual}
         }
     End Sub
 
@@ -30,7 +30,7 @@ Partial Public Class ntnOpcionesDigitalizacion
             New AyudaEnumerado() With {.ID = Core.eEscanerOrigenPapel.ADF_DUPLEX, .TextoDescriptivo = LocalizeResources.GetString(ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_ADF_DUPLEX)},
             New AyudaEnumerado() With {.ID = Core.eEscanerOrigenPapel.Automatico, .TextoDescriptivo = LocalizeResources.GetString(ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_Automatico)},
             New AyudaEnumerado() With {.ID = Core.eEscanerOrigenPapel.CamaPlana, .TextoDescriptivo = LocalizeResources.GetString(ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_CamaPlana)},
-            New AyudaEnumerado() With {.ID = Core.eEscanerOrigenPapel.CamaPlanaManual, .TextoDescriptivo = LocalizeResources.GetString(ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_CamaPlanaManual)}
+            New AyudaEnumerado() With {.ID = Core.eEscanerOrigenPapel.CamaPlana_Manual, .TextoDescriptivo = LocalizeResources.GetString(ResourceKeys.ntnOpcionesDigitalizacion_ComboOrigenPapel_CamaPlanaManual)}
             }
 
         ' Llamada necesaria para el diseñador.
@@ -334,7 +334,7 @@ Partial Public Class ntnOpcionesDigitalizacion
                 MainWin.VisorDNI.MostrarSoloVisor1()
                 MainWin.BtnVerAnverso.IsChecked = True
                 MainWin.BtnVerDosCaras.Visibility = Windows.Visibility.Collapsed
-                OpcionesGeneral.Default.CaraAMostrar = OpcionImagenAMostrar.Anverso
+                OpcionesGeneral.Default.CaraAMostrar = Core.NtnCarasAMostar.SoloAnverso
                 OpcionesGeneral.Default.Save()
             End If
         Else
@@ -348,7 +348,7 @@ Partial Public Class ntnOpcionesDigitalizacion
             MainWin.BtnVerDosCaras.Visibility = Windows.Visibility.Visible
             MainWin.BtnVerDosCaras.IsChecked = True
             MainWin.VisorDNI.MostrarFotos(MainWin.VisorDNI.VerFotoYFirma, True)
-            OpcionesGeneral.Default.CaraAMostrar = OpcionImagenAMostrar.Ambas
+            OpcionesGeneral.Default.CaraAMostrar = Core.NtnCarasAMostar.AmbasCaras
             OpcionesGeneral.Default.Save()
         End If
     End Sub

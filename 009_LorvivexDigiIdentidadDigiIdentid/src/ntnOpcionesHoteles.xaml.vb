@@ -61,14 +61,14 @@ Public Class ntnOpcionesHoteles
                 configuracion.CIFEstablecimiento = CifEstablecimiento.Text
                 configuracion.ImprimirPartePersonalizado = chkIncluirParrafoPersonalizado.IsChecked
 
-                ' Printing plus the custom paragraph selects VERSION_2 and printing alone selects
-                ' VERSION_1. With printing off, the version keeps the default of a new
+                ' Printing plus the custom paragraph selects V2 and printing alone selects
+                ' V1. With printing off, the version keeps the default of a new
                 ' ConfiguracionHotel.
                 If configuracion.ImprimirParteViajeros And configuracion.ImprimirPartePersonalizado Then
-                    configuracion.GestionHoteleraVersion = GestionHoteleraVersionEnum.VERSION_2
+                    configuracion.GestionHoteleraVersion = GestionHoteleraVersionEnum.V2
                 Else
                     If configuracion.ImprimirParteViajeros Then
-                        configuracion.GestionHoteleraVersion = GestionHoteleraVersionEnum.VERSION_1
+                        configuracion.GestionHoteleraVersion = GestionHoteleraVersionEnum.V1
                     End If
                 End If
             Else
@@ -84,7 +84,7 @@ Public Class ntnOpcionesHoteles
                 configuracion.Provincia = String.Empty
                 configuracion.CIFEstablecimiento = String.Empty
                 configuracion.ImprimirPartePersonalizado = False
-                configuracion.GestionHoteleraVersion = GestionHoteleraVersionEnum.VERSION_1
+                configuracion.GestionHoteleraVersion = GestionHoteleraVersionEnum.V1
             End If
             ' This uses the local controlador, not the field.
             controlador.GuardarConfig(configuracion)

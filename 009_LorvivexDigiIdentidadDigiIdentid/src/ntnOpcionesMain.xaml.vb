@@ -237,7 +237,7 @@ Public Class ntnOpcionesMain
             ' Passing Nothing is enough because the page handlers never read sender or e.
             Me.btnHoteles_Click(Nothing, Nothing)
             Exit Sub
-        ElseIf Not CType(FactoriaUserControls.GetntnOpcionesAcuseRecibo, ntnOpcionesAcuseRecibo).Save Then
+        ElseIf Not CType(FactoriaUserControls.GetntnOpcionesAcuseRecibo, obmezaOpcionesAcuseRecibo).Save Then
             Me.btnAcuseDeRecibos_Click(Nothing, Nothing)
             Exit Sub
         ElseIf Not CType(FactoriaUserControls.GetOpcionesLopd, ntnOpcionesLopd).Save Then

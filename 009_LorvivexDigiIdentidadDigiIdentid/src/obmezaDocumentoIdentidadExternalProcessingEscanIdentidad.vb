@@ -9,7 +9,7 @@ Imports Lorvivex.DigiIdentidad.Repositorio
 Public Class obmezaDocumentoIdentidadExternalProcessingEscanIdentidad
     Implements IObmezaDocumentoIdentidadExternalProcessing
 
-    Public Function GuardarDocumento(currentDoc As obmezaDocumentoIdentidad, ByRef strMensajeError As String) As Boolean Implements IObmezaDocumentoIdentidadExternalProcessing.GuardarDocumento
+    Public Function GuardarDocumento(currentDoc As ntnDocumentoIdentidad, ByRef strMensajeError As String) As Boolean Implements IObmezaDocumentoIdentidadExternalProcessing.GuardarDocumento
         Try
             Dim repositorioActual As Repositorio.Repositorio
             repositorioActual = FactoriaRepositorio.InstanciarRepositorioSegunOpciones()
@@ -39,16 +39,16 @@ Public Class obmezaDocumentoIdentidadExternalProcessingEscanIdentidad
     End Function
 
     ''' <summary>
-    ''' "Sobrescribir" and any unknown value give Sobreescribir. "Preguntar" only asks when the
+    ''' "Sobrescribir" and any unknown value give Sobrescribir. "Preguntar" only asks when the
     ''' document number already exists, and otherwise also overwrites. The user's choice is returned
     ''' as it is.
     ''' </summary>
-    Private Function LeerComportamientoParaDuplicados(currentDoc As obmezaDocumentoIdentidad, repo As Repositorio.Repositorio) As Repositorio.Repositorio.ComportamientoExisteImagen
-        Dim defaultBehaviour As Repositorio.Repositorio.ComportamientoExisteImagen = Repositorio.Repositorio.ComportamientoExisteImagen.Sobreescribir
+    Private Function LeerComportamientoParaDuplicados(currentDoc As ntnDocumentoIdentidad, repo As Repositorio.Repositorio) As Repositorio.Repositorio.ComportamientoExisteImagen
+        Dim defaultBehaviour As Repositorio.Repositorio.ComportamientoExisteImagen = Repositorio.Repositorio.ComportamientoExisteImagen.Sobrescribir
 
         'Tratamiento de la carpeta Duplicados
         If OpcionesGeneral.Default.Duplicados = "Sobrescribir" Then
-            defaultBehaviour = Repositorio.Repositorio.ComportamientoExisteImagen.Sobreescribir
+            defaultBehaviour = Repositorio.Repositorio.ComportamientoExisteImagen.Sobrescribir
         End If
         If OpcionesGeneral.Default.Duplicados = "Renombrar" Then
             defaultBehaviour = Repositorio.Repositorio.ComportamientoExisteImagen.Renombrar

@@ -105,8 +105,8 @@ Public Class UsrCtrlVisorDNIVertical
                                                                         {".J2K", EnumFormatosImagen.J2K},
                                                                         {".JBIG2", EnumFormatosImagen.JBIG2},
                                                                         {".JP2", EnumFormatosImagen.JP2},
-                                                                        {".JPG", EnumFormatosImagen.JPG},
-                                                                        {".JPEG", EnumFormatosImagen.JPG},
+                                                                        {".JPG", EnumFormatosImagen.JPEG},
+                                                                        {".JPEG", EnumFormatosImagen.JPEG},
                                                                         {".PDF", EnumFormatosImagen.PDF},
                                                                         {".PDFA", EnumFormatosImagen.PDFA},
                                                                         {".PNG", EnumFormatosImagen.PNG},
@@ -952,17 +952,17 @@ Public Class UsrCtrlVisorDNIVertical
                 _PictureImaging.SaveAsJBIG2(ImagenId, ruta)
             Case EnumFormatosImagen.JP2
                 _PictureImaging.SaveAsJP2(ImagenId, ruta)
-            Case EnumFormatosImagen.JPG
-                ' A NivelCompresion outside these four values writes nothing. The high setting
-                ' uses the library's default JPEG quality.
+            Case EnumFormatosImagen.JPEG
+                ' A NivelCompresion outside these four values writes nothing. No compression uses
+                ' the library's default JPEG quality; the more compression, the lower the quality.
                 Select Case ImageExt
-                    Case EnumCompresion.CompresionImagenJpgAlta
+                    Case EnumCompresion.Nada
                         _PictureImaging.SaveAsJPEG(ImagenId, ruta)
-                    Case EnumCompresion.CompresionImagenJpgNormal
+                    Case EnumCompresion.Baja
                         _PictureImaging.SaveAsJPEG(ImagenId, ruta, 90)
-                    Case EnumCompresion.CompresionImagenJpgNormBaja
+                    Case EnumCompresion.Media
                         _PictureImaging.SaveAsJPEG(ImagenId, ruta, 80)
-                    Case EnumCompresion.CompresionImagenJpgBaja
+                    Case EnumCompresion.Alta
                         _PictureImaging.SaveAsJPEG(ImagenId, ruta, 30)
                 End Select
             Case EnumFormatosImagen.PDF

@@ -72,8 +72,9 @@ Namespace My
         ''' Provide strongly-typed access to all Windows in this application.
         ''' </summary>
         <Global.System.ComponentModel.EditorBrowsable(Global.System.ComponentModel.EditorBrowsableState.Never)> _
-        <Global.Microsoft.VisualBasic.MyGroupCollection("System.Windows.Window", "Create__Instance__", "Dispose__Instance__", "My.MyWpfExtenstionModule.Windows")> _
         Friend NotInheritable Class MyWindows
+            ' The window properties are written out below, so the class asks the compiler for no
+            ' My group (which would make them a second time).
             ''' <summary>
             ''' ThreadStatic, so each thread tracks only the window types it is constructing itself.
             ''' </summary>
@@ -332,5 +333,19 @@ Namespace My
     End Module
 
 End Namespace
+
+Partial Class Application
+    Inherits Global.System.Windows.Application
+
+    ''' <summary>
+    ''' My.Application.Info: the program's assembly information (folder, version, title...).
+    ''' </summary>
+    <Global.System.ComponentModel.EditorBrowsable(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+    Friend ReadOnly Property Info() As Global.Microsoft.VisualBasic.ApplicationServices.AssemblyInfo
+        Get
+            Return New Global.Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(Global.System.Reflection.Assembly.GetExecutingAssembly())
+        End Get
+    End Property
+End Class
 
 #End If

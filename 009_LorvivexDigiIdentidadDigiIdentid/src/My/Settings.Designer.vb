@@ -43,6 +43,21 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        ''' <summary>
+        ''' True until the settings of an earlier version have been carried over once at start-up.
+        ''' </summary>
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("True")> _
+        Public Property ActualizarSettings() As Boolean
+            Get
+                Return CType(Me("ActualizarSettings"), Boolean)
+            End Get
+            Set(value As Boolean)
+                Me("ActualizarSettings") = value
+            End Set
+        End Property
     End Class
 End Namespace
 

@@ -56,14 +56,14 @@ Friend Class Serializer
     ''' StreamWriter(fileName) overwrites an existing file and writes UTF-8; a missing directory
     ''' throws.
     ''' </summary>
-    Public Sub XMLSerialize(Of T)(ByVal fileName As String, ByVal obj As T)
+    Public Sub XMLSerialize(Of T)(ByVal fileName As String, ByVal obj As T) Implements ISerializer.XMLSerialize
         Dim xS As New XmlSerializer(GetType(T))
         Using sW As New StreamWriter(fileName)
             xS.Serialize(sW, obj)
         End Using
     End Sub
 
-    Public Function XMLDeSerialize(Of T)(ByVal fileName As String) As T
+    Public Function XMLDeSerialize(Of T)(ByVal fileName As String) As T Implements ISerializer.XMLDeSerialize
         Dim xS As New XmlSerializer(GetType(T))
         Using sR As New StreamReader(fileName)
             Return DirectCast(xS.Deserialize(sR), T)

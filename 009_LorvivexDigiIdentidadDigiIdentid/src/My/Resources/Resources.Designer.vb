@@ -45,21 +45,7 @@ Namespace My.Resources
         End Property
 
         '''<summary>
-        '''  Looks up a localized string similar to &lt;?xml version=&quot;1.0&quot; encoding=&quot;utf-8&quot; ?&gt;
-        '''&lt;colorschema xmlns:xsd=&quot;http://www.w3.org/2001/XMLSchema&quot; xmlns:xsi=&quot;http://www.w3.org/2001/XMLSchemainstance&quot;&gt;
-        '''  &lt;colorkeyvaluelist&gt;
-        '''    &lt;additem&gt;
-        '''      &lt;colorkey&gt;XDCOLORESTABACTCOLUMNABOX&lt;/colorkey&gt;
-        '''      &lt;value&gt;BananaSplit.SingleColor:Blue&lt;/value&gt;
-        '''    &lt;/additem&gt;
-        '''    &lt;additem&gt;
-        '''      &lt;colorkey&gt;XDCOLORESTABACTLINEARAC&lt;/colorkey&gt;
-        '''      &lt;value&gt;BananaSplit.SingleColor:White&lt;/value&gt;
-        '''    &lt;/additem&gt;
-        '''    &lt;additem&gt;
-        '''      &lt;colorkey&gt;XDCOLORESTABNOACTCOLUMNABOX&lt;/colorkey&gt;
-        '''      &lt;value&gt;BananaSplit.SingleColor:WhiteSmoke&lt;/value&gt;
-        '''    &lt;/addit [rest of string was truncated]&quot;;.
+        '''  The XML schema (XSD) of a colour profile file, as NtnColores serializes it.
         '''</summary>
         Friend ReadOnly Property EsqPerfilColores() As String
             Get

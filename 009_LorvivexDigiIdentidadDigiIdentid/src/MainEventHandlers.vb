@@ -1,0 +1,6 @@
+' Delegates of the window's shared events (Main.xaml.vb). Main.7 raises them with no arguments and
+' handles them with parameterless subs.
+Public Delegate Sub ListaPerfilesActualizadaEventHandler()
+Public Delegate Sub NoEjecutarPasaporteEventHandler()
+Public Delegate Sub EjecutarPasaporteEventHandler()
+Public Delegate Sub PerfilColoresCargadoEventHandler()
