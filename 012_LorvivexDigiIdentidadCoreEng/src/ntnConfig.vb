@@ -19,7 +19,7 @@ Public Class ntnConfig
         InnerConfig = Config
     End Sub
     Public Function AskForCMC7BarcodeReading() As Boolean Implements IntnConfig.AskForCMC7BarcodeReading
-        Return Me.InnerConfig.SolicitarLicenciaLecturaCMC7
+        Return Me.InnerConfig.SolicitarLicenciaLecturaCodigosBarras
     End Function
 
     Public Function AskForCMC7ReadingLicense() As Boolean Implements IntnConfig.AskForCMC7ReadingLicense

@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports System.IO
 Imports System.Runtime.InteropServices
 Imports Lorvivex.ImageUtilities.Interfaces
 

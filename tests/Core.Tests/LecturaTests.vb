@@ -93,4 +93,16 @@ Public Class LecturaTests
         Assert.Equal("MADRID", documento.Provincia)
     End Sub
 
+    <Fact>
+    Public Sub UnaImagenDeOtroTamanoOEnBlancoNoSeTomaPorDocumento()
+        Dim otroTamano As New ntnDocumentoIdentidad With {.RutaImagenAnverso = Guardar(Pagina(300, 1800, Color.LightBlue), "otro-tamano.tif")}
+        Leer(otroTamano)
+        Assert.Equal(ntnTipoDocumento.NoEsDocumentodeIdentidad, otroTamano.TipoDeDocumento)
+
+        Dim enBlanco As New ntnDocumentoIdentidad With {.RutaImagenAnverso = Guardar(Pagina(1011, 638, Color.White), "en-blanco.tif")}
+        Leer(enBlanco)
+        Assert.Equal(ntnTipoDocumento.Desconocido, enBlanco.TipoDeDocumento)
+        Assert.True(String.IsNullOrEmpty(enBlanco.NumeroDocumento))
+    End Sub
+
 End Class

@@ -118,17 +118,9 @@ Namespace Global.Lorvivex.BarcodeReader
                 Case EnumBarcodeType.Enum_BarcodeType_QRCode
                     Return New List(Of ZXing.BarcodeFormat) From {ZXing.BarcodeFormat.QR_CODE}
                 Case Else
-                    Dim lineales As New Dictionary(Of EnumBarcode1DFormat, ZXing.BarcodeFormat) From {
-                        {EnumBarcode1DFormat.Enum_Barcode_1D_Format_CODE_39, ZXing.BarcodeFormat.CODE_39},
-                        {EnumBarcode1DFormat.Enum_Barcode_1D_Format_CODE_93, ZXing.BarcodeFormat.CODE_93},
-                        {EnumBarcode1DFormat.Enum_Barcode_1D_Format_CODE_128, ZXing.BarcodeFormat.CODE_128},
-                        {EnumBarcode1DFormat.Enum_Barcode_1D_Format_CODABAR, ZXing.BarcodeFormat.CODABAR},
-                        {EnumBarcode1DFormat.Enum_Barcode_1D_Format_EAN_8, ZXing.BarcodeFormat.EAN_8},
-                        {EnumBarcode1DFormat.Enum_Barcode_1D_Format_EAN_13, ZXing.BarcodeFormat.EAN_13},
-                        {EnumBarcode1DFormat.Enum_Barcode_1D_Format_UPC_A, ZXing.BarcodeFormat.UPC_A},
-                        {EnumBarcode1DFormat.Enum_Barcode_1D_Format_UPC_E, ZXing.BarcodeFormat.UPC_E},
-                        {EnumBarcode1DFormat.Enum_Barcode_1D_Format_ITF, ZXing.BarcodeFormat.ITF}}
-                    Return (From par In lineales Where Not _Desactivados.Contains(par.Key) Select par.Value).ToList()
+                    Return New List(Of ZXing.BarcodeFormat) From {ZXing.BarcodeFormat.CODE_39, ZXing.BarcodeFormat.CODE_93, ZXing.BarcodeFormat.CODE_128,
+                        ZXing.BarcodeFormat.CODABAR, ZXing.BarcodeFormat.EAN_8, ZXing.BarcodeFormat.EAN_13, ZXing.BarcodeFormat.UPC_A,
+                        ZXing.BarcodeFormat.UPC_E, ZXing.BarcodeFormat.ITF}
             End Select
         End Function
 

@@ -16,21 +16,12 @@ Namespace Global.Lorvivex.BarcodeReader.Interfaces
     End Enum
 
     ''' <summary>
-    ''' The linear symbologies a 1D scan tries; Disable1DBarcodeSubtype leaves one out.
+    ''' A linear symbology that Disable1DBarcodeSubtype can leave out of a 1D scan.
     ''' </summary>
     <Guid("F83C4358-B9B8-4DC9-BDAD-F62854B2AC89")>
     Public Enum EnumBarcode1DFormat As Integer
-        Enum_Barcode_1D_Format_CODE_39 = 0
         ''' <summary>Code 39 read with its full-ASCII pairs (+A = a ...).</summary>
         Enum_Barcode_1D_Format_CODE_39_EXTENDED = 1
-        Enum_Barcode_1D_Format_CODE_93 = 2
-        Enum_Barcode_1D_Format_CODE_128 = 3
-        Enum_Barcode_1D_Format_CODABAR = 4
-        Enum_Barcode_1D_Format_EAN_8 = 5
-        Enum_Barcode_1D_Format_EAN_13 = 6
-        Enum_Barcode_1D_Format_UPC_A = 7
-        Enum_Barcode_1D_Format_UPC_E = 8
-        Enum_Barcode_1D_Format_ITF = 9
     End Enum
 
     ''' <summary>

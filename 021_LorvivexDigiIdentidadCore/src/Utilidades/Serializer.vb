@@ -1,6 +1,5 @@
 Imports System.Xml.Serialization
 Imports System.Runtime.Serialization.Formatters
-Imports System.IO
 
 ' Copy of the update agent's Utilidades.Serializer (006) without its SOAP members, which this
 ' part's ISerializer does not have.
