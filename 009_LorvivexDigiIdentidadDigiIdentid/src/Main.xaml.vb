@@ -119,4 +119,11 @@ Partial Public Class Main
     Private Shared Function RegisterWindowMessage(ByVal lpString As String) As UInteger
     End Function
 
+    ''' <summary>
+    ''' Loaded handler of the quick buttons: their tooltip shows also while the button is disabled.
+    ''' </summary>
+    Private Sub ConfigTip(sender As Object, e As RoutedEventArgs)
+        ToolTipService.SetShowOnDisabled(CType(sender, DependencyObject), True)
+    End Sub
+
 End Class
