@@ -27,6 +27,35 @@ Public Class DatosTests
     End Sub
 
     <Fact>
+    Public Sub UnDocumentoSeExportaAHtmlACsvYSusCarasABase64()
+        Dim anverso = Guardar(Pagina(1011, 638, Color.LightBlue), "exportado-anverso.tif")
+        Dim documento As New ntnDocumentoIdentidad With {
+            .TipoDeDocumento = ntnTipoDocumento.eDNI, .NumeroDocumento = "12345678Z", .NombrePropio = "MARIA CARMEN",
+            .NombreApellidoPrimero = "FERNANDEZ", .NombreApellidoSegundo = "NUÑEZ", .Localidad = "MOSTOLES", .RutaImagenAnverso = anverso}
+
+        Dim html = documento.ToHTML()
+        Assert.StartsWith("<HTML><TITLE>12345678Z</TITLE><BODY>", html)
+        Assert.Contains("<STRONG>Apellidos</STRONG>: FERNANDEZ NUÑEZ<br/>", html)
+        Assert.Contains("<STRONG>Localidad</STRONG>: MOSTOLES<br/>", html)
+        Assert.Contains("<IMG SRC=""" & Path.GetTempPath() & "1.jpg"" Width=300", html)
+        Assert.EndsWith("</BODY></HTML>", html)
+
+        Dim csv = Path.Combine(Raiz, "documento.csv")
+        documento.ExportaraCSV(csv)
+        Dim lineas = File.ReadAllLines(csv)
+        Assert.Equal(2, lineas.Length)
+        Dim cabecera = lineas(0).Split(";"c), fila = lineas(1).Split(";"c)
+        Assert.Equal(cabecera.Length, fila.Length)
+        Assert.Equal("12345678Z", fila(Array.IndexOf(cabecera, "NumeroDocumento")))
+        Assert.Equal("NUÑEZ", fila(Array.IndexOf(cabecera, "NombreApellidoSegundo")))
+
+        Using imagen = Image.FromStream(New MemoryStream(Convert.FromBase64String(documento.GetCaraAbase64Image())))
+            Assert.Equal(New Size(1011, 638), imagen.Size)
+        End Using
+        Assert.Equal("", documento.GetCaraBbase64Image())
+    End Sub
+
+    <Fact>
     Public Sub LosDiccionariosCorrigenUnaProvinciaMalEscrita()
         ' A misspelling the dictionary lists.
         Dim provincia = "MADRlD"

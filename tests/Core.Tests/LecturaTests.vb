@@ -1,5 +1,6 @@
 ''' <summary>
-''' Reading a document from its images (Procesar.ProcesarArchivo once the licence is granted).
+''' Reading a document from its images (Procesar.ProcesarArchivo once the licence is granted), and
+''' its barcodes.
 ''' </summary>
 Public Class LecturaTests
 
@@ -54,8 +55,10 @@ Public Class LecturaTests
         Return cara
     End Function
 
-    <Fact>
-    Public Sub UnDniDaSuNumeroConLaLetraDeControl()
+    ''' <summary>
+    ''' The pair of an eDNI numbered 12345678Z, saved as nombre-anverso.tif and nombre-reverso.tif.
+    ''' </summary>
+    Private Shared Function Dni(nombre As String) As ntnDocumentoIdentidad
         Dim numero = "12345678"
         Dim letra = "TRWAGMYFPDXBNJZSQVHLCKE"(CInt(numero) Mod 23)
         Dim anverso = Tarjeta(Color.FromArgb(40, 180, 200), New RectangleF(0, 0, 0.35, 0.6), Color.FromArgb(140, 60, 200))
@@ -80,7 +83,12 @@ Public Class LecturaTests
         Escribir(reverso, linea1, 30, 400, 44, FontStyle.Bold)
         Escribir(reverso, linea2, 30, 470, 44, FontStyle.Bold)
         Escribir(reverso, "FERNANDEZ<RODRIGUEZ<<CARMEN<<<", 30, 540, 44, FontStyle.Bold)
-        Dim documento As New ntnDocumentoIdentidad With {.RutaImagenAnverso = Guardar(anverso, "dni-anverso.tif"), .RutaImagenReverso = Guardar(reverso, "dni-reverso.tif")}
+        Return New ntnDocumentoIdentidad With {.RutaImagenAnverso = Guardar(anverso, nombre & "-anverso.tif"), .RutaImagenReverso = Guardar(reverso, nombre & "-reverso.tif")}
+    End Function
+
+    <Fact>
+    Public Sub UnDniDaSuNumeroConLaLetraDeControl()
+        Dim documento = Dni("dni")
 
         Dim resultado = Leer(documento)
 
@@ -91,6 +99,44 @@ Public Class LecturaTests
         Assert.Equal("CARMEN", documento.NombrePropio)
         Assert.Equal("MOSTOLES", documento.Localidad)
         Assert.Equal("MADRID", documento.Provincia)
+    End Sub
+
+    <Fact>
+    Public Sub SoloDetectarElTipoNoLeeLosDatos()
+        Dim documento = Dni("tipo")
+
+        ' What ProcesarArchivo copies from AlProcesarDetectarTipoDocumentNoLeerDoc (and
+        ' TodosSonPasaportes sets) before it reads.
+        ModProcesarDocumentos.glProcesarSoloDetectarTipoDoc = True
+        Dim resultado As Resultado
+        Try
+            resultado = Leer(documento)
+        Finally
+            ModProcesarDocumentos.glProcesarSoloDetectarTipoDoc = False
+        End Try
+
+        Assert.Equal(EResultado.Correcto, resultado.Codigo)
+        Assert.Equal(ntnTipoDocumento.eDNI, documento.TipoDeDocumento)
+        Assert.True(String.IsNullOrEmpty(documento.NumeroDocumento))
+        Assert.True(String.IsNullOrEmpty(documento.MRZ))
+    End Sub
+
+    <Fact>
+    Public Sub ElLectorDeCodigosLeeUnCode128YUnQr()
+        ' The reader's decoding, which its scan runs once the licence agent grants the feature.
+        Dim lector As New Global.Lorvivex.BarcodeReader.BarcodeReader()
+        Dim escritor As New ZXing.BarcodeWriter With {.Options = New ZXing.Common.EncodingOptions With {.Width = 600, .Height = 200, .Margin = 20}}
+        escritor.Format = ZXing.BarcodeFormat.CODE_128
+        Dim barras = Imaging.CreateGdPictureImageFromBitmap(escritor.Write("ES-12345678Z"))
+        escritor.Format = ZXing.BarcodeFormat.QR_CODE
+        Dim qr = Imaging.CreateGdPictureImageFromBitmap(escritor.Write("12345678Z FERNANDEZ"))
+
+        Assert.Equal("ES-12345678Z", Assert.Single(lector.Leer(barras, EnumBarcodeType.Enum_BarcodeType_1D_Barcode)).Value)
+        Assert.Equal("12345678Z FERNANDEZ", Assert.Single(lector.Leer(qr, EnumBarcodeType.Enum_BarcodeType_QRCode)).Value)
+        ' A scan reads only the kind of code it is asked for.
+        Assert.Empty(lector.Leer(qr, EnumBarcodeType.Enum_BarcodeType_1D_Barcode))
+        Imaging.ReleaseGdPictureImage(barras)
+        Imaging.ReleaseGdPictureImage(qr)
     End Sub
 
     <Fact>
