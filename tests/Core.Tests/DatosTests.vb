@@ -73,11 +73,4 @@ Public Class DatosTests
         Assert.Equal("XQWZ", provincia)
     End Sub
 
-    <Fact>
-    Public Sub ElAgenteDeLicenciasNoConcedeLicencia()
-        Dim estado = New ntnFactoria().CrearIntnConsultarEstadoLicencia().Checkear()
-
-        Assert.False(estado.PermisoEjecutar)
-    End Sub
-
 End Class

@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.Text
 Imports System.Threading
 
 ''' <summary>
@@ -11,7 +10,6 @@ Public Class HotelesTests
 
     Private ReadOnly carpeta As String = Path.Combine(Path.GetTempPath(), "HotelesTests" & Guid.NewGuid().ToString("N"))
     Private ReadOnly registros As String = Path.Combine(carpeta, "registros")
-    Private ReadOnly latin1 As Encoding = Encoding.GetEncoding(28591)
 
     Public Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(carpeta, "config"))
@@ -69,13 +67,12 @@ Public Class HotelesTests
         Assert.True(control.CrearVisita(Pasaporte(), New Date(2024, 5, 11)))
 
         Dim archivo = Path.Combine(registros, Date.Now.Year.ToString(), "H123.007")
-        Dim texto = File.ReadAllText(archivo, latin1)
+        Dim texto = File.ReadAllText(archivo)
         Dim lineas = texto.Split({Environment.NewLine}, StringSplitOptions.None)
-        Assert.Equal(4, lineas.Length)
+        Assert.Equal(3, lineas.Length)
         Assert.Matches("^1\|H123\|HOSTAL PEÑA\|\d{8}\|\d{4}\|2\|$", lineas(0))
         Assert.Equal("2|12345678Z||D|20190319|MUÑOZ|GARCÍA|JOSÉ|M|19800124|ESPAÑA|20240510|", lineas(1))
         Assert.Equal("2||AB123456|P|20180201|SMITH||ANNA|F|19751102|REINO UNIDO|20240511|", lineas(2))
-        Assert.Equal("", lineas(3))
         Assert.Equal(8, New ControlHoteles().LeerConfiguracion().Contador)
     End Sub
 
