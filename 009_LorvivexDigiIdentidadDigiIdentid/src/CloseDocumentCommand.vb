@@ -13,7 +13,7 @@ Public Class CloseDocumentCommand
         End If
         Dim main As Main = parameter
 
-        Return (main.DocumentoAbierto = True)
+        Return (main.DocumentoAbierto = 1)
 
     End Function
 

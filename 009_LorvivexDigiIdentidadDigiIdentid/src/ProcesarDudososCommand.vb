@@ -99,7 +99,7 @@ Public Class ProcesarDudososCommand
             main.bEstoyProcesandoDesdeEscaner = False
 
             'si hay documento abierto lo cerramos
-            If main.DocumentoAbierto = True Then
+            If main.DocumentoAbierto = 1 Then
                 ' The open document is closed before DigiIdentidad is replaced below.
                 main.CerrarDocumento()
             End If
@@ -164,7 +164,7 @@ Public Class ProcesarDudososCommand
             main.bEstoyProcesandoDesdeEscaner = False
 
             'si hay documento abierto lo cerramos
-            If main.DocumentoAbierto = True Then
+            If main.DocumentoAbierto = 1 Then
                 main.CerrarDocumento()
             End If
 

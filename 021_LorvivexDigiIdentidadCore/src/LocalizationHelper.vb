@@ -85,7 +85,7 @@ Friend Class LocalizationHelper
             ' Case-insensitive prefix test, so "en", "EN-US" and "en-GB" all select English.
             ' GetLocalizacion must not return Nothing, or ToUpper throws.
             Case LeerLocalizacion.ToUpper.StartsWith("EN")
-                TextoLocalizado = IIf(EngDictionary.ContainsKey(TextoAPasar), EngDictionary(TextoAPasar), TextoAPasar)
+                TextoLocalizado = If(EngDictionary.ContainsKey(TextoAPasar), EngDictionary(TextoAPasar), TextoAPasar)
             Case Else
                 TextoLocalizado = TextoAPasar
         End Select

@@ -129,7 +129,12 @@ Public Class LecturaTests
         escritor.Format = ZXing.BarcodeFormat.CODE_128
         Dim barras = Imaging.CreateGdPictureImageFromBitmap(escritor.Write("ES-12345678Z"))
         escritor.Format = ZXing.BarcodeFormat.QR_CODE
-        Dim qr = Imaging.CreateGdPictureImageFromBitmap(escritor.Write("12345678Z FERNANDEZ"))
+        ' The QR code alone on an A4 page at 300 dpi, as a scanned sheet gives it.
+        Dim pagina = Entorno.Pagina(2480, 3508, Color.White)
+        Using g = Graphics.FromImage(pagina), codigo = escritor.Write("12345678Z FERNANDEZ")
+            g.DrawImage(codigo, New Rectangle(900, 1500, codigo.Width, codigo.Height))
+        End Using
+        Dim qr = Imaging.CreateGdPictureImageFromBitmap(pagina)
 
         Assert.Equal("ES-12345678Z", Assert.Single(lector.Leer(barras, EnumBarcodeType.Enum_BarcodeType_1D_Barcode)).Value)
         Assert.Equal("12345678Z FERNANDEZ", Assert.Single(lector.Leer(qr, EnumBarcodeType.Enum_BarcodeType_QRCode)).Value)

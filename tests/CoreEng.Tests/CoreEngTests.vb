@@ -71,6 +71,15 @@ Public Class CoreEngTests
     End Sub
 
     <Fact>
+    Public Sub ALicenceTextWithNoEnglishEntryComesBackUnchanged()
+        ' The factory switches the engine to English; a licence refusal's text has no English entry.
+        Dim fabrica As New ntnFactory()
+        Dim motor As New Resultado With {.Codigo = EResultado.LicenseProblem, .Texto = "El Usuario ha cancelado el proceso de Registro"}
+
+        Assert.Equal("El Usuario ha cancelado el proceso de Registro", New Result(motor).Text)
+    End Sub
+
+    <Fact>
     Public Sub TheLicenceCheckerReportsTheRefusal()
         Dim registro = Entorno.RegistroAgente(Entorno.Carpeta)
         Dim preguntas = Function() If(File.Exists(registro), File.ReadAllLines(registro).Count(Function(l) l.Contains("HaveIRight")), 0)

@@ -97,6 +97,7 @@ Namespace Global.Lorvivex.BarcodeReader
             Dim lector As New ZXing.BarcodeReader()
             lector.AutoRotate = True
             lector.Options.PossibleFormats = Formatos(Tipo)
+            lector.Options.TryHarder = True
             lector.Options.UseCode39ExtendedMode = Not _Desactivados.Contains(EnumBarcode1DFormat.Enum_Barcode_1D_Format_CODE_39_EXTENDED)
 
             Dim respuestas As New List(Of IBarcodeResponse)
