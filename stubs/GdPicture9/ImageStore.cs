@@ -247,11 +247,11 @@ namespace GdPicture9
             }
             try
             {
-                BitmapData bd = b.LockBits(area, ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb);
+                BitmapData bd = b.LockBits(r, ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb);
                 try
                 {
                     for (int y = 0; y < h; y++)
-                        Marshal.Copy(IntPtr.Add(bd.Scan0, y * bd.Stride), p.D, y * w * 4, w * 4);
+                        Marshal.Copy(IntPtr.Add(bd.Scan0, (area.Y + y) * bd.Stride + left * 4), p.D, y * w * 4, w * 4);
                 }
                 finally { b.UnlockBits(bd); }
             }

@@ -70,7 +70,8 @@ Public Class LectorCMC7Tests
     Public Sub UnaTiraSeLeeConSusCampos()
         Dim l As LectorCMC7 = Lector()
         ConfigurarComo021(l)
-        Dim lectura = l.LeerLinea(Tira(), True)
+        Dim imagen As Integer = Tira()
+        Dim lectura = l.LeerLinea(imagen, True)
 
         Assert.False(lectura.Error)
         Assert.Equal("«12345678" & "0049«" & "*1500" & "20123456789" & "7025/", lectura.RawRead)
@@ -84,6 +85,8 @@ Public Class LectorCMC7Tests
         Assert.Equal("7", lectura.DCAccountNumber)
         Assert.Equal(EnumCheckType.CurrentAccount, lectura.EnumCheckType)
         Assert.Equal("5", lectura.DCIdentificationCode)
+        ' Read again, as on a re-read: the first read must have left the strip as it was.
+        Assert.Equal(lectura.RawRead, l.LeerLinea(imagen, True).RawRead)
     End Sub
 
     <Fact>
