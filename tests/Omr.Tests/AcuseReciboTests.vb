@@ -10,8 +10,10 @@ Public Class AcuseReciboTests
         If Directory.Exists(_carpeta) Then Directory.Delete(_carpeta, True)
     End Sub
 
+    ' The shipped models, copied to the output's AcuseRecibo folder, read as 021 reads them.
     Private Shared Function Modelo(omr As OMR, id As String) As AcuseRecibo
-        Dim m = omr.GetKnowModels().Single(Function(f) f.Id = id)
+        omr.DataDirectory = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AcuseRecibo")
+        Dim m = omr.LoadModels().Single(Function(f) f.Id = id)
         ' The data that the user gives before scanning; ValidarAcuseRecibo requires them.
         m.FechaResultado = New Date(2024, 3, 1)
         m.FechaEscaneo = New Date(2024, 3, 4)

@@ -107,7 +107,7 @@ Namespace DigiIdentidad.OMR.Acuses
 
         Protected _columnaIzquierda As List(Of Casilla)
 
-        Public ReadOnly Property ColumnaIzquierda As List(Of Casilla)
+        <XmlIgnore()> Public ReadOnly Property ColumnaIzquierda As List(Of Casilla)
             Get
                 If _columnaIzquierda Is Nothing Then
                     ' Computed on first read and cached. Replacing Casillas afterwards does not
@@ -123,7 +123,7 @@ Namespace DigiIdentidad.OMR.Acuses
 
         Protected _columnaDerecha As List(Of Casilla)
 
-        Public ReadOnly Property ColumnaDerecha As List(Of Casilla)
+        <XmlIgnore()> Public ReadOnly Property ColumnaDerecha As List(Of Casilla)
             Get
                 If _columnaDerecha Is Nothing Then
                     ' Same as the left column, but with the second-visit types AusenteReparto2 and
