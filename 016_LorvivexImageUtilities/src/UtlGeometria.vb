@@ -145,6 +145,12 @@ Public Class UtlGeometria
             Dim p1 As Point = PointsCloud.GetCenterOfGravity(puntos.Where(Function(p) p.Y <= centroGravedad.Y))
             Dim p2 As Point = PointsCloud.GetCenterOfGravity(puntos.Where(Function(p) p.Y >= centroGravedad.Y))
 
+            ' Ends with equal Y are pushed one unit apart, as X is in the horizontal branch.
+            If p1.Y = p2.Y Then
+                p1.Y -= 1
+                p2.Y += 1
+            End If
+
             r = New LineSegment(p1, p2)
 
         End If

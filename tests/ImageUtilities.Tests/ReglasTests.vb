@@ -38,6 +38,20 @@ Public Class ReglasTests
         Assert.InRange(esquinas.Esquina21.DistanceTo(verdaderas(3)), 0, 2)
     End Sub
 
+    ''' <summary>
+    ''' Edge points all on one row, split by Y: both halves have the same centre, so its ends are
+    ''' pushed one unit apart on Y, as ends with equal X are when splitting by X.
+    ''' </summary>
+    <Fact>
+    Public Sub CalcularRectaMedia_PuntosEnUnaFilaDivididosPorY_DaLaVerticalPorSuCentro()
+        Dim puntos As New List(Of IntPoint) From {New IntPoint(5, 10), New IntPoint(9, 10)}
+
+        Dim recta = ImageUtilitiesFactory.NewUtlGeometria().CalcularRectaMedia(puntos, False)
+
+        Assert.True(recta.IsVertical)
+        Assert.Equal(7.0F, recta.Intercept)
+    End Sub
+
     <Fact>
     Public Sub IdentificarEnMm_ReconoceElTamañoEnCualquierOrientacionYRechazaElExceso()
         Dim conf As New Config()
