@@ -4,6 +4,7 @@ namespace Lorvivex.ImageUtilities.Configuracion
     /// Settings for grouping pixels into points of interest. The setters do no range checking, so
     /// any int or float value is stored as given.
     /// </summary>
+    [System.Serializable]
     public class AgruparPixels
     {
         [System.Diagnostics.DebuggerBrowsable(System.Diagnostics.DebuggerBrowsableState.Never)]

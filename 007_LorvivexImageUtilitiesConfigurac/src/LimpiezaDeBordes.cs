@@ -4,6 +4,7 @@ namespace Lorvivex.ImageUtilities.Configuracion
     /// Settings for removing dark bands along the image borders. Two of the values are fractions
     /// and two are pixel counts.
     /// </summary>
+    [System.Serializable]
     public class LimpiezaDeBordes
     {
         [System.Diagnostics.DebuggerBrowsable(System.Diagnostics.DebuggerBrowsableState.Never)]

@@ -8,6 +8,7 @@ namespace Lorvivex.ImageUtilities.Configuracion
     /// <summary>
     /// Settings applied when preparing the image before points of interest are searched for.
     /// </summary>
+    [Serializable]
     public class PrepararImagen
     {
         public enum FiltroPrevioEnum

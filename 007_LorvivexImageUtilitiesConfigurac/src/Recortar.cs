@@ -4,6 +4,7 @@ namespace Lorvivex.ImageUtilities.Configuracion
     /// Cropping settings. The constructor sets each default, and the setters store any value
     /// unchecked.
     /// </summary>
+    [System.Serializable]
     public class Recortar
     {
         [System.Diagnostics.DebuggerBrowsable(System.Diagnostics.DebuggerBrowsableState.Never)]
