@@ -24,21 +24,20 @@ Friend Class BuscadorLineasBase
             ' Works on a black-and-white clone so the search never alters the caller's image. Only
             ' the optional preview lines are drawn on the original.
             _PicImaging.FxBlackNWhite(_ClonImage)
-            ' Despite its name, this holds the image height.
-            Dim _AnchoTotalImagen As Integer = _PicImaging.GetHeight(_PunteroAImagen)
+            Dim _AltoTotalImagen As Integer = _PicImaging.GetHeight(_PunteroAImagen)
             Dim _LargoTotalImagen As Integer = _PicImaging.GetWidth(_PunteroAImagen)
 
             Dim _BordeSuperior As Integer = 9
             Dim _BordeInferior As Integer = 9
             ' Rows closer than MinAltoCaracter to the top or bottom edge are skipped, unless the
             ' image is too short for that margin, in which case 9 is used.
-            If _AnchoTotalImagen > InfoCaracter.MinAltoCaracter * 2 Then
+            If _AltoTotalImagen > InfoCaracter.MinAltoCaracter * 2 Then
                 _BordeSuperior = InfoCaracter.MinAltoCaracter
                 _BordeInferior = InfoCaracter.MinAltoCaracter
             End If
-            LineaBase = BuscarLineaBaseBusqueda(_AnchoTotalImagen, _LargoTotalImagen, _BordeSuperior, _BordeInferior)
+            LineaBase = BuscarLineaBaseBusqueda(_AltoTotalImagen, _LargoTotalImagen, _BordeSuperior, _BordeInferior)
             LineaBaseAlta = BuscarLineaBaseAlta(LineaBase, _LargoTotalImagen)
-            LineaBaseBaja = BuscarLineaBaseBaja(LineaBase, _LargoTotalImagen, _AnchoTotalImagen)
+            LineaBaseBaja = BuscarLineaBaseBaja(LineaBase, _LargoTotalImagen, _AltoTotalImagen)
 
             ' When the band found is thinner than MaxAltoCaracter, it is replaced by
             ' MaxAltoCaracter rows on each side of the baseline; for example, a baseline at 40
@@ -47,7 +46,7 @@ Friend Class BuscadorLineasBase
                 LineaBaseAlta = LineaBase - InfoCaracter.MaxAltoCaracter
                 LineaBaseBaja = LineaBase + InfoCaracter.MaxAltoCaracter
                 If LineaBaseAlta < 1 Then LineaBaseAlta = 1
-                If LineaBaseBaja > _AnchoTotalImagen Then LineaBaseBaja = _AnchoTotalImagen - 1
+                If LineaBaseBaja > _AltoTotalImagen Then LineaBaseBaja = _AltoTotalImagen - 1
             End If
 
 
