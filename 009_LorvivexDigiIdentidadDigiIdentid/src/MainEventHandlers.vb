@@ -1,4 +1,4 @@
-' Delegates of the window's shared events (Main.xaml.vb). Main.7 raises them with no arguments and
+' Delegates of the window's shared events (Main.xaml.vb). Main.RotacionPerfilesLicencia raises them with no arguments and
 ' handles them with parameterless subs.
 Public Delegate Sub ListaPerfilesActualizadaEventHandler()
 Public Delegate Sub NoEjecutarPasaporteEventHandler()
