@@ -282,13 +282,13 @@ Public Class ControlHoteles
         reg.CodigoDeEstablecimiento = Configuracion.CodigoHotel
         Dim TimeStamp = Date.Now
 
-        Dim milestone = TimeStamp.Month.ToString
-        If milestone.Length = 1 Then milestone = "0" & milestone
+        Dim mes = TimeStamp.Month.ToString
+        If mes.Length = 1 Then mes = "0" & mes
 
         Dim day = TimeStamp.Day.ToString
         If day.Length = 1 Then day = "0" & day
 
-        reg.FechaConfeccionFichero = TimeStamp.Year.ToString + milestone + day
+        reg.FechaConfeccionFichero = TimeStamp.Year.ToString + mes + day
 
         Dim hora = TimeStamp.Hour.ToString
         If hora.Length = 1 Then hora = "0" & hora
@@ -336,15 +336,15 @@ Public Class ControlHoteles
 
         Dim TimeStamp = Date.Now
 
-        Dim milestone = TimeStamp.Month.ToString
-        If milestone.Length = 1 Then milestone = "0" & milestone
+        Dim mes = TimeStamp.Month.ToString
+        If mes.Length = 1 Then mes = "0" & mes
 
         Dim day = TimeStamp.Day.ToString
         If day.Length = 1 Then day = "0" & day
 
         ' Date and time are refreshed on every rewrite, so the header shows when the last guest
         ' was added, not when the file was created.
-        CabeceraModificada.FechaConfeccionFichero = TimeStamp.Year.ToString + milestone + day
+        CabeceraModificada.FechaConfeccionFichero = TimeStamp.Year.ToString + mes + day
 
         Dim hora = TimeStamp.Hour.ToString
         If hora.Length = 1 Then hora = "0" & hora
