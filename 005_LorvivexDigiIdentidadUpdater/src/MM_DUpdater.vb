@@ -53,13 +53,13 @@ Public Module MM_DUpdater
 
                 ' The installer sits in the agent's per-user folder, beside that user's Updater.xml: once
                 ' deleted, the agent rebuilds it from the new version's template (with its VERSION).
-                Dim PathMyClassExe As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(PathInstaller), "Updater.xml")
-                File.Delete(PathMyClassExe)
+                Dim PathUpdaterXml As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(PathInstaller), "Updater.xml")
+                File.Delete(PathUpdaterXml)
 
                 If SolicitarUpdate Then
                     If Restart Then
-                        Dim MyClassSistemaPath As String = PathSistema & "\Lorvivex.DigiIdentidad.DigiIdentidad.exe"
-                        Process.Start(MyClassSistemaPath)
+                        Dim PathDigiIdentidadExe As String = PathSistema & "\Lorvivex.DigiIdentidad.DigiIdentidad.exe"
+                        Process.Start(PathDigiIdentidadExe)
                     End If
                 End If
             End If
