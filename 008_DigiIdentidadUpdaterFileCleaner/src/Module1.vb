@@ -15,11 +15,11 @@ Module Module1
         ElseIf Directory.Exists(rootPathXP) Then
             ' Only the last folder name of this user's AppData path is kept, then reused under
             ' every profile.
-            Dim yourself = New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)).Name
+            Dim appDataFolderName = New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)).Name
             ' The leading backslash joins locationXP to the folder name. On its own, Path.Combine
             ' would treat it as rooted and drop the profile path.
-            locationXP = yourself & locationXP
-            Console.WriteLine("He obtenido --> {0}", yourself)
+            locationXP = appDataFolderName & locationXP
+            Console.WriteLine("He obtenido --> {0}", appDataFolderName)
             operation(rootPathXP, locationXP)
         Else
             Console.WriteLine("No se ha podido encontrar el directorio por defecto de usuarios no voy a a hacer nada!")
@@ -29,9 +29,9 @@ Module Module1
 
 
     Public Sub operation(rootPath As String, location As String)
-        Dim fileNames = System.IO.Directory.GetDirectories(rootPath)
+        Dim userFolders = System.IO.Directory.GetDirectories(rootPath)
         Dim fileName As String
-        For Each dir In fileNames
+        For Each dir In userFolders
 
             fileName = Path.Combine(dir.ToString, location, "Updater.xml")
             If File.Exists(fileName) Then
