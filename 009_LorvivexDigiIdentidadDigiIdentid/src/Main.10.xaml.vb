@@ -1,5 +1,0 @@
-Partial Class Main
-    Inherits System.Windows.Controls.Ribbon.RibbonWindow
-
-
-End Class
