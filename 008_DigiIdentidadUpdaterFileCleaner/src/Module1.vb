@@ -33,7 +33,7 @@ Module Module1
         Dim fileName As String
         For Each dir In userFolders
 
-            fileName = Path.Combine(dir.ToString, location, "Updater.xml")
+            fileName = Path.Combine(dir, location, "Updater.xml")
             If File.Exists(fileName) Then
                 Try
                     Console.WriteLine(String.Format("Voy a borrar --> {0}", fileName))
