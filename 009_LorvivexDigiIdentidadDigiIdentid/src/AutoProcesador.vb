@@ -231,10 +231,6 @@ Public Class AutoProcesador
 
     Public Function CrearMensajeAutoProcesar(ByVal ResultadoAutoProcesar As ResultadoAutoProcesar)
 
-        '11192 - Descripción de la incidencia:
-        '        "AutoProcesados: " cuando realmente son " de autoprocesados".
-        '        " a carpeta de dudosos" se lee mal, debería ser "Movidos aotra 
-        '        carpeta de dudosos"
         Dim AutoprocesadosExito As String = LocalizeResources.GetString(ResourceKeys.AutoProcesarExito)
         Dim AutoprocesadosMovidos As String = LocalizeResources.GetString(ResourceKeys.AutoProcesarMovidos)
         Dim AutoprocesadosValidar As String = LocalizeResources.GetString(ResourceKeys.AutoProcesarValidar)
