@@ -117,7 +117,7 @@ Public Class ntnActualizador
     Public Function ObtenerArchivoActualizacion() As String
 
         Dim sNombreArch As String
-        Dim sDirectorioComun As String
+        Dim sArchivoComun As String
         'verificar si la ruta 1 tiene permisos en el xml
         Try
             ' Privileged users edit the shared file itself. Everyone else keeps a per-user
@@ -129,7 +129,7 @@ Public Class ntnActualizador
                 'sacar la ruta personal del usuario xml
                 sNombreArch = System.IO.Path.Combine(DirectorioConfiguracionUsuario, C_ArchivoActualizacion)
                 'sacar los datos del xml común
-                sDirectorioComun = System.IO.Path.Combine(DirectorioConfiguracionComun, C_ArchivoActualizacion)
+                sArchivoComun = System.IO.Path.Combine(DirectorioConfiguracionComun, C_ArchivoActualizacion)
 
                 ' Empty means the value was not found in the shared file.
                 ' sustituirDatosXMLConf skips empty values, so a missing shared file leaves
@@ -144,7 +144,7 @@ Public Class ntnActualizador
                 Dim versionX As String = String.Empty
 
                 'obtenerlos datos de la ruta común
-                obtenerDatosXMLConf(sDirectorioComun, xmlX, webX, nombreX, ultimaX, rutaX, esperaX, maximoX, versionX)
+                obtenerDatosXMLConf(sArchivoComun, xmlX, webX, nombreX, ultimaX, rutaX, esperaX, maximoX, versionX)
                 'ponerlos en la nueva ruta
                 sustituirDatosXMLConf(sNombreArch, xmlX, webX, nombreX, ultimaX, rutaX, esperaX, maximoX, versionX)
 
