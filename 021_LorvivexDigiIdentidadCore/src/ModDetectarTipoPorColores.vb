@@ -184,7 +184,6 @@ Module ModDetectarTipoPorColores
             Case ntnTipoCarasDocumento.IDBulgariaAntiguoCaraA, ntnTipoCarasDocumento.IDBulgariaAntiguoCaraB
                 TipoDocumentoPorCara = ntnTipoDocumento.Extranjero
 
-                '# Tarea 2326
                 '----------------------------------------------------------------------
             Case ntnTipoCarasDocumento.NIEEstudianteCaraA, ntnTipoCarasDocumento.NIEEstudianteCaraB
                 ' Student NIE faces are reported as plain NIE. Only the face stored in
@@ -206,7 +205,6 @@ Module ModDetectarTipoPorColores
                 TipoDocumentoPorCara = ntnTipoDocumento.Extranjero
 
 
-                '# Tarea 2326
             Case Else
 
                 ' Unlisted faces return the Desconocido set on entry. The assignment to the ByVal
