@@ -27,8 +27,7 @@ Public Class ClsUtlEstadist : Implements IUtlEstadist
 
         ' Keeps values within media ± k·stdDev, inclusive. For 1,2,3,10 the mean is 4 and the
         ' stdDev 4.08, so k = 1 keeps 1,2,3 and returns 2. If nothing is kept, Average throws.
-        Dim result = valores.Where(Function(valor) valor >= media_ - intervaloStdDev * stdDev_ And valor <= media_ + intervaloStdDev * stdDev_).Average()
-        Return result
+        Return valores.Where(Function(valor) valor >= media_ - intervaloStdDev * stdDev_ And valor <= media_ + intervaloStdDev * stdDev_).Average()
     End Function
 
     Public Function StdDev(valores() As Single) As Single Implements IUtlEstadist.StdDev
@@ -53,9 +52,7 @@ Public Class ClsUtlEstadist : Implements IUtlEstadist
         Next
 
         ' Divides by n - 1, giving the sample standard deviation.
-        Dim stdDev_ As Single = CSng(Math.Sqrt(AcumuladorDiferenciasMedia / (num_puntos - 1)))
-
-        Return stdDev_
+        Return CSng(Math.Sqrt(AcumuladorDiferenciasMedia / (num_puntos - 1)))
     End Function
 
 End Class

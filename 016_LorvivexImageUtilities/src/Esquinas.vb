@@ -120,8 +120,7 @@ Public Class Esquinas
         ' en orden de las agujas del reloj
         Dim puntosX = Me.ToListClockOrder()
         Dim textos = From punto As IntPoint In puntosX Select "(" & punto.ToString() & ")"
-        Dim retorno As String = "{" & String.Join(", ", textos) & "}"
-        Return retorno
+        Return "{" & String.Join(", ", textos) & "}"
     End Function
 
     'Desplaza cada una de las esquinas por un offset y devuelve las esquinas desplazadas. No modifica las esquinas originales que llaman al método.
