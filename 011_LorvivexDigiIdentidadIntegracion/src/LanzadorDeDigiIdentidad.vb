@@ -7,7 +7,7 @@ Public Class LanzadorDeDigiIdentidad
         ' so the user gets a message rather than an exception from Process.Start.
         If Not String.IsNullOrEmpty(pathDigiIdentidad) Then
             ' Unquoted, "Comando Archivo" reaches the application as two arguments.
-            Dim myProcess = Process.Start(pathDigiIdentidad, "Comando Archivo")
+            Process.Start(pathDigiIdentidad, "Comando Archivo")
         Else
             MsgBox("No se pudo localizar la ruta de DigiIdentidad")
         End If
@@ -15,7 +15,7 @@ Public Class LanzadorDeDigiIdentidad
 
     Public Sub LanzarComandoDesdeEscaner(pathDigiIdentidad As String)
         If Not String.IsNullOrEmpty(pathDigiIdentidad) Then
-            Dim myProcess = Process.Start(pathDigiIdentidad, "Comando Escaner")
+            Process.Start(pathDigiIdentidad, "Comando Escaner")
         Else
             MsgBox("No se pudo localizar la ruta de DigiIdentidad")
         End If
