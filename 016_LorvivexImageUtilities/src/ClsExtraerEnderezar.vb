@@ -95,7 +95,7 @@ Public Class ClsExtraerEnderezar
 
         End Select
         '-----------------------------------
-        If CType(anguloRotarClockWise, Single) = 0 Then
+        If anguloRotarClockWise = 0 Then
 
             Dim bordes As IBordes = ImageUtilitiesFactory.NewBordes(esquinas)
             ' With no rotation, the crop starts at Esquina11 and takes the top and left edge
