@@ -409,8 +409,8 @@ Module ModOCR
                             oGdPictureImaging.ResetROI()
                             ' Seteo de variable con parametros del mazimo aproximado a la información del dni
                             Dim t As Integer = 0
-                            Dim w1 As Integer = 0
-                            Dim w2 As Integer = 0
+                            Dim l As Integer = 0
+                            Dim w As Integer = 0
                             Dim h As Integer = 0
 
                             ' Top band for the birthplace retry: top 5, height = height / 7, left
@@ -418,9 +418,9 @@ Module ModOCR
                             ' gives ROI (250, 5, 745, 100), which ends 5 px before the right edge.
                             t = 5
                             h = Int(oGdPictureImaging.GetHeight(lID) / 7)
-                            w1 = Int(oGdPictureImaging.GetWidth(lID) / 4)
+                            l = Int(oGdPictureImaging.GetWidth(lID) / 4)
 
-                            w2 = oGdPictureImaging.GetWidth(lID) - w1 - 5
+                            w = oGdPictureImaging.GetWidth(lID) - l - 5
 
                             'Pintamos la imagen en Blanco y Negro y luego contraste para poder verla mejor.
                             oGdPictureImaging.FxStretchContrast(lID)
@@ -432,7 +432,7 @@ Module ModOCR
 
 
                             'Obtenemos el datos de la imagen por OCR
-                            oGdPictureImaging.SetROI(w1, t, w2, h)
+                            oGdPictureImaging.SetROI(l, t, w, h)
 
                             StROCRLecturaCaraA = ""
                             ReDim arrOCRCaraA(0)
@@ -538,16 +538,16 @@ Module ModOCR
                             oGdPictureImaging.ResetROI()
                             ' Seteo de variable con parametros del mazimo aproximado a la información del dni
                             Dim t As Integer = 0
-                            Dim w1 As Integer = 0
-                            Dim w2 As Integer = 0
+                            Dim l As Integer = 0
+                            Dim w As Integer = 0
                             Dim h As Integer = 0
 
                             t = 5
                             ' The same top band as for the first image, computed from this clone.
                             h = Int(oGdPictureImaging.GetHeight(iLID2) / 7)
-                            w1 = Int(oGdPictureImaging.GetWidth(iLID2) / 4)
+                            l = Int(oGdPictureImaging.GetWidth(iLID2) / 4)
 
-                            w2 = oGdPictureImaging.GetWidth(iLID2) - w1 - 5
+                            w = oGdPictureImaging.GetWidth(iLID2) - l - 5
 
                             'Pintamos la imagen en Blanco y Negro y luego contraste para poder verla mejor.
                             oGdPictureImaging.FxStretchContrast(iLID2)
@@ -556,7 +556,7 @@ Module ModOCR
 
 
                             'Obtenemos el datos de la imagen por OCR
-                            oGdPictureImaging.SetROI(w1, t, w2, h)
+                            oGdPictureImaging.SetROI(l, t, w, h)
 
                             StROCRLecturaCaraA = ""
                             ReDim arrOCRCaraA(0)

@@ -859,10 +859,10 @@ Friend Module ModOCReDNI40
             ' Reached only when the names differ, the current one is not in the dictionary and
             ' the candidate is letters only; both readings get a confidence and the higher one
             ' wins.
-            Dim obj As New NombresPropios_TomaDecisiones(ResDocIdentidad)
-            obj.AsignarConfianza_NombrePropioBis()
-            Dim obj2 As New NombresPropios_TomaDecisiones(SegundoDocIdentidad)
-            obj2.AsignarConfianza_NombrePropioBis()
+            Dim oNombresResDoc As New NombresPropios_TomaDecisiones(ResDocIdentidad)
+            oNombresResDoc.AsignarConfianza_NombrePropioBis()
+            Dim oNombresSegundoDoc As New NombresPropios_TomaDecisiones(SegundoDocIdentidad)
+            oNombresSegundoDoc.AsignarConfianza_NombrePropioBis()
             ' On equal confidence the candidate wins when it is at least as long.
             If ResDocIdentidad.NombrePropioConfianza = SegundoDocIdentidad.NombrePropioConfianza Then
                 If ResDocIdentidad.NombrePropioBis.Length <= SegundoDocIdentidad.NombrePropioBis.Length Then
