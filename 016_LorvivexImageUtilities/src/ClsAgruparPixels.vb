@@ -304,24 +304,24 @@ lblSalirYAgruparlo:
                 If binBitmap.Pixels(xi, yi) <> PixelBinaryEnum.Blanco Then
                     ' **** AGRUPADO DE PIXELS **** 
                     Dim primerosAdherentes = _utlRaster.ApplyOffset(primerosY, xi, yi).Where(Function(d) Not (d.X = xi And d.Y = yi) AndAlso d.X >= 0 AndAlso d.X < imWidth AndAlso d.Y >= 0 AndAlso d.Y < imHeight AndAlso binBitmap.Pixels(d.X, d.Y) <> PixelBinaryEnum.Blanco).ToList()
-                    Dim asdf As List(Of Integer) = New List(Of Integer)
+                    Dim gruposVecinos As List(Of Integer) = New List(Of Integer)
                     primerosAdherentes.ForEach(
                         Sub(p)
-                            If elementos(p.X, p.Y) <> 0 AndAlso Not asdf.Contains(elementos(p.X, p.Y)) Then
-                                asdf.Add(elementos(p.X, p.Y))
+                            If elementos(p.X, p.Y) <> 0 AndAlso Not gruposVecinos.Contains(elementos(p.X, p.Y)) Then
+                                gruposVecinos.Add(elementos(p.X, p.Y))
                             End If
                         End Sub
                     )
 
-                    Select Case asdf.Count
+                    Select Case gruposVecinos.Count
                         Case 0
                             elementos(xi, yi) = indiceUltimoGrupo
                             lista(indiceUltimoGrupo).Add(New IntPoint(xi, yi))
                             indiceUltimoGrupo += 1
                             lista.Add(indiceUltimoGrupo, New List(Of IntPoint))
                         Case 1
-                            elementos(xi, yi) = asdf.First()
-                            lista(asdf.First()).Add(New IntPoint(xi, yi))
+                            elementos(xi, yi) = gruposVecinos.First()
+                            lista(gruposVecinos.First()).Add(New IntPoint(xi, yi))
 
                         ' Several labeled neighbors means this pixel bridges separate
                         ' clusters. Every other cluster is relabeled to the first one and its
@@ -329,11 +329,11 @@ lblSalirYAgruparlo:
                         ' in lista.
                         Case Else ' Desagrupo primer nivel en varios posiblemente
 
-                            Dim pp As Integer = asdf.First()
+                            Dim pp As Integer = gruposVecinos.First()
                             elementos(xi, yi) = pp
                             lista(pp).Add(New IntPoint(xi, yi))
 
-                            For Each pR In asdf.Where(Function(d) d <> pp)
+                            For Each pR In gruposVecinos.Where(Function(d) d <> pp)
                                 For Each x As IntPoint In lista(pR)
                                     elementos(x.X, x.Y) = pp
                                 Next

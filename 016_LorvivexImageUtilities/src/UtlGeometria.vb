@@ -513,20 +513,20 @@ Public Class UtlGeometria
             ' Borders and angles are rebuilt from rectangulo every round, because the previous
             ' round moved some of its corners.
             Dim bordes As IBordes = ImageUtilitiesFactory.NewBordes(rectangulo)
-            Dim esquinas As IAngulos = ImageUtilitiesFactory.NewAngulos(bordes)
+            Dim angulos As IAngulos = ImageUtilitiesFactory.NewAngulos(bordes)
 
-            Dim br As Line = CType(bordes.BordeSuperior, Line)                        'Borde sup.
+            Dim bs As Line = CType(bordes.BordeSuperior, Line)                        'Borde sup.
             Dim bi As Line = CType(bordes.BordeInferior, Line)                             'Borde inf.
             Dim bl As Line = CType(bordes.BordeIzquierdo, Line)                       'Borde izq.
-            Dim bs As Line = CType(bordes.BordeDerecho, Line)                              'Borde der.
+            Dim br As Line = CType(bordes.BordeDerecho, Line)                              'Borde der.
 
             ' GetAngleBetweenLines gives 0 for parallel lines, so the smaller value marks the
             ' pair nearer to parallel.
-            Dim AngulosH As Single = br.GetAngleBetweenLines(bi)    'Angulos del lado superior e inferior
-            Dim AngulosV As Single = bl.GetAngleBetweenLines(bs)    'Angulos del lado izquierdo y derecho
+            Dim AngulosH As Single = bs.GetAngleBetweenLines(bi)    'Angulos del lado superior e inferior
+            Dim AngulosV As Single = bl.GetAngleBetweenLines(br)    'Angulos del lado izquierdo y derecho
 
             'Si logro completado el cuadrado o he cortado frente a infinito salgo.
-            If (AngulosV = 0 And AngulosH = 0 And esquinas.TodosRectos(1)) OrElse contador > NumMaxIteraciones Then Exit Do
+            If (AngulosV = 0 And AngulosH = 0 And angulos.TodosRectos(1)) OrElse contador > NumMaxIteraciones Then Exit Do
 
             ' This round corrects the pair of opposite sides that is already nearer to
             ' parallel. One side of that pair is kept, and the other is rebuilt from
