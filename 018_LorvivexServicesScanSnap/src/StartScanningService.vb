@@ -311,7 +311,7 @@ Public Class StartScanningService
         dStruct.cbData = Marshal.SizeOf(ssn)
 
         ' WM_COPYDATA
-        res = ScanDllImport.SendMessage(hWnd, 74UI, 0UI, dStruct)
+        res = ScanDllImport.SendMessage(hWnd, ScanDllImport.WM_COPYDATA, 0UI, dStruct)
         Marshal.FreeCoTaskMem(dStruct.lpData)
         Return res
     End Function
@@ -328,7 +328,7 @@ Public Class StartScanningService
         dStruct.cbData = Marshal.SizeOf(ssn)
 
         ' WM_COPYDATA
-        res = ScanDllImport.SendMessage(hWnd, 74UI, 0UI, dStruct)
+        res = ScanDllImport.SendMessage(hWnd, ScanDllImport.WM_COPYDATA, 0UI, dStruct)
         Marshal.FreeCoTaskMem(dStruct.lpData)
         Return res
 
