@@ -228,7 +228,7 @@ Partial Class Main
                 End If
                 ' e.Result is set only when not cancelled. RunWorkerCompleted compares it with
                 ' EResultado.Ok to pick its branch.
-                e.Result = CType(miresultadoCOM.Codigo, Object)
+                e.Result = miresultadoCOM.Codigo
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message)

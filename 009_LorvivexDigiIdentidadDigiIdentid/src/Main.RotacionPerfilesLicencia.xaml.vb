@@ -112,8 +112,8 @@ Partial Public Class Main
 
         ' The split button takes the picked item's label and image, so it shows the current
         ' document type.
-        DirectCast(BtnObtenerTipoDOCSplit, System.Windows.Controls.Ribbon.RibbonMenuButton).Label = src.Label
-        DirectCast(BtnObtenerTipoDOCSplit, System.Windows.Controls.Ribbon.RibbonMenuButton).LargeImageSource = src.LargeImageSource
+        BtnObtenerTipoDOCSplit.Label = src.Label
+        BtnObtenerTipoDOCSplit.LargeImageSource = src.LargeImageSource
         ' CInt of a missing Tag gives 0. Each document-type button needs an integer Tag.
         LeerTipoDocEspecifico = CInt(src.Tag)
         EstablecerLabelBotonOCR(LeerTipoDocEspecifico)

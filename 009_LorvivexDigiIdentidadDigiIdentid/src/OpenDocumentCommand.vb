@@ -42,7 +42,7 @@ Public Class OpenDocumentCommand
 
                 ' Activa el dialogo para determinar que quiere abrir.
 
-                If String.IsNullOrEmpty(DirectCast(ventanaPrincipal.TxtBuscar, TextBox).Text) AndAlso String.IsNullOrEmpty(DirectCast(ventanaPrincipal.TxtBuscarQuickAccestoolBar, TextBox).Text) Then
+                If String.IsNullOrEmpty(ventanaPrincipal.TxtBuscar.Text) AndAlso String.IsNullOrEmpty(ventanaPrincipal.TxtBuscarQuickAccestoolBar.Text) Then
 
                     Dim dlg As New System.Windows.Forms.OpenFileDialog()
                     dlg.Filter = "Datos XML (*.*)|*.xml"
@@ -55,13 +55,13 @@ Public Class OpenDocumentCommand
                     End If
                 Else
                     ' Debemos buscar tanto en el acceso rapido como en el texto en el cuadro de buscar del cuberto ribbon.
-                    Dim numero = DirectCast(ventanaPrincipal.TxtBuscar, TextBox).Text
+                    Dim numero = ventanaPrincipal.TxtBuscar.Text
 
                     ' Compatibilidad con aplicacion anterior
                     If String.IsNullOrEmpty(numero) Then
                         ' The ribbon box wins when both boxes hold text. The toolbar box is read
                         ' only when the ribbon box is empty.
-                        numero = DirectCast(ventanaPrincipal.TxtBuscarQuickAccestoolBar, TextBox).Text
+                        numero = ventanaPrincipal.TxtBuscarQuickAccestoolBar.Text
                     End If
 
                     ' Surrounding spaces are trimmed before the number is turned into a path.

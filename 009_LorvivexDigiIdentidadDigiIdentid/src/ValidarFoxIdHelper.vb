@@ -26,7 +26,7 @@ Public Class ValidarFoxIdHelper
 	End Sub
 
     Public Sub AnnadirDNI(ByVal strDNI As Core.ntnDocumentoIdentidad)
-        _ListDNI.Add(CType(strDNI, IntnDocumentoIdentidad))
+        _ListDNI.Add(strDNI)
     End Sub
     Public Sub AbirURLUSerSVEDMYAPP()
         SVEDNexo.AbirURLUSerSVEDMYAPP()
