@@ -120,7 +120,7 @@ Public Class DeteccionTipos
                 If listaConfidenceSobreMinimo.Count = 0 Then
                     ' IdImageType -1 with confidence 100 means no type was identified.
                     ListaPares.Add(New MatchPairConfidenceIdImageType() With {
-                           .IdImageType = -1, .Confidence = 100})
+                           .IdImageType = ntnTipoCarasDocumento.Desconocido, .Confidence = 100})
                     Return ListaPares
                 End If
                 For Each il In listaConfidenceSobreMinimo
@@ -220,7 +220,7 @@ Public Class DeteccionTipos
         'Devolvemos un objeto confidence con IdImageType = -1 considerado como No Identificado
         If listaConfidenceSobreMinimo.Count = 0 And listaConfidenceInvertidoSobreMinimo.Count = 0 Then
             ListaPares.Add(New MatchPairConfidenceIdImageType() With {
-                           .IdImageType = -1, .Confidence = 100})
+                           .IdImageType = ntnTipoCarasDocumento.Desconocido, .Confidence = 100})
             InvertedImage = False
             Return ListaPares
         End If
