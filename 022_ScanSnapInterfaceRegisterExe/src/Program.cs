@@ -79,9 +79,9 @@ namespace ScanSnapInterfaceRegisterExe
         static void Register(RegistryKey key, string appname, string pathappname, string iniPath)
         {
             // An empty name sets the key's default value, which holds the full application path.
-            key.SetValue(string.Empty, (object)pathappname);
+            key.SetValue(string.Empty, pathappname);
             
-            key.SetValue("Config", (object)iniPath);
+            key.SetValue("Config", iniPath);
 
             // Path stores only the application's folder, e.g. C:\App\scan.exe gives C:\App.
             key.SetValue("Path", Path.GetDirectoryName(pathappname));
