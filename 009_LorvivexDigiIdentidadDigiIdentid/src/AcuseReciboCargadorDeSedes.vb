@@ -72,8 +72,7 @@ Public Class AcuseReciboCargadorDeSedes
 
   Public Function GetSedePath(nombreSede As String) As String
     ' Matches the exact folder name and returns Nothing when the office is not found.
-    Dim rutaSede As String = ListarDirectoriosDeSedes().FirstOrDefault(Function(f) Path.GetFileName(f) = nombreSede)
-    Return rutaSede
+    Return ListarDirectoriosDeSedes().FirstOrDefault(Function(f) Path.GetFileName(f) = nombreSede)
   End Function
 
 

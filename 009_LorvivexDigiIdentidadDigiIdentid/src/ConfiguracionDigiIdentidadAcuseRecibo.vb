@@ -31,8 +31,7 @@ Public Class ConfiguracionDigiIdentidadAcuseRecibo
             Return New AcuseReciboConfigVM
         End If
         ' A malformed file makes XmlSerializer throw, and nothing here catches it.
-        Dim configuracion = Serializer.XMLDeSerialize(Of AcuseReciboConfigVM)(pathDonde)
-        Return configuracion
+        Return Serializer.XMLDeSerialize(Of AcuseReciboConfigVM)(pathDonde)
     End Function
 
     ''' <summary>

@@ -22,7 +22,6 @@ Public Class ConvertidoresColores
         ' form like #FFFF0000. An unknown string throws.
         cadenaColor = ColorConverter.ConvertFromString(value.ToString())
 
-        Dim color As Color = CType(cadenaColor, Color)
-        Return color
+        Return CType(cadenaColor, Color)
     End Function
 End Class
