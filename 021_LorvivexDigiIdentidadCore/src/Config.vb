@@ -81,8 +81,7 @@ Public Class Config
 
     Public Function EscanerAbrirConfigurador() As IResultado Implements IConfig.EscanerAbrirConfigurador
         Dim twain As New obmezaTwainIdentidad(HandlerVentana)
-        Dim res As Resultado = twain.AbrirConfiguracionEscaner(False)
-        Return res
+        Return twain.AbrirConfiguracionEscaner(False)
     End Function
 
     Public Function ObtenerListaEscaneres() As IList(Of String) Implements IConfig.ObtenerListaEscaneres

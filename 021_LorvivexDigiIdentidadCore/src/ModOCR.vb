@@ -2457,8 +2457,8 @@ Module ModOCR
                     ' quadrant is read at heights of 18 to 28 px, and its MRZ lines are added to
                     ' the first reading.
                     Dim oSegmentador As New Segmentador_DNI_CaraB(oGdPictureImaging)
-                    CType(oSegmentador, ISegmentador).PunteroAImagen = lID2
-                    Dim lstCuadrantes As List(Of Cuadrante) = CType(oSegmentador, ISegmentador).Segmentar()
+                    oSegmentador.PunteroAImagen = lID2
+                    Dim lstCuadrantes As List(Of Cuadrante) = oSegmentador.Segmentar()
 
                     If lstCuadrantes.Count >= 1 Then
                         'Obtemos imagen del  cuadrante para su lectura

@@ -371,7 +371,7 @@ Friend Class Obtener_Colombiano_Pdf417
                                      oGdPictureImaging.GetHeight(Me.ImageIDOriginal) - BarcodeSizeTop - 10)
 
             Dim ScanMode As GdPicture9.BarcodePDF417ReaderScanMode
-            ScanMode = CType(GdPicture9.BarcodePDF417ReaderScanMode.BestQuality, GdPicture9.BarcodePDF417ReaderScanMode)
+            ScanMode = GdPicture9.BarcodePDF417ReaderScanMode.BestQuality
 
             'y buscamos el código de barras
             oGdPictureImaging.BarcodePDF417ReaderDoScan(Me.ImageIDOriginal, ScanMode, 1)

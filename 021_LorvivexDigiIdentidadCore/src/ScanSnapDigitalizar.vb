@@ -70,8 +70,7 @@ Friend Class ScanSnapDigitalizar
     ''' Unlike DetectarListaScanSnapEnLinea, exceptions from the service reach the caller here.
     ''' </summary>
     Public Function DetectarScanSnapEnLinea() As List(Of EnumScanSnapDevices)
-        Dim listEscanner = ScanSnap_factory.CreateInfoScanSnapService.ListAvailablesScanSnapDevices
-        Return listEscanner
+        Return ScanSnap_factory.CreateInfoScanSnapService.ListAvailablesScanSnapDevices
     End Function
 
 
