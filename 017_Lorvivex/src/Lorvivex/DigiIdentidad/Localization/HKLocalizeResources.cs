@@ -22,8 +22,7 @@ namespace Lorvivex.DigiIdentidad.Localization
         public static Image GetImage(string key)
         {
             string fullKey = String.Format(_address, key);
-            Image img = LocExtension.GetLocalizedValue<Image>(fullKey, null, null);
-            return img;
+            return LocExtension.GetLocalizedValue<Image>(fullKey, null, null);
         }
     }
 }

@@ -27,8 +27,7 @@ namespace Lorvivex.DigiIdentidad.Localization.EditorDeDiccionarios
             // "About_Label1_Text" becomes
             // "Lorvivex.DigiIdentidad.Localization:LocationSetForDictionaryEditor:About_Label1_Text".
             string fullKey = String.Format(_address, key);
-            Image img = LocExtension.GetLocalizedValue<Image>(fullKey, null, null);
-            return img;
+            return LocExtension.GetLocalizedValue<Image>(fullKey, null, null);
         }
     }
 }
