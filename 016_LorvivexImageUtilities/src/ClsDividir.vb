@@ -387,13 +387,13 @@ Public Class ClsDividir
                                                         ' listaGruposPixels, so group Ids must be unique.
                                                         ' Each iteration writes only to its own item.
                                                         Dim grupoPixels = listaGruposPixels.Single(Function(f) f.Id = itemlayout.Id)
-                                                        ObtenerInfoImagen_Extracted(itemlayout, grupoPixels)
+                                                        CalcularEsquinasYAngulo(itemlayout, grupoPixels)
                                                     End Sub)
         Else
             For Each itemlayout In listaPartesPagina.OrderBy(Function(f) f.CentroGravedad.Y).ThenBy(Function(f) f.CentroGravedad.X)
                 Dim currentId As Integer = itemlayout.Id
                 Dim grupoPixels = listaGruposPixels.Single(Function(f) f.Id = currentId)
-                ObtenerInfoImagen_Extracted(itemlayout, grupoPixels)
+                CalcularEsquinasYAngulo(itemlayout, grupoPixels)
             Next
         End If
 
@@ -408,7 +408,7 @@ Public Class ClsDividir
     ''' Paralelo on, it runs for several items at once, so _objCalcularEsquinas and
     ''' _objExtraerEnderezar must tolerate concurrent calls.
     ''' </summary>
-    Private Sub ObtenerInfoImagen_Extracted(itemlayout As ILayoutItem, grupoPixels As IGrupoPixels)
+    Private Sub CalcularEsquinasYAngulo(itemlayout As ILayoutItem, grupoPixels As IGrupoPixels)
         'Por cada grupo de pixels en la lista de grupos de pixels calculo las esquinas reales, y el angulo en el que esta inclinado respecto al primer item
         itemlayout.Esquinas = _objCalcularEsquinas.HallarEsquinas(grupoPixels)
 

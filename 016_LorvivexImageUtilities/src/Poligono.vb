@@ -146,21 +146,21 @@ Public Class Poligono
 
         ' Work on a copy so removing vertices leaves _vertices intact; fewer than 3 vertices
         ' gives 0.
-        Dim nonConvexPoints As List(Of IntPoint) = _vertices.ToList()
+        Dim verticesRestantes As List(Of IntPoint) = _vertices.ToList()
         Dim areaTotal = 0.0
         ' Fan triangulation from vertex 0. For the square (0,0),(2,0),(2,2),(0,2), the
         ' triangles are 2.83*1.41/2 = 2 and then 2, for a total of 4.
-        While nonConvexPoints.Count >= 3
-            Dim p1 As IntPoint = nonConvexPoints(0)
-            Dim pic As IntPoint = nonConvexPoints(1)
-            Dim p2 As IntPoint = nonConvexPoints(2)
+        While verticesRestantes.Count >= 3
+            Dim p1 As IntPoint = verticesRestantes(0)
+            Dim pic As IntPoint = verticesRestantes(1)
+            Dim p2 As IntPoint = verticesRestantes(2)
 
             Dim ls As LineSegment = New LineSegment(p1, p2)
             Dim triangleBase = ls.Length
             Dim triangleHeigth = CType(ls, Line).DistanceToPoint(pic)
             Dim triangleArea As Single = triangleBase * triangleHeigth / 2
             areaTotal += triangleArea
-            nonConvexPoints.Remove(pic)
+            verticesRestantes.Remove(pic)
         End While
         Return areaTotal
     End Function
