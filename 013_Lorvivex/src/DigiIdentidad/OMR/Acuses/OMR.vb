@@ -569,8 +569,7 @@ Public Class OMR
 
     Public ReadOnly Property GetModelsFilePath As String
         Get
-            Dim file As String = Path.Combine(DataDirectory, "ModelosAcuseDeRecibo.xml")
-            Return file
+            Return Path.Combine(DataDirectory, "ModelosAcuseDeRecibo.xml")
         End Get
     End Property
 
