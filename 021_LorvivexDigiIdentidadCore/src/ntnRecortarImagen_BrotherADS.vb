@@ -32,7 +32,7 @@ Friend Class ntnRecortarImagen_BrotherADS
                     intTop = 0
                     intWidth = 0
                     intHeight = 0
-                    oGdPictureImaging.CropBorders(_ImageId, varAutoCrop, CType(0, GdPicture9.ReferencePoint), intLeft, intTop, intWidth, intHeight)
+                    oGdPictureImaging.CropBorders(_ImageId, varAutoCrop, GdPicture9.ReferencePoint.ReferencePointTopLeft, intLeft, intTop, intWidth, intHeight)
 
                     If ValidarMedidas() Then
                         fin = True
