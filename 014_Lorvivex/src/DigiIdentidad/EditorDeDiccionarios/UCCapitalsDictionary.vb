@@ -192,7 +192,7 @@ Public Class UCCapitalsDictionary
         e.Handled = True
     End Sub
     Private Function GetGridLookAndFeel() As GridConfig
-        Dim SRSelectedColor As Color = Color.FromArgb(CType(CType(50, Byte), Integer), CType(CType(152, Byte), Integer), CType(CType(220, Byte), Integer))
+        Dim SRSelectedColor As Color = Color.FromArgb(50, 152, 220)
         ' Both selected colours are the same, so selected rows get a solid fill matching the title
         ' panel.
         Return New GridConfig() With {.HeaderRowsBrushColor1 = Color.DarkGray, .HeaderRowsBrushColor2 = Color.Gainsboro, .HeaderRowsBrushGradientMode = Drawing2D.LinearGradientMode.Vertical, .SelectedRowsBrushColor1 = SRSelectedColor, .SelectedRowsBrushColor2 = SRSelectedColor, .SelectedRowsBrushGradientMode = Drawing2D.LinearGradientMode.Vertical, .UnSelectedRowsBrushColor1 = Color.White, .UnSelectedRowsBrushColor2 = Color.White, .UnSelectedRowsBrushGradientMode = Drawing2D.LinearGradientMode.Vertical}

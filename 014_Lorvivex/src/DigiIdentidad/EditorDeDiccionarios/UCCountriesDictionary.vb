@@ -243,7 +243,7 @@ Public Class UCCountriesDictionary
         Dim config As New GridConfig
 
         ' This is the same blue used for the grid background and the title panel.
-        Dim color_seleccion As Color = Color.FromArgb(CType(CType(50, Byte), Integer), CType(CType(152, Byte), Integer), CType(CType(220, Byte), Integer))
+        Dim color_seleccion As Color = Color.FromArgb(50, 152, 220)
 
         config.HeaderRowsBrushColor1 = Color.DarkGray
         config.HeaderRowsBrushColor2 = Color.Gainsboro

@@ -444,7 +444,7 @@ Public Class UCGenericDictionary
 
     Private Function GetGridLookAndFeel() As GridConfig
 
-        Dim cbsMainTopicSR_Row1 As System.Drawing.Color = System.Drawing.Color.FromArgb(CType(CType(50, Byte), Integer), CType(CType(152, Byte), Integer), CType(CType(220, Byte), Integer))
+        Dim cbsMainTopicSR_Row1 As System.Drawing.Color = System.Drawing.Color.FromArgb(50, 152, 220)
 
 
         ' Both selected-row colours are the same and so are both unselected ones, so those rows
