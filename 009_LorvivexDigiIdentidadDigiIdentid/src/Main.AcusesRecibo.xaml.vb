@@ -165,7 +165,7 @@ Partial Public Class Main
         lDigi.Procesar.EscanerObtenerSoloUnaCara = OpcionesDigitalizacion.Default.DigitalizacionUnaCara
         lDigi.Procesar.EscanerObtenerVariosDocumentos = OpcionesDigitalizacion.Default.DigitalizacionVariosDocumentos
         lDigi.Procesar.EscanerObtenerVariosDocumentosCalidad = OpcionesDigitalizacion.Default.DigitalizacionVariosDocumentosCalidad
-        lDigi.Procesar.ProcesarTipoDocEspecifico = -1
+        lDigi.Procesar.ProcesarTipoDocEspecifico = ntnTipoDocumento.Desconocido
         ' Only the document type is detected and no data is read. Photo and signature extraction
         ' are off. The -1 type is the same value the automatic document-type button passes.
         lDigi.Procesar.AlProcesarDetectarTipoDocumentNoLeerDoc = True

@@ -68,7 +68,7 @@ Partial Public Class Main
 
     Private Property FactoriaImagenCorporativa As Object = New FactoriaImagenCorporativa
     Friend Property DigiIdentidad As New ntnIdentidad
-    Friend Property LeerTipoDocEspecifico As ntnTipoDocumento = CType(-1, ntnTipoDocumento)
+    Friend Property LeerTipoDocEspecifico As ntnTipoDocumento = ntnTipoDocumento.Desconocido
     Friend Property ContadorIdentidad As Integer = 0
     Friend Property DocumentoAbierto As Integer = 0
     Friend Property NumtotalDoc As Integer = 0

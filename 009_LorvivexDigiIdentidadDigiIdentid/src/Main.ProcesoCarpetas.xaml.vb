@@ -216,11 +216,11 @@ Partial Class Main
             If backgroundWorker.CancellationPending Then
                 e.Cancel = True
             Else
-                If miresultadoCOM.Codigo <> 0 Then
+                If miresultadoCOM.Codigo <> EResultado.Ok Then
                     ' These codes are turned into 0 so the completion handler treats the run as Ok
                     ' and shows no message.
-                    If miresultadoCOM.Codigo = 12 OrElse miresultadoCOM.Codigo = 11 OrElse miresultadoCOM.Codigo = 8 OrElse miresultadoCOM.Codigo = 13 Then
-                        miresultadoCOM.Codigo = 0
+                    If miresultadoCOM.Codigo = EResultado.ErrorCMC7LecturaParcial OrElse miresultadoCOM.Codigo = EResultado.ErrorCodigoBarras OrElse miresultadoCOM.Codigo = EResultado.ErrorOCR OrElse miresultadoCOM.Codigo = EResultado.OMR Then
+                        miresultadoCOM.Codigo = EResultado.Ok
                     Else
                         ' En realidad son errores si el texto no está vacío.
                         MsgBox(miresultadoCOM.Texto)

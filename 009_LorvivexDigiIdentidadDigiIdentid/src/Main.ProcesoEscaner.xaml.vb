@@ -69,11 +69,11 @@ Partial Public Class Main
                 e.Cancel = True
                 EditorDocIdentidad.MostrarBotones(True)
             Else
-                If Not oRsldo.Codigo = 0 Then
+                If Not oRsldo.Codigo = EResultado.Ok Then
                     ' These "no document" outcomes count as success, so the completion handler
                     ' does not discard the current document.
                     If oRsldo.Codigo = EResultado.NINGUN_DOCUMENTO_SELECCIONADO OrElse oRsldo.Codigo = EResultado.NINGUN_DOCUMENTO_LIBRE OrElse oRsldo.Codigo = EResultado.NINGUN_DOCUMENTO_DETECTADO Then
-                        oRsldo.Codigo = 0
+                        oRsldo.Codigo = EResultado.Ok
                     ElseIf oRsldo.Codigo = EResultado.CODIGO_FOTO AndAlso Not oRsldo.Texto = "TWRC_SUCCESS" Then
                         MessageBox.Show(oRsldo.Texto, LocalizeResources.GetString(ResourceKeys.Main_backgroundWorkerEscaner_DoWork_MsgBOxProcesarDesdeEscaner), MessageBoxButton.OK, MessageBoxImage.Information)
                     ElseIf oRsldo.Codigo = EResultado.PROCESO_CANCELADO Then
@@ -421,10 +421,10 @@ Partial Public Class Main
                 DigiIdentidad.Procesar.EscanerNumeroDocumentosAProcesar = 1
             Else
 
-                If Not oRsldo.Codigo = 0 Then
+                If Not oRsldo.Codigo = EResultado.Ok Then
                     ' Code 2 with any text other than "TWRC_SUCCESS" is shown to the user. All
                     ' other non-zero codes only pass through as the result.
-                    If oRsldo.Codigo = 2 Then
+                    If oRsldo.Codigo = EResultado.RC_FAILURE Then
                         If Not oRsldo.Texto = "TWRC_SUCCESS" Then
                             MessageBox.Show(oRsldo.Texto, LocalizeResources.GetString(ResourceKeys.backgroundWorkerEscanerSinProc_DoWork_MsgBoxDigitalizar), MessageBoxButton.OK, MessageBoxImage.Information)
                         End If

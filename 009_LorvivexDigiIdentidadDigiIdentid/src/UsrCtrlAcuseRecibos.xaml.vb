@@ -138,7 +138,7 @@ Public Class UsrCtrlAcuseRecibos
     Private Sub pintarFila(ByVal filaCasillas As Fila)
         ' Rows where both boxes have TipoCasilla 0 get no DockPanel, so later loops never see
         ' them.
-        If filaCasillas.CasillaIzqda.TipoCasilla = 0 And filaCasillas.CasillaDcha.TipoCasilla = 0 Then
+        If filaCasillas.CasillaIzqda.TipoCasilla = CasillaTypeEnum.No_definida And filaCasillas.CasillaDcha.TipoCasilla = CasillaTypeEnum.No_definida Then
             ' no mostrar esta fila 
         Else
             ' Crear el espacio contenedor (DockPanel)
@@ -153,7 +153,7 @@ Public Class UsrCtrlAcuseRecibos
             ' Para la columna izquierda
 
 
-            If Not filaCasillas.CasillaIzqda.TipoCasilla = 0 Then
+            If Not filaCasillas.CasillaIzqda.TipoCasilla = CasillaTypeEnum.No_definida Then
 
 
                 Dim cIzq As New CheckBox
@@ -176,7 +176,7 @@ Public Class UsrCtrlAcuseRecibos
                 ' Aregarlo al contenedor principal
                 filaContenedor.Children.Add(blank)
             End If
-            If Not filaCasillas.CasillaDcha.TipoCasilla = 0 Then
+            If Not filaCasillas.CasillaDcha.TipoCasilla = CasillaTypeEnum.No_definida Then
 
                 ' Para la columna derecha
                 Dim cDcha As New CheckBox
@@ -524,7 +524,7 @@ Public Class UsrCtrlAcuseRecibos
 
             ' A Resultado of 0 means no outcome. The combo is cleared and the validation message
             ' is shown instead.
-            If acuseCargado.Casillas.Resultado = 0 Then
+            If acuseCargado.Casillas.Resultado = CasillaTypeEnum.No_definida Then
                 cmbResultado.SelectedItem = Nothing
                 cmbResultado.SelectedIndex = -1
                 cmbResultado.Text = ""
