@@ -1592,7 +1592,7 @@ Sigue:
                     If glObtenerTipoDocEspecifico = obmezaTipoDocumento.Extranjero AndAlso glRehaciendoOCR = False Then
                         Dim auxDocIdentidad As obmezaDocumentoIdentidad = ResDocIdentidad.Clone
                         resultado = DetectarTipoPatron(auxDocIdentidad, ImageIDCaraA, ImageIDCaraB)
-                        If resultado.Codigo = 0 Then
+                        If resultado.Codigo = EResultado.Correcto Then
                             If auxDocIdentidad.TipoDeDocumento = glObtenerTipoDocEspecifico Then
                                 ResDocIdentidad.TipoDeDocumentoAnverso = auxDocIdentidad.TipoDeDocumentoAnverso
                                 ResDocIdentidad.TipoDeDocumentoReverso = auxDocIdentidad.TipoDeDocumentoReverso
@@ -1601,7 +1601,7 @@ Sigue:
                         End If
                         ' With no usable match, the generic foreign faces are used, and a single
                         ' side is chosen by glProcesarUnaSolaCaraAnverso.
-                        If resultado.Codigo <> 0 OrElse auxDocIdentidad.TipoDeDocumento <> glObtenerTipoDocEspecifico Then
+                        If resultado.Codigo <> EResultado.Correcto OrElse auxDocIdentidad.TipoDeDocumento <> glObtenerTipoDocEspecifico Then
                             If ProcesarUnaSolaCara Then
                                 If glProcesarUnaSolaCaraAnverso Then
                                     ResDocIdentidad.TipoDeDocumentoAnverso = obmezaTipoCarasDocumento.ExtranjeroA
@@ -1622,14 +1622,14 @@ Sigue:
                             If glObtenerTipoDocEspecifico <> obmezaTipoDocumento.Desconocido AndAlso glObtenerTipoDocEspecifico <> obmezaTipoDocumento.DocumentoIdentidad Then
                                 Dim auxDocIdentidad As obmezaDocumentoIdentidad = ResDocIdentidad.Clone
                                 resultado = DetectarTipoPatron(auxDocIdentidad, ImageIDCaraA, ImageIDCaraB)
-                                If resultado.Codigo = 0 Then
+                                If resultado.Codigo = EResultado.Correcto Then
                                     If auxDocIdentidad.TipoDeDocumento = glObtenerTipoDocEspecifico Then
                                         ResDocIdentidad.TipoDeDocumentoAnverso = auxDocIdentidad.TipoDeDocumentoAnverso
                                         ResDocIdentidad.TipoDeDocumentoReverso = auxDocIdentidad.TipoDeDocumentoReverso
                                     End If
 
                                 End If
-                                If resultado.Codigo <> 0 OrElse auxDocIdentidad.TipoDeDocumento <> glObtenerTipoDocEspecifico Then
+                                If resultado.Codigo <> EResultado.Correcto OrElse auxDocIdentidad.TipoDeDocumento <> glObtenerTipoDocEspecifico Then
                                     Select Case ResDocIdentidad.TipoDeDocumento
                                         Case obmezaTipoDocumento.DNI
                                             If ProcesarUnaSolaCara Then
