@@ -757,7 +757,7 @@ Public Class OMR
             ' the deskewed bitmap and passed on to every mm-to-pixel conversion. The Integer
             ' parameters further down round it, so 299.9 dpi becomes 300.
             Dim HorizontalResolution As Single = _gdPictureImaging.GetHorizontalResolution(idOriginalBitmap)
-            Dim verticalesolution As Single = _gdPictureImaging.GetVerticalResolution(idOriginalBitmap)
+            Dim VerticalResolution As Single = _gdPictureImaging.GetVerticalResolution(idOriginalBitmap)
 
             PrepareImagesForOMR(idOriginalBitmap, _
                                 modelo, _
@@ -765,13 +765,13 @@ Public Class OMR
                                 preparedImage)
 
             Using bmpPrepared As Bitmap = skewedImage.ToManagedImage()
-                bmpPrepared.SetResolution(HorizontalResolution, verticalesolution)
+                bmpPrepared.SetResolution(HorizontalResolution, VerticalResolution)
                 ' The barcode readers scan this GdPicture copy of the deskewed image. The prepared
                 ' image has the same size, so barcode and box coordinates share one frame.
                 preparedImageId = _gdPictureImaging.CreateGdPictureImageFromBitmap(bmpPrepared)
             End Using
 
-            Return DoOMR(modelo, noEvaluarResultado, preparedImageId, skewedImage, preparedImage, HorizontalResolution, verticalesolution)
+            Return DoOMR(modelo, noEvaluarResultado, preparedImageId, skewedImage, preparedImage, HorizontalResolution, VerticalResolution)
 
         Catch ex As Exception
             SimpleLog.Log(ex)
@@ -1514,8 +1514,8 @@ Public Class OMR
 
             Casilla.BordesDetectados = False
 
-            Dim DelatX As Double = horizontalresolution * Casilla.DesplazamientoX / 25.4
-            Dim DelatY As Double = verticalResolution * Casilla.DesplazamientoY / 25.4
+            Dim DeltaX As Double = horizontalresolution * Casilla.DesplazamientoX / 25.4
+            Dim DeltaY As Double = verticalResolution * Casilla.DesplazamientoY / 25.4
             Dim CasillaWidth As Double = horizontalresolution * Casilla.AnchoCasilla / 25.4
             Dim CasillaHeigh As Double = verticalResolution * Casilla.AltoCasilla / 25.4
 
@@ -1525,7 +1525,7 @@ Public Class OMR
                 Return False
             End If
 
-            Dim centroCasilla As New AForge.Point(CasillaDeRef.Rectangulo.Left + CasillaWidth / 2 + DelatX, CasillaDeRef.Rectangulo.Top + CasillaHeigh / 2 + DelatY)
+            Dim centroCasilla As New AForge.Point(CasillaDeRef.Rectangulo.Left + CasillaWidth / 2 + DeltaX, CasillaDeRef.Rectangulo.Top + CasillaHeigh / 2 + DeltaY)
 
             Dim candidateRectangle As Rectangle? = Nothing
             ' FindRectangle1 lets each edge move only two line thicknesses; the wider and slower
