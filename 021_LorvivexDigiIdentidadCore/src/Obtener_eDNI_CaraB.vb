@@ -300,7 +300,7 @@ Friend Class Obtener_eDNI_CaraB
         ImageBinarizadaPrimerPuntoCorte = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
         ' On failure the caller still releases ImageBinarizadaPrimerPuntoCorte.
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -333,7 +333,7 @@ Friend Class Obtener_eDNI_CaraB
         'Asigno la referencia al valor global
         ImageBinarizadaPrimerPuntoCorte = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -408,7 +408,7 @@ Friend Class Obtener_eDNI_CaraB
         imageid3 = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
         'Se comprueba que no ha habido ningún problema GDI+
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -785,7 +785,7 @@ Fin2:
         imageid3 = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
         'Se comprueba que no ha habido ningún problema GDI+
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -867,7 +867,7 @@ Fin2:
         imageid3 = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
         'Se comprueba que no ha habido ningún problema GDI+
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -953,7 +953,7 @@ Fin2:
         imageid3 = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
         'Se comprueba que no ha habido ningún problema GDI+
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -1098,7 +1098,7 @@ Fin2:
         imageid3 = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
         'Se comprueba que no ha habido ningún problema GDI+
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -1181,7 +1181,7 @@ Fin2:
         imageid3 = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
         'Se comprueba que no ha habido ningún problema GDI+
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -1299,7 +1299,7 @@ Fin2:
         imageid3 = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
         'Se comprueba que no ha habido ningún problema GDI+
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -1392,7 +1392,7 @@ Fin2:
         imageid3 = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
         'Se comprueba que no ha habido ningún problema GDI+
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -1782,7 +1782,7 @@ Fin2:
         imageid3 = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 
         'Se comprueba que no ha habido ningún problema GDI+
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
@@ -1791,7 +1791,7 @@ Fin2:
         oGdPictureImaging.FxBlackNWhite(imageid3, 1) '1 es Isodata
 
         ' This second check covers the contrast and Isodata steps.
-        If oGdPictureImaging.GetStat() <> 0 Then
+        If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
             Resultado.Codigo = EResultado.ErrorImagen
             Return Resultado
         End If
