@@ -38,11 +38,11 @@ Public Class DictionaryCaptitalStates
         Dim stateList As Global.System.Collections.Generic.List(Of CapitalState)
         Dim array As Global.System.Collections.Generic.IEnumerable(Of Global.Lorvivex.DigiIdentidad.Core.ICiudadProvincia)
         Dim ret() As ICapitalState
-        Dim avg1 As ICiudadProvincia()
+        Dim ciudadesProvincias As ICiudadProvincia()
 
-        avg1 = Me.innerDic.ObtenerArrayCiudadesProvincias()
+        ciudadesProvincias = Me.innerDic.ObtenerArrayCiudadesProvincias()
 
-        array = avg1
+        array = ciudadesProvincias
 
         stateList = New List(Of CapitalState)
         Dim list = array.ToList
