@@ -424,7 +424,7 @@ Partial Public Class Main
         BtnVerAnverso.IsChecked = True
         ' CaraAMostrar is persisted at once: 1 is the front, 2 the back and 0 both sides. Only the
         ' front-only view turns off VerFotoYFirma.
-        OpcionesGeneral.Default.CaraAMostrar = 1
+        OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso
         OpcionesGeneral.Default.Save()
         VisorDNI.VerFotoYFirma = False
     End Sub
@@ -432,13 +432,13 @@ Partial Public Class Main
 
         VisorDNI.MostrarSoloVisor2()
         BtnVerReverso.IsChecked = True
-        OpcionesGeneral.Default.CaraAMostrar = 2
+        OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso
         OpcionesGeneral.Default.Save()
     End Sub
     Private Sub VerDosCaras(sender As System.Object, e As System.Windows.RoutedEventArgs)
         VisorDNI.MostrarAmbosVisores()
         BtnVerDosCaras.IsChecked = True
-        OpcionesGeneral.Default.CaraAMostrar = 0
+        OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.AmbasCaras
         OpcionesGeneral.Default.Save()
     End Sub
 

@@ -152,7 +152,7 @@ Partial Public Class Main
             BtnVerFotoYFirma.IsChecked = False
             BtnVerFotoYFirma.IsEnabled = False
             If OpcionesDigitalizacion.Default.DigitalizacionUnaCara Then
-                If OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                If OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                     BtnVerDosCaras.Visibility = Windows.Visibility.Collapsed
                 End If
             End If

@@ -279,9 +279,9 @@ Partial Class Main
                     If (OpcionesDigitalizacion.Default.DigitalizacionUnaCara OrElse documento.TipoDeDocumento = ntnTipoDocumento.PasaporteEspañol) AndAlso OpcionesFormatoSalida.Default.ObtenerFoto = False AndAlso OpcionesFormatoSalida.Default.ObtenerFirma = False Then 'Casos especiales
                         Me.VisorDNI.MostrarSoloVisor1()
                         ' Añado que obvie el resto ya que el pasaporte no tiene reverso y las medidas dan error.
-                    ElseIf OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                    ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                         Me.VisorDNI.MostrarSoloVisor1()
-                    ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                    ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
                         Me.VisorDNI.MostrarSoloVisor2()
                     Else
                         Me.VisorDNI.MostrarAmbosVisores()
@@ -325,9 +325,9 @@ Partial Class Main
                         ' 09.05.2018 -> las imégenes necesarias del acuse de recibo (positivo o negativo) s
                         ' si llega aquí es porque está en modo acuse de recibo solo por anverso.
                         Me.VisorDNI.MostrarSoloVisor1()
-                    ElseIf OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                    ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                         Me.VisorDNI.MostrarSoloVisor1()
-                    ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                    ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
                         Me.VisorDNI.MostrarSoloVisor2()
                     Else
                         Me.VisorDNI.MostrarAmbosVisores()
@@ -473,9 +473,9 @@ Partial Class Main
                     If (OpcionesDigitalizacion.Default.DigitalizacionUnaCara OrElse miDocumentoDosCaras.TipoDeDocumento = ntnTipoDocumento.PasaporteEspañol) AndAlso OpcionesFormatoSalida.Default.ObtenerFoto = False AndAlso OpcionesFormatoSalida.Default.ObtenerFirma = False Then 'Casos especiales
                         Me.VisorDNI.MostrarSoloVisor1()
                         ' Añado que obvie el resto ya que el pasaporte no tiene reverso y las medidas dan error.
-                    ElseIf OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                    ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                         Me.VisorDNI.MostrarSoloVisor1()
-                    ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                    ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
                         Me.VisorDNI.MostrarSoloVisor2()
                     Else
                         Me.VisorDNI.MostrarAmbosVisores()

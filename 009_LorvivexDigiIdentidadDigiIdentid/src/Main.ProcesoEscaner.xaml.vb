@@ -151,18 +151,18 @@ Partial Public Class Main
                                     If Not OpcionesFormatoSalida.Default.ObtenerFoto AndAlso Not OpcionesFormatoSalida.Default.ObtenerFirma Then
                                         VisorDNI.MostrarSoloVisor1()
                                     Else
-                                        If OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                                        If OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                                             VisorDNI.MostrarSoloVisor1()
-                                        ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                                        ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
                                             VisorDNI.MostrarSoloVisor2()
                                         Else
                                             VisorDNI.MostrarAmbosVisores()
                                         End If
                                     End If
                                 Else
-                                    If OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                                    If OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                                         VisorDNI.MostrarSoloVisor1()
-                                    ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                                    ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
                                         VisorDNI.MostrarSoloVisor2()
                                     Else
                                         VisorDNI.MostrarAmbosVisores()
@@ -202,9 +202,9 @@ Partial Public Class Main
                                             If ModoAcuseRecibo() Then
                                                 VisorDNI.MostrarSoloVisor1()
                                             Else
-                                                If OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                                                If OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                                                     VisorDNI.MostrarSoloVisor1()
-                                                ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                                                ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
                                                     VisorDNI.MostrarSoloVisor2()
                                                 Else
                                                     VisorDNI.MostrarAmbosVisores()
@@ -215,9 +215,9 @@ Partial Public Class Main
                                         If ModoAcuseRecibo() Then
                                             VisorDNI.MostrarSoloVisor1()
                                         Else
-                                            If OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                                            If OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                                                 VisorDNI.MostrarSoloVisor1()
-                                            ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                                            ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
                                                 VisorDNI.MostrarSoloVisor2()
                                             Else
                                                 VisorDNI.MostrarAmbosVisores()
@@ -338,18 +338,18 @@ Partial Public Class Main
                                     If Not OpcionesFormatoSalida.Default.ObtenerFoto AndAlso Not OpcionesFormatoSalida.Default.ObtenerFirma Then
                                         VisorDNI.MostrarSoloVisor1()
                                     Else
-                                        If OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                                        If OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                                             VisorDNI.MostrarSoloVisor1()
-                                        ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                                        ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
                                             VisorDNI.MostrarSoloVisor2()
                                         Else
                                             VisorDNI.MostrarAmbosVisores()
                                         End If
                                     End If
                                 Else
-                                    If OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                                    If OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                                         VisorDNI.MostrarSoloVisor1()
-                                    ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                                    ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
                                         VisorDNI.MostrarSoloVisor2()
                                     Else
                                         VisorDNI.MostrarAmbosVisores()

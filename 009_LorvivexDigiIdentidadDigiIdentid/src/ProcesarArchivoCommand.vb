@@ -87,9 +87,9 @@ Public Class ProcesarArchivoCommand
                 main.ContadorIdentidad = 0
                 main.EditorDocIdentidad.CargarDocumento(documento)
                 main.VisorDNI.CargarDocumento(documento, main.ZonaAreaAnverso, main.ZonaAreaReverso)
-                If String.IsNullOrEmpty(documento.RutaImagenReverso) OrElse OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                If String.IsNullOrEmpty(documento.RutaImagenReverso) OrElse OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                     main.VisorDNI.MostrarSoloVisor1()
-                ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
                     main.VisorDNI.MostrarSoloVisor2()
                 Else
                     main.VisorDNI.MostrarAmbosVisores()

@@ -118,10 +118,10 @@ Partial Public Class ntnOpcionesFormatoSalida : Inherits UserControl
             MainForm.BtnCropFoto.Visibility = Visibility.Visible
             ' CaraAMostrar 0 means both sides; the viewer switches to both and the choice is
             ' saved.
-            If OpcionesGeneral.Default.CaraAMostrar <> 0 Then
+            If OpcionesGeneral.Default.CaraAMostrar <> NtnCarasAMostar.AmbasCaras Then
                 MainForm.BtnVerDosCaras.IsChecked = True
                 MainForm.VisorDNI.MostrarAmbosVisores()
-                OpcionesGeneral.Default.CaraAMostrar = 0
+                OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.AmbasCaras
                 OpcionesGeneral.Default.Save()
             End If
 
@@ -144,7 +144,7 @@ Partial Public Class ntnOpcionesFormatoSalida : Inherits UserControl
                     MainForm.BtnVerAnverso.IsChecked = True
                     MainForm.BtnVerDosCaras.Visibility = Visibility.Collapsed
                     MainForm.VisorDNI.MostrarSoloVisor1()
-                    OpcionesGeneral.Default.CaraAMostrar = 1
+                    OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso
                     OpcionesGeneral.Default.Save()
                 End If
                 MainForm.VisorDNI.MostrarFotos(MainForm.VisorDNI.VerFotoYFirma, True)
@@ -163,10 +163,10 @@ Partial Public Class ntnOpcionesFormatoSalida : Inherits UserControl
             MainForm.BtnCropFirma.Visibility = Visibility.Visible
             ' Same rule as for the photo: a non-zero CaraAMostrar is reset to 0 (both sides) and
             ' saved.
-            If OpcionesGeneral.Default.CaraAMostrar <> 0 Then
+            If OpcionesGeneral.Default.CaraAMostrar <> NtnCarasAMostar.AmbasCaras Then
                 MainForm.BtnVerDosCaras.IsChecked = True
                 MainForm.VisorDNI.MostrarAmbosVisores()
-                OpcionesGeneral.Default.CaraAMostrar = 0
+                OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.AmbasCaras
                 OpcionesGeneral.Default.Save()
             End If
             If MainForm.BtnVerFotoYFirma.IsChecked = False Then
@@ -186,7 +186,7 @@ Partial Public Class ntnOpcionesFormatoSalida : Inherits UserControl
                     MainForm.BtnVerAnverso.IsChecked = True
                     MainForm.BtnVerDosCaras.Visibility = Visibility.Collapsed
                     MainForm.VisorDNI.MostrarSoloVisor1()
-                    OpcionesGeneral.Default.CaraAMostrar = 1
+                    OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso
                     OpcionesGeneral.Default.Save()
                 End If
                 MainForm.VisorDNI.MostrarFotos(MainForm.VisorDNI.VerFotoYFirma, True)

@@ -468,9 +468,9 @@ Public Class UsrCtrlVisorDNIVertical
             ElseIf Not IsNothing(_DocumentoActual.RutaImagenAnverso) AndAlso Not IsNothing(_DocumentoActual.RutaImagenReverso) AndAlso Not String.IsNullOrEmpty(_DocumentoActual.RutaImagenReverso) Then
                 '--- Si tenemos seleccionada esta opcion, ocultaremos uno de los visores
 
-                If OpcionesGeneral.Default.CaraAMostrar = 1 Then
+                If OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloAnverso Then
                     MostrarSoloVisor1()
-                ElseIf OpcionesGeneral.Default.CaraAMostrar = 2 Then
+                ElseIf OpcionesGeneral.Default.CaraAMostrar = NtnCarasAMostar.SoloReverso Then
 
                     MostrarSoloVisor2()
                 Else
