@@ -24,7 +24,6 @@ Public Class ImageZone
     ''' a new ImageZone.
     ''' </summary>
     Public Overloads Shared Narrowing Operator CType(ByVal element As ZonaImagen) As ImageZone
-        Dim nueva_clase_conta As New ImageZone(element)
-        Return nueva_clase_conta
+        Return New ImageZone(element)
     End Operator
 End Class
