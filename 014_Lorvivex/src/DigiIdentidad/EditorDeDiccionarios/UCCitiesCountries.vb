@@ -177,14 +177,14 @@ Public Class UCCitiesCountries
     Private Function GetGridLookAndFeel() As GridConfig
         ' This is the same color as the title panel and the grid background. Using it for both
         ' ends of the gradient gives selected rows a solid fill.
-        Dim goldenColor As System.Drawing.Color = Color.FromArgb(50, 152, 220)
+        Dim selectedRowColor As System.Drawing.Color = Color.FromArgb(50, 152, 220)
 
         Return New GridConfig With {
                                 .HeaderRowsBrushColor1 = Color.DarkGray,
                                 .HeaderRowsBrushColor2 = Color.Gainsboro,
                                 .HeaderRowsBrushGradientMode = Drawing2D.LinearGradientMode.Vertical,
-                                .SelectedRowsBrushColor1 = goldenColor,
-                                .SelectedRowsBrushColor2 = goldenColor,
+                                .SelectedRowsBrushColor1 = selectedRowColor,
+                                .SelectedRowsBrushColor2 = selectedRowColor,
                                 .SelectedRowsBrushGradientMode = Drawing2D.LinearGradientMode.Vertical,
                                 .UnSelectedRowsBrushColor1 = Color.White,
                                 .UnSelectedRowsBrushColor2 = Color.White,
