@@ -83,7 +83,7 @@ Public Class AcuseReciboCargadorDeSedes
   Public Function LeerAumentarContadorEscaneos(nombreSede As String, unaFecha As Date) As Integer
     Const numeroInicialEscaneos As Integer = 1, numeroBasePara2 As Integer = 2
 
-    Dim numeroEscaneo As Integer = 1
+    Dim numeroEscaneo As Integer = numeroInicialEscaneos
     Dim pathSede As String = Me.GetSedePath(nombreSede)
 
     ' Directory.Exists returns False for Nothing, so an unknown office also ends up here.
