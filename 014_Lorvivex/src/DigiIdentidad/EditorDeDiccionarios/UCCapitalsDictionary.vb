@@ -6,7 +6,7 @@ Imports ResX = Lorvivex.DigiIdentidad.Localization.EditorDeDiccionarios.Localize
 Namespace DigiIdentidad.EditorDeDiccionarios
 Public Class UCCapitalsDictionary
     Implements IDictionary
-    Dim EnhanceLookAndField As GridConfig = GetGridLookAndFeel()
+    Dim EnhanceLookAndFeel As GridConfig = GetGridLookAndFeel()
     Dim _CurrentDictionary As IDiccionarioCiudadesProvincias
 
     Dim _CapitalLists As BindingList(Of CiudadProvincia)
@@ -99,8 +99,8 @@ Public Class UCCapitalsDictionary
                 NewTerm = EditForm.CurrentValue
                 ' The duplicate check is an exact, case-sensitive match on Nombre only. Two
                 ' capitals in the same province are allowed.
-                Dim element_fount = CurrentDictionary.CiudadesProvincias.Where(Function(f) f.Nombre = NewTerm.Nombre).ToList()
-                If element_fount.Count > 0 Then
+                Dim element_found = CurrentDictionary.CiudadesProvincias.Where(Function(f) f.Nombre = NewTerm.Nombre).ToList()
+                If element_found.Count > 0 Then
                     MessageBox.Show(ResX.GetString(ResourceKeysDictioraryEditor.EditCurrentTerm_MsgBoxEseElementoYaExiste))
                     EditForm.Dispose()
                     Return
@@ -175,13 +175,13 @@ Public Class UCCapitalsDictionary
         Dim MyBrush As Brush
         ' RowIndex -1 is the column header row.
         If (e.RowIndex <> -1) And ((e.State And DataGridViewElementStates.Selected) = DataGridViewElementStates.Selected) Then
-            MyBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndField.SelectedRowsBrushColor1, EnhanceLookAndField.SelectedRowsBrushColor2, EnhanceLookAndField.SelectedRowsBrushGradientMode)
+            MyBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndFeel.SelectedRowsBrushColor1, EnhanceLookAndFeel.SelectedRowsBrushColor2, EnhanceLookAndFeel.SelectedRowsBrushGradientMode)
             e.CellStyle.Font = New Font(Grid.Font, FontStyle.Bold)
         ElseIf e.RowIndex = -1 Then
-            MyBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndField.HeaderRowsBrushColor1, EnhanceLookAndField.HeaderRowsBrushColor2, EnhanceLookAndField.HeaderRowsBrushGradientMode)
+            MyBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndFeel.HeaderRowsBrushColor1, EnhanceLookAndFeel.HeaderRowsBrushColor2, EnhanceLookAndFeel.HeaderRowsBrushGradientMode)
             e.CellStyle.Font = New Font(Grid.Font, FontStyle.Bold)
         Else
-            MyBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndField.UnSelectedRowsBrushColor1, EnhanceLookAndField.UnSelectedRowsBrushColor2, EnhanceLookAndField.UnSelectedRowsBrushGradientMode)
+            MyBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndFeel.UnSelectedRowsBrushColor1, EnhanceLookAndFeel.UnSelectedRowsBrushColor2, EnhanceLookAndFeel.UnSelectedRowsBrushGradientMode)
         End If
         ' The gradient is drawn first, then only border and text are painted over it. Handled
         ' stops the default painting from covering the gradient.

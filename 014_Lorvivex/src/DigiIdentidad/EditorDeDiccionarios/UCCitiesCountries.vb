@@ -12,7 +12,7 @@ Public Class UCCitiesCountries
         ' Llamada necesaria para el diseñador.
         InitializeComponent()
         ' This must be set before the grid first paints, because paintGrid reads it on every cell.
-        Me.EnhanceLookAndField = Me.GetGridLookAndFeel
+        Me.EnhanceLookAndFeel = Me.GetGridLookAndFeel
         UcGridFilter1.RelatedGrid = Me.grdTerms
         UcGridFilter1.Label.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.UCCitiesCountries_New_UcGridFilter1LabelText)
         Me.Label1.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.UCCitiesCountries_New_Label1)
@@ -137,7 +137,7 @@ Public Class UCCitiesCountries
     End Sub
 #Region "Private"
 
-    Private EnhanceLookAndField As GridConfig
+    Private EnhanceLookAndFeel As GridConfig
 
     Private Sub grdTerms_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs)
         paintGrid(sender, e)
@@ -152,13 +152,13 @@ Public Class UCCitiesCountries
         ' RowIndex -1 is the column header row. A selected data row takes the selected gradient
         ' before the other checks.
         If e.RowIndex <> -1 And (e.State And DataGridViewElementStates.Selected) = DataGridViewElementStates.Selected Then
-            brush = New Drawing2D.LinearGradientBrush(e.CellBounds, Me.EnhanceLookAndField.SelectedRowsBrushColor1, Me.EnhanceLookAndField.SelectedRowsBrushColor2, Me.EnhanceLookAndField.SelectedRowsBrushGradientMode)
+            brush = New Drawing2D.LinearGradientBrush(e.CellBounds, Me.EnhanceLookAndFeel.SelectedRowsBrushColor1, Me.EnhanceLookAndFeel.SelectedRowsBrushColor2, Me.EnhanceLookAndFeel.SelectedRowsBrushGradientMode)
             e.CellStyle.Font = New Font(grid.Font, FontStyle.Bold)
         ElseIf e.RowIndex = -1 Then
-            brush = New Drawing2D.LinearGradientBrush(e.CellBounds, Me.EnhanceLookAndField.HeaderRowsBrushColor1, Me.EnhanceLookAndField.HeaderRowsBrushColor2, Me.EnhanceLookAndField.HeaderRowsBrushGradientMode)
+            brush = New Drawing2D.LinearGradientBrush(e.CellBounds, Me.EnhanceLookAndFeel.HeaderRowsBrushColor1, Me.EnhanceLookAndFeel.HeaderRowsBrushColor2, Me.EnhanceLookAndFeel.HeaderRowsBrushGradientMode)
             e.CellStyle.Font = New Font(grid.Font, FontStyle.Bold)
         Else
-            brush = New Drawing2D.LinearGradientBrush(e.CellBounds, Me.EnhanceLookAndField.UnSelectedRowsBrushColor1, Me.EnhanceLookAndField.UnSelectedRowsBrushColor2, Me.EnhanceLookAndField.UnSelectedRowsBrushGradientMode)
+            brush = New Drawing2D.LinearGradientBrush(e.CellBounds, Me.EnhanceLookAndFeel.UnSelectedRowsBrushColor1, Me.EnhanceLookAndFeel.UnSelectedRowsBrushColor2, Me.EnhanceLookAndFeel.UnSelectedRowsBrushGradientMode)
         End If
 
         e.Graphics.FillRectangle(brush, e.CellBounds)

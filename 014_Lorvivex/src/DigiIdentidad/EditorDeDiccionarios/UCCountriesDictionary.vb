@@ -29,7 +29,7 @@ Public Class UCCountriesDictionary
     ''' <summary>
     ''' Almacena un GridConfig para configurar nuestros GridView.
     ''' </summary>
-    Private EnhanceLookAndField As GridConfig = GetGridLookAndFeel()
+    Private EnhanceLookAndFeel As GridConfig = GetGridLookAndFeel()
 
     'Constructor para diccionario países
     ''' <summary>
@@ -206,20 +206,20 @@ Public Class UCCountriesDictionary
         If ((e.RowIndex <> -1) And ((e.State And DataGridViewElementStates.Selected) = DataGridViewElementStates.Selected)) Then
             'Setting the selection background color
 
-            myBrush = New System.Drawing.Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndField.SelectedRowsBrushColor1, EnhanceLookAndField.SelectedRowsBrushColor2, EnhanceLookAndField.SelectedRowsBrushGradientMode)
+            myBrush = New System.Drawing.Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndFeel.SelectedRowsBrushColor1, EnhanceLookAndFeel.SelectedRowsBrushColor2, EnhanceLookAndFeel.SelectedRowsBrushGradientMode)
 
             e.CellStyle.Font = New Font(currentGrid.Font, FontStyle.Bold)
 
         ElseIf e.RowIndex = -1 Then
             'Setting the header background color
 
-            myBrush = New System.Drawing.Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndField.HeaderRowsBrushColor1, EnhanceLookAndField.HeaderRowsBrushColor2, EnhanceLookAndField.HeaderRowsBrushGradientMode)
+            myBrush = New System.Drawing.Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndFeel.HeaderRowsBrushColor1, EnhanceLookAndFeel.HeaderRowsBrushColor2, EnhanceLookAndFeel.HeaderRowsBrushGradientMode)
 
             e.CellStyle.Font = New Font(currentGrid.Font, FontStyle.Bold)
         Else
             'Setting unselected rows background color
 
-            myBrush = New System.Drawing.Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndField.UnSelectedRowsBrushColor1, EnhanceLookAndField.UnSelectedRowsBrushColor2, EnhanceLookAndField.UnSelectedRowsBrushGradientMode)
+            myBrush = New System.Drawing.Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndFeel.UnSelectedRowsBrushColor1, EnhanceLookAndFeel.UnSelectedRowsBrushColor2, EnhanceLookAndFeel.UnSelectedRowsBrushGradientMode)
         End If
 
         ' A new brush is made for each cell because the gradient is sized to that cell's bounds,

@@ -9,7 +9,7 @@ Public Class UCGenericDictionary
     Inherits UserControl
     Implements IDictionary
 
-    Private EnhanceLookAndField As GridConfig
+    Private EnhanceLookAndFeel As GridConfig
 
     Public Property CurrentDictionary As DiccionarioGenerico
     Public Property CurrentPath As String Implements IDictionary.CurrentPath
@@ -21,7 +21,7 @@ Public Class UCGenericDictionary
     Public Sub New()
         'This constructor is needed by the designer
 
-        EnhanceLookAndField = GetGridLookAndFeel()
+        EnhanceLookAndFeel = GetGridLookAndFeel()
 
         'This call is required by the designer
         InitializeComponent()
@@ -426,13 +426,13 @@ Public Class UCGenericDictionary
         ' A RowIndex of -1 is the column header row. Selected data rows are checked first and take
         ' the selected gradient.
         If e.RowIndex <> -1 And (e.State And DataGridViewElementStates.Selected) = DataGridViewElementStates.Selected Then
-            myBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndField.SelectedRowsBrushColor1, EnhanceLookAndField.SelectedRowsBrushColor2, EnhanceLookAndField.SelectedRowsBrushGradientMode)
+            myBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndFeel.SelectedRowsBrushColor1, EnhanceLookAndFeel.SelectedRowsBrushColor2, EnhanceLookAndFeel.SelectedRowsBrushGradientMode)
             e.CellStyle.Font = New Drawing.Font(Grid.Font, Drawing.FontStyle.Bold)
         ElseIf e.RowIndex = -1 Then
-            myBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndField.HeaderRowsBrushColor1, EnhanceLookAndField.HeaderRowsBrushColor2, EnhanceLookAndField.HeaderRowsBrushGradientMode)
+            myBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndFeel.HeaderRowsBrushColor1, EnhanceLookAndFeel.HeaderRowsBrushColor2, EnhanceLookAndFeel.HeaderRowsBrushGradientMode)
             e.CellStyle.Font = New Drawing.Font(Grid.Font, Drawing.FontStyle.Bold)
         Else
-            myBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndField.UnSelectedRowsBrushColor1, EnhanceLookAndField.UnSelectedRowsBrushColor2, EnhanceLookAndField.UnSelectedRowsBrushGradientMode)
+            myBrush = New Drawing2D.LinearGradientBrush(e.CellBounds, EnhanceLookAndFeel.UnSelectedRowsBrushColor1, EnhanceLookAndFeel.UnSelectedRowsBrushColor2, EnhanceLookAndFeel.UnSelectedRowsBrushGradientMode)
         End If
         e.Graphics.FillRectangle(myBrush, e.CellBounds)
         myBrush.Dispose()
