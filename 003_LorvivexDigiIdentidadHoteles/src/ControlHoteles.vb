@@ -310,7 +310,7 @@ Public Class ControlHoteles
     End Function
 
     Private Sub InsertaRegistroVisita(Registro As RegT2, nombreArchivo As String)
-        Dim escribir As StreamWriter = File.AppendText(nombreArchivo)
+        Dim escribir As StreamWriter = New StreamWriter(nombreArchivo, True, System.Text.Encoding.GetEncoding(28591))
         Dim nuevoRegistro As String
         ' The field order is fixed, and an empty identity number or passport field still keeps its
         ' separators.
@@ -328,7 +328,7 @@ Public Class ControlHoteles
     Private Sub modificarcabecera(nombreArchivo As String, Configuracion As ConfiguracionHotel)
 
         Dim CabeceraModificada As New RegT1
-        Dim ficheroCompleto() As String = File.ReadAllLines(nombreArchivo)
+        Dim ficheroCompleto() As String = File.ReadAllLines(nombreArchivo, System.Text.Encoding.GetEncoding(28591))
         Dim cabeceraNueva, cabeceraLinea As String
         Dim Cuenta As Integer
 
@@ -360,7 +360,7 @@ Public Class ControlHoteles
         Cuenta = ficheroCompleto.Count()
         cabeceraNueva = CreateRegister(Cuenta, CabeceraModificada)
         ficheroCompleto(0) = cabeceraNueva
-        File.WriteAllLines(nombreArchivo, ficheroCompleto)
+        File.WriteAllLines(nombreArchivo, ficheroCompleto, System.Text.Encoding.GetEncoding(28591))
 
     End Sub
 

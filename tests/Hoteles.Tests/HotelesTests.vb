@@ -67,7 +67,7 @@ Public Class HotelesTests
         Assert.True(control.CrearVisita(Pasaporte(), New Date(2024, 5, 11)))
 
         Dim archivo = Path.Combine(registros, Date.Now.Year.ToString(), "H123.007")
-        Dim texto = File.ReadAllText(archivo)
+        Dim texto = File.ReadAllText(archivo, System.Text.Encoding.GetEncoding(28591))
         Dim lineas = texto.Split({Environment.NewLine}, StringSplitOptions.None)
         Assert.Equal(3, lineas.Length)
         Assert.Matches("^1\|H123\|HOSTAL PEÑA\|\d{8}\|\d{4}\|2\|$", lineas(0))
