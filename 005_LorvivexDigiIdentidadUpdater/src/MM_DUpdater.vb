@@ -25,11 +25,15 @@ Public Module MM_DUpdater
                             Try
                                 ' FileShare.None makes the open fail with IOException while
                                 ' another process holds the core library, so this loop retries
-                                ' with no delay until it is free. Any other exception ends the
-                                ' program before the installer runs.
+                                ' with no delay until it is free. A missing library needs no wait.
+                                ' Any other exception ends the program before the installer runs.
                                 MyStream = File.Open(Library, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
                                 Flag = False
                                 MyStream.Close()
+                            Catch ex As IO.FileNotFoundException
+                                Flag = False
+                            Catch ex As IO.DirectoryNotFoundException
+                                Flag = False
                             Catch ex As IO.IOException
                                 Flag = True
                             Catch
