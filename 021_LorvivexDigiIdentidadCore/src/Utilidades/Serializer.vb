@@ -110,8 +110,11 @@ Friend Class Serializer : Implements ISerializer
     Public Sub BinarySerialize(ByVal fileName As String, ByVal obj As Object) Implements ISerializer.BinarySerialize
         Dim fs As New FileStream(fileName, FileMode.Create)
         Dim bf As New Binary.BinaryFormatter
-        bf.Serialize(fs, obj)
-        fs.Close()
+        Try
+            bf.Serialize(fs, obj)
+        Finally
+            fs.Close()
+        End Try
     End Sub
 
     Public Function BinarySerializeToStream(ByVal obj As Object) As System.IO.MemoryStream Implements ISerializer.BinarySerializeToStream
@@ -129,8 +132,11 @@ Friend Class Serializer : Implements ISerializer
         Dim obj As T
         Dim Stream As New System.IO.FileStream(fileName, FileMode.Open)
         Dim Serializer As New Binary.BinaryFormatter
-        obj = DirectCast(Serializer.Deserialize(Stream), T)
-        Stream.Close()
+        Try
+            obj = DirectCast(Serializer.Deserialize(Stream), T)
+        Finally
+            Stream.Close()
+        End Try
         Return obj
     End Function
 
