@@ -14,9 +14,9 @@ Public Class AcuseReciboCargadorDeNotificadores
   End Sub
 
   Public Function ListarDirectoriosDeNotificadoresPorNombreSede(nombreSede As String) As List(Of String)
-    ' Matching uses EndsWith, so an office whose name is a suffix of another can pick the wrong
-    ' folder. When nothing matches, pathSede is Nothing and the result is an empty list.
-    Dim pathSede = _cargadorDeSedes.ListarDirectoriosDeSedes().FirstOrDefault(Function(f) f.EndsWith(nombreSede))
+    ' Matching compares the whole folder name with the office name.
+    ' When nothing matches, pathSede is Nothing and the result is an empty list.
+    Dim pathSede = _cargadorDeSedes.ListarDirectoriosDeSedes().FirstOrDefault(Function(f) Path.GetFileName(f) = nombreSede)
     Return ListarDirectoriosDeNotificadoresPorPathSede(pathSede)
   End Function
 
@@ -30,7 +30,7 @@ Public Class AcuseReciboCargadorDeNotificadores
       Dim expression = New Regex("A\d+")
       listPathNotificadores = Directory.GetDirectories(pathSede).Where(
                                                 Function(f)
-                                                  Dim result = expression.Matches(f)
+                                                  Dim result = expression.Matches(Path.GetFileName(f))
                                                   Return result.Count > 0
                                                 End Function).ToList()
     End If

@@ -29,6 +29,16 @@ Public Class AcuseReciboTests
     End Sub
 
     <Fact>
+    Public Sub LosNotificadoresDeUnaSedeSonSusCarpetasANumero_AunqueLaRutaTengaOtraCarpetaANumero()
+        Dim sede = Path.Combine(Entorno.NuevaCarpeta(), "A2024", "Central")
+        Directory.CreateDirectory(Path.Combine(sede, "A1"))
+        Directory.CreateDirectory(Path.Combine(sede, "Procesados"))
+        Dim cargador As New AcuseReciboCargadorDeNotificadores(New AcuseReciboCargadorDeSedes())
+
+        Assert.Equal({"A1"}, cargador.CargarNotificadoresPorPathSedeSede(sede))
+    End Sub
+
+    <Fact>
     Public Sub SinFechaValidaAlPrincipioDelNombreNoHayFecha()
         Dim extractor As New AcuseReciboExtractorFechaArchivo()
         Dim conNombre = Function(nombre As String) New ntnDocumentoIdentidad With {.RutaImagenAnverso = Path.Combine(Entorno.Carpeta, nombre)}
@@ -54,6 +64,22 @@ Public Class AcuseReciboTests
         Assert.Equal({"Central;A1;01;CB0001;20240301;20240304", "Central;A2;06;CB0002;20240301;20240304"},
                      File.ReadAllLines(Path.Combine(carpetaCsv, nombre)))
         Assert.Equal({"Central;A2;06;CB0002;20240301;20240304"}, File.ReadAllLines(Path.Combine(carpetaCsv, "Central", nombre)))
+    End Sub
+
+    <Fact>
+    Public Sub UnAcuseSinFechaNoDejaElCsvAbierto_YElSiguienteAnadeSuLinea()
+        Dim carpetaCsv = Entorno.NuevaCarpeta()
+        OpcionesCarpetas.Default.PathCarpetaCSV = carpetaCsv
+        Dim generador As New AcuseReciboGeneradorCSV()
+        Dim sinFecha As New ntnDocumentoIdentidad With {.NumeroDocumento = "CB0001", .ResultadoAcuseRecibo = Recibo("Central", "A1", CasillaTypeEnum.EntregadoDomicilio)}
+        sinFecha.ResultadoAcuseRecibo.FechaResultado = Nothing
+        Dim conFecha As New ntnDocumentoIdentidad With {.NumeroDocumento = "CB0002", .ResultadoAcuseRecibo = Recibo("Central", "A2", CasillaTypeEnum.Rehusado)}
+
+        Record.Exception(Sub() generador.GenerarCSV(sinFecha))
+        generador.GenerarCSV(conFecha)
+
+        Dim nombre = "Central_" & DateTime.Now.ToString("dd_MM_yyyy") & ".csv"
+        Assert.Equal({"Central;A2;06;CB0002;20240301;20240304"}, File.ReadAllLines(Path.Combine(carpetaCsv, nombre)))
     End Sub
 
 End Class
