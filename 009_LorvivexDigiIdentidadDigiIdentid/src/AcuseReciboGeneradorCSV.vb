@@ -18,14 +18,13 @@ Public Class AcuseReciboGeneradorCSV
   Public Sub GenerarCSV(documento As IntnDocumentoIdentidad, Optional dudoso As Boolean = False)
     Dim writer As StreamWriter
     Dim RutaDelArchivo As String = ObtenerArchivo(documento, dudoso)
+    Dim linea As String = crearLineaDeDatos(documento)
 
     If File.Exists(RutaDelArchivo) Then
       writer = File.AppendText(RutaDelArchivo)
     Else
       writer = File.CreateText(RutaDelArchivo)
     End If
-
-    Dim linea As String = crearLineaDeDatos(documento)
 
     ' Appends one line per call and never writes a header line.
     writer.WriteLine(linea)
