@@ -124,9 +124,9 @@ Partial Public Class Application
         End If
 
         Dim newCulture As CultureInfo = System.Globalization.CultureInfo.CreateSpecificCulture(culture)
-        ' A new DateTimeFormatInfo carries invariant names and patterns. Only the short date is
+        ' The culture's own DateTimeFormatInfo keeps its names and patterns. Only the short date is
         ' set to dd/MM/yyyy, e.g. 05/03/2024.
-        Dim nfi As New DateTimeFormatInfo()
+        Dim nfi As DateTimeFormatInfo = newCulture.DateTimeFormat
         nfi.ShortDatePattern = "dd/MM/yyyy"
         newCulture.DateTimeFormat = nfi
 

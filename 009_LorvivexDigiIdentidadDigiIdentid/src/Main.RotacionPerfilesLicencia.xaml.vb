@@ -391,7 +391,7 @@ Partial Public Class Main
 
         Dim uiCulture = CultureInfo.CreateSpecificCulture(OpcionesGeneral.Default.Culture)
 
-        Dim DateFormat As New DateTimeFormatInfo()
+        Dim DateFormat As DateTimeFormatInfo = uiCulture.DateTimeFormat
         DateFormat.ShortDatePattern = "dd/MM/yyyy"
         uiCulture.DateTimeFormat = DateFormat
 
