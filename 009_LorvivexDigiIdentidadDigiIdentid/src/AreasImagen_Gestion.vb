@@ -39,15 +39,15 @@ Public Class AreasImagen_Gestion
                                GdPicture9.ForegroundMixMode.ForegroundMixModeXORPEN,
                                _VisorGDPicture.ARGBI(&HFF, &H0, &H0, &HFF))
 
-        _VisorGDPicture.SetRegionBorderColor(_VisorGDPicture.GetRegionID(NumTotalAreas), _VisorGDPicture.ARGBI(&HFF, 255, 0, 0))
-        _VisorGDPicture.SetRegionBorderWidth(_VisorGDPicture.GetRegionID(NumTotalAreas), 4)
+        _VisorGDPicture.SetRegionBorderColor(RegionID, _VisorGDPicture.ARGBI(&HFF, 255, 0, 0))
+        _VisorGDPicture.SetRegionBorderWidth(RegionID, 4)
         _VisorGDPicture.Redraw()
         ' Selection happens after Redraw, and the pixel zone is then read back from the region
         ' just added.
         _VisorGDPicture.SetRegionSelected(RegionID, True)
 
         'Actualizar el valor de la zonaArea
-        Sincronizar_ZonaArea_AreaVisorPixel(ZonaAreaPixel, NumTotalAreas)
+        Sincronizar_ZonaArea_AreaVisorPixel(ZonaAreaPixel, _VisorGDPicture.RegionCount)
 
     End Sub
 
@@ -120,7 +120,7 @@ Public Class AreasImagen_Gestion
     Public Sub Sincronizar_ZonaArea_AreaVisor(ByRef pzonaArea As Core.ZonaImagenInches, ByRef ZonaAreaPixel As Core.ZonaImagen, Optional IdArea As Integer = 1)
 
         ' pzonaArea must already exist, because it is not created here. The pixel zone is read
-        ' from the region numbered NumTotalAreas, not from IdArea.
+        ' from the same region as the inch zone, IdArea.
         If _VisorGDPicture.RegionCount >= 1 Then
 
             pzonaArea.Alto = _VisorGDPicture.GetRegionHeight(_VisorGDPicture.GetRegionID(IdArea))
@@ -129,7 +129,7 @@ Public Class AreasImagen_Gestion
             pzonaArea.Arriba = _VisorGDPicture.GetRegionTop(_VisorGDPicture.GetRegionID(IdArea))
 
             'Actualizar el valor de la ZonaImagen Pixel
-            Sincronizar_ZonaArea_AreaVisorPixel(ZonaAreaPixel, NumTotalAreas)
+            Sincronizar_ZonaArea_AreaVisorPixel(ZonaAreaPixel, IdArea)
 
 
         End If
@@ -142,7 +142,7 @@ Public Class AreasImagen_Gestion
     ''' </summary>
     Public Sub Eliminar_Area_Seleccionada()
         Dim RegionID As Integer
-        For I As Integer = 0 To Me._VisorGDPicture.RegionCount
+        For I As Integer = Me._VisorGDPicture.RegionCount To 0 Step -1
             RegionID = Me._VisorGDPicture.GetRegionID(I)
             If RegionID > 0 Then
                 If Me._VisorGDPicture.GetRegionSelected(RegionID) Then
