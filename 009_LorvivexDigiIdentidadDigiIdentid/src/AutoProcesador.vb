@@ -179,7 +179,6 @@ Public Class AutoProcesador
                 ' Procedemos a guardar el documento intn
                 If NtnService.GuardarDocumento(elemento, RutaGuardado) Then
                     ResultadoProcesado = ResultadoAutoprocesarElemento.AutoprocesadoConExito
-                End If
                 If New EstadoEscanIdentidad().EstaActivado() AndAlso OpcionesGeneral.Default.AbrirVisorDNI Then
                     ' Buscamos el DNI
                     If AbrirDNIHelper Is Nothing Then
@@ -197,6 +196,11 @@ Public Class AutoProcesador
                         VerficiarSved = New ValidarFoxIdHelper
                     End If
                     VerficiarSved.AnnadirDNI(elemento)
+                End If
+                Else
+                    SimpleLog.Log("se ha producido un error guardando el archivo " + elemento.RutaImagenAnverso + ". El archivo se llevará a dudosos: " + RutaGuardado, False)
+                    Almacen.Almacenar(elemento)
+                    ResultadoProcesado = ResultadoAutoprocesarElemento.MovidoADudoso
                 End If
             End If
         End If
