@@ -10,7 +10,7 @@ Public Class CleanSpellCheckDiccionary
         Dim key As String = "SOFTWARE\Microsoft\Spelling\Dictionaries"
         ' The key is opened writable so the list can be written back. If the key is missing,
         ' nothing is done.
-        Dim RKey As RegistryKey = Registry.CurrentUser.OpenSubKey(key, True)
+        Using RKey As RegistryKey = Registry.CurrentUser.OpenSubKey(key, True)
         If Not IsNothing(RKey) Then
             Dim Value() As String = RKey.GetValue("_GLOBAL_")
             If Not IsNothing(Value) Then
@@ -23,5 +23,6 @@ Public Class CleanSpellCheckDiccionary
                 RKey.SetValue("_GLOBAL_", NewValue.ToArray)
             End If
         End If
+        End Using
     End Sub
 End Class
