@@ -29,15 +29,14 @@ Public Class EnumerationExtension
         Set(value As Type)
             ' Assigning the same type again does nothing and skips validation.
             If Me._enumType <> value Then
-                ' For a Nullable(Of T), the check runs on T, while the type as given is what
-                ' gets stored.
+                ' For a Nullable(Of T), the check runs on T, and T is what gets stored.
                 Dim underlyingType As Type = If(IsNothing(Nullable.GetUnderlyingType(value)), value, Nullable.GetUnderlyingType(value))
 
                 If Not underlyingType.IsEnum Then
                     Throw New ArgumentException("Type must be an Enum.")
                 End If
 
-                Me._enumType = value
+                Me._enumType = underlyingType
 
             End If
         End Set
