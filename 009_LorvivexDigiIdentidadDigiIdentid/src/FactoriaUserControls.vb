@@ -63,6 +63,8 @@ Module FactoriaUserControls
     Friend Sub Dispose()
         _ntnOpcionesCarpetas = Nothing
         _ntnOpcionesColores = Nothing
+        _ntnOpcionesColorTerapiaCintas = Nothing
+        _ntnOpcionesColorTerapiaPaneles = Nothing
         _ntnOpcionesDiccionarios = Nothing
         _ntnOpcionesDigitalizacion = Nothing
         _ntnOpcionesFormatoSalida = Nothing
@@ -70,6 +72,8 @@ Module FactoriaUserControls
         _ntnOpcionesVentana = Nothing
         _ntnOpcionesHoteles = Nothing
         _ntnOpcionesCMC7 = Nothing
+        _ntnOpcionesBarcode = Nothing
+        _ntnOpcionesSVED = Nothing
         _ntnOpcionesAcuseRecibo = Nothing
         _ntnOpcionesLopd = Nothing
     End Sub
