@@ -28,6 +28,7 @@ Public Class LocalizadorDelVisor
 
         Dim KeyVisor As RegistryKey
         KeyVisor = Registry.LocalMachine.OpenSubKey("Software\LORVIVEX\Visor")
+        Using KeyVisor
 
         If Not IsNothing(KeyVisor) Then
             Dim rutaRegistro As String = CType(KeyVisor.GetValue("PATH"), String)
@@ -38,6 +39,7 @@ Public Class LocalizadorDelVisor
                 End If
             End If
         End If
+        End Using
 
         ' The working directory is used here. For X\Proj\bin\Debug, two GetDirectoryName steps
         ' give X\Proj and GetParent gives X, so the search is in
