@@ -433,8 +433,8 @@ Partial Public Class Main
 
     ''' <summary>
     ''' This variant calls ProcesarDesdeCarpeta directly on the calling thread instead of
-    ''' through RunWorkerAsync, so the batch finishes before the wait cursor is set and the
-    ''' options button disabled.
+    ''' through RunWorkerAsync, so the batch finishes before the cursor, options button and
+    ''' editor buttons are set to their idle state.
     ''' </summary>
     Friend Sub ProcesarCarpetaSolo_fileWatcher(ByVal strRuta As String)
         Try
@@ -496,10 +496,10 @@ Partial Public Class Main
             ContadorIdentidad = 0
             Me.DigiIdentidad.Procesar.ProcesarDesdeCarpeta()
 
-            Me.Cursor = Cursors.Wait
-            BtnMostrarOpciones.IsEnabled = False
+            Me.Cursor = Cursors.Arrow
+            BtnMostrarOpciones.IsEnabled = True
 
-            EditorDocIdentidad.MostrarBotones(False)
+            EditorDocIdentidad.MostrarBotones(True)
 
         Catch ex As Exception
 
