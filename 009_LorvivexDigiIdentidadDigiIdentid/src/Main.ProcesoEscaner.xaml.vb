@@ -88,7 +88,7 @@ Partial Public Class Main
                 e.Result = oRsldo.Codigo
             End If
         Catch ex As Exception
-            MessageBox.Show(ex.Message)
+            Throw
         End Try
 
     End Sub
@@ -104,7 +104,7 @@ Partial Public Class Main
             ' document is opened and what the status bar shows.
             resultadoAutoProcesado = autoProcesador.AutoProcesar(DigiIdentidad.Procesar, AbrirDNIHelper, VerficiarSved)
             ' Verificamos si se ha cancelado el procesamiento de los documentos que se envian al evento DoWork
-            If e.Result <> EResultado.OK AndAlso e.Result <> EResultado.CANCELADO_POR_USUARIO AndAlso e.Result <> EResultado.NINGUN_DOCUMENTO_AUTOMATICO Then
+            If Not e.Cancelled AndAlso e.Error Is Nothing AndAlso e.Result <> EResultado.OK AndAlso e.Result <> EResultado.CANCELADO_POR_USUARIO AndAlso e.Result <> EResultado.NINGUN_DOCUMENTO_AUTOMATICO Then
 
                 ResetDocumento()
                 bEstoyProcesandoDesdeEscaner = False
@@ -113,7 +113,7 @@ Partial Public Class Main
             Else
                 ' When nothing could be handled automatically but some documents need the user's
                 ' check, the open document is closed and the first processed one is shown.
-                If e.Result = EResultado.NINGUN_DOCUMENTO_AUTOMATICO AndAlso resultadoAutoProcesado.NumeroDocumentosAValidarPorUsuario > 0 Then
+                If Not e.Cancelled AndAlso e.Error Is Nothing AndAlso e.Result = EResultado.NINGUN_DOCUMENTO_AUTOMATICO AndAlso resultadoAutoProcesado.NumeroDocumentosAValidarPorUsuario > 0 Then
                     If DocumentoAbierto = 1 Then
                         CerrarDocumento()
                         EditorDocIdentidad.MostrarBotones(True)
@@ -128,7 +128,7 @@ Partial Public Class Main
                     EditorDocIdentidad.CargarDocumento(docabrir)
                     VisorDNI.CargarDocumento(docabrir)
                 Else
-                    If e.Cancelled = True OrElse e.Result = EResultado.CANCELADO_POR_USUARIO Then
+                    If e.Cancelled = True OrElse (e.Error Is Nothing AndAlso e.Result = EResultado.CANCELADO_POR_USUARIO) Then
                         If (DigiIdentidad.Procesar.DocumentosProcesados.Count() = 0) Then
                             MessageBox.Show(LocalizeResources.GetString(ResourceKeys.backgroundWorkerEscaner_RunWorkerCompleted_MsgBoxProcesoCancelado), LocalizeResources.GetString(ResourceKeys.backgroundWorkerEscaner_RunWorkerCompleted_MsgBoxProcesarDesde), MessageBoxButton.OK, MessageBoxImage.Information)
                             ResetDocumento()
@@ -406,9 +406,10 @@ Partial Public Class Main
                                                                   numeroDocumentos = TxtNumDocDigitalizar.Text
                                                               End Sub))
             ' Blank input keeps the default of 1. Text that is not a number makes TryParse set
-            ' NumeroDetectado to 0, so "abc" requests 0 documents after the message.
+            ' NumeroDetectado to 0, so it is set back to the default of 1 after the message.
             If ((Not String.IsNullOrEmpty(numeroDocumentos.Trim)) AndAlso (Not Integer.TryParse(numeroDocumentos, NumeroDetectado))) Then
                 MsgBox(numeroDocumentos + LocalizeResources.GetString(ResourceKeys.backgroundWorkerEscanerSinProc_DoWork_MsgBoxNoEs))
+                NumeroDetectado = 1
             End If
             DigiIdentidad.Procesar.EscanerNumeroDocumentosAProcesar = NumeroDetectado
 
@@ -435,7 +436,7 @@ Partial Public Class Main
                 e.Result = oRsldo.Codigo
             End If
         Catch ex As Exception
-            MessageBox.Show(ex.Message)
+            Throw
         End Try
 
     End Sub
@@ -450,7 +451,7 @@ Partial Public Class Main
                 EditorDocIdentidad.MostrarBotones(True)
                 BtnMostrarOpciones.IsEnabled = True
             End If
-            If e.Cancelled = True OrElse e.Result = EResultado.CANCELADO_POR_USUARIO Then
+            If e.Cancelled = True OrElse (e.Error Is Nothing AndAlso e.Result = EResultado.CANCELADO_POR_USUARIO) Then
                 MessageBox.Show(LocalizeResources.GetString(ResourceKeys.backgroundWorkerEscanerSinProc_DoWork_MsgBoxProcesoCancelado), LocalizeResources.GetString(ResourceKeys.backgroundWorkerEscanerSinProc_DoWork_MsgBoxProcesarDesde), MessageBoxButton.OK, MessageBoxImage.Information)
             Else
                 If Not e.Error Is Nothing Then
