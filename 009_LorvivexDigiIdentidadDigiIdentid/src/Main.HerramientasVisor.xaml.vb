@@ -27,9 +27,9 @@ Partial Public Class Main
             'Si encuentra el archivo lo machaca.
             Dim fullPathFicheroDestino As String = IO.Path.Combine(directoriowather, IO.Path.GetFileName(e.FullPath))
 
-            ' The upper-cased extension is looked up as a substring of this list.
+            ' The upper-cased extension must match one whole entry of this list.
             extension = IO.Path.GetExtension(e.FullPath).ToUpper()
-            If Not ".JPG, JPEG, .JPEG, .TIF, .TIFF, .PNG".Contains(extension) Then Exit Sub
+            If Not ",.JPG,.JPEG,.TIF,.TIFF,.PNG,".Contains("," & extension & ",") Then Exit Sub
 
             ' While a scan is in progress, arriving files are only counted. They are not moved or
             ' processed from here.
@@ -99,6 +99,7 @@ Partial Public Class Main
                             Do While IsFileLocked(e.FullPath)
                                 Thread.Sleep(500)
                             Loop
+                            If IO.File.Exists(fullPathFicheroDestino) Then Kill(fullPathFicheroDestino)
                             IO.File.Move(e.FullPath, fullPathFicheroDestino)
                         End If
                         bMensajeCompletado = False
@@ -196,7 +197,7 @@ Partial Public Class Main
         ElseIf MenuItem = 31 Then
             VisorDNI.VisorGDPicture.MouseMode = GdPicture9.ViewerMouseMode.ModeCropZoom
             VisorDNI.VisorGDPicture2.MouseMode = GdPicture9.ViewerMouseMode.ModeCropZoom
-            PunteroNada.IsChecked = True
+            AreaZoom.IsChecked = True
             VisorDNI.VisorGDPicture.ClearRect()
             VisorDNI.VisorGDPicture2.ClearRect()
         End If
