@@ -49,6 +49,7 @@ Partial Public Class Main
 
             ' ======= Cargamos el acuse que usaremos en el comparador de imágenes con el que por defecto ha establecido el usuario en configuración ========
             Dim lModelos = GetModelos()
+            If IsNothing(lModelos) Then lModelos = New List(Of AcuseRecibo)
             Dim loModeloPorDefecto As AcuseRecibo = Nothing
             ' SingleOrDefault throws if more than one model has the same Id, so model Ids must be
             ' unique. No match gives Nothing.
@@ -90,6 +91,7 @@ Partial Public Class Main
 
     Private Sub AcuseReciboSelector_Click(sender As Object, e As RoutedEventArgs)
         Dim lModelos = GetModelos()
+        If IsNothing(lModelos) Then lModelos = New List(Of AcuseRecibo)
 
         CurrentConfig = AcuseReciboController.Load
         ' Determinamos el valor seleccionado.
