@@ -95,9 +95,9 @@ Module ModFuncionesNombresArchivos
             'Último plan: partir del codigo de la imagen actual y aumentar el contador en 1, por si fuera mayor que el 
             'de enfrente... Es irrelevante que haya quedado bis pas
             sNombre = IO.Path.GetFileNameWithoutExtension(sNombreAnverso)
-            ' Names shorter than 4 characters throw here. "0041xyz" becomes "0042", and it is only
+            ' Names shorter than 4 characters are used whole. "0041xyz" becomes "0042", and it is only
             ' used when exactly one "0042*.jpg" exists.
-            Dim sFichAnt As String = sNombre.Substring(0, 4) 'ya que estoy eliminando, saco los 4 primeros numeros
+            Dim sFichAnt As String = Left(sNombre, 4) 'ya que estoy eliminando, saco los 4 primeros numeros
             sFichAnt = RellenaCerosIzda(Str(Val(sFichAnt) + 1).Trim, 4)
             ficheros = direc.GetFiles(sFichAnt & "*.jpg")
             If ficheros IsNot Nothing AndAlso ficheros.Length > 0 AndAlso ficheros.Length = 1 Then

@@ -33,4 +33,12 @@ Public Class NombresArchivosTests
         Assert.Equal(primera, ModFuncionesNombresArchivos.DeducirNombreReverso(segunda))
     End Sub
 
+    <Fact>
+    Public Sub UnAnversoDeNombreCortoYSinParejaNoTieneReverso()
+        Dim carpeta = Entorno.NuevaCarpeta()
+        Dim anverso = Crear(carpeta, "7.jpg")
+
+        Assert.Equal(String.Empty, ModFuncionesNombresArchivos.DeducirNombreReverso(anverso))
+    End Sub
+
 End Class
