@@ -119,8 +119,7 @@ Public Module ModOpcionesCarpetas
 
         Dim CCarpetaProcesada As String = String.Empty
 
-        ' Any exception is swallowed and the value reached so far is returned, possibly without
-        ' the trailing "\".
+        ' Any exception shows a message and the caller gets String.Empty.
         Try
 
             Dim estado As EstadoEscanIdentidad = New EstadoEscanIdentidad()
@@ -171,7 +170,8 @@ Public Module ModOpcionesCarpetas
                 Return String.Empty
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message + ": " + CCarpetaProcesada, "Carpeta no encontrada", MessageBoxButton.OK, MessageBoxImage.Information)
+            Return String.Empty
         End Try
 
         Return CCarpetaProcesada
