@@ -97,12 +97,12 @@ Friend Class NtnDatePicker
         Dim Content As DatePickerTextBox = GetChildOfType(Of DatePickerTextBox)(Me)
         If IsNothing(Content) = False Then
             Me.saveOriginalStyle(Content)
+            ' The lookup flags include NonPublic, so a Watermark member that is not public is still
+            ' found. The hint is set only when the template is applied, so changing Texto afterwards
+            ' does not update it.
+            Dim mywatermarkproperty = Content.GetType.GetProperty("Watermark", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
+            mywatermarkproperty.SetValue(Content, Texto, Nothing)
         End If
-        ' The lookup flags include NonPublic, so a Watermark member that is not public is still
-        ' found. The hint is set only when the template is applied, so changing Texto afterwards
-        ' does not update it.
-        Dim mywatermarkproperty = Content.GetType.GetProperty("Watermark", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
-        mywatermarkproperty.SetValue(Content, Texto, Nothing)
     End Sub
 
     Protected Overrides Sub OnMouseEnter(ByVal e As MouseEventArgs)
