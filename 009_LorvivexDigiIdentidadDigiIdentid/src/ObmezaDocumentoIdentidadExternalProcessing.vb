@@ -62,7 +62,7 @@ Public Class ObmezaDocumentoIdentidadExternalProcessing
                 ' dates as yyyyMMdd. Notificador "7" becomes "07" and Resultado 3 becomes "03". A
                 ' missing date throws on .Value, so the save fails.
                 Dim nombreCarpeta = String.Format("{0}_{1}_{2}_{3}_{4}",
-                                                  currentDoc.NumeroDocumento,
+                                                  nombreFichero,
                                                   currentDoc.ResultadoAcuseRecibo.FechaResultado.Value.ToString("yyyyMMdd"),
                                                   currentDoc.ResultadoAcuseRecibo.FechaEscaneo.Value.ToString("yyyyMMdd"),
                                                   currentDoc.ResultadoAcuseRecibo.Notificador.PadLeft(2, "0"c),
