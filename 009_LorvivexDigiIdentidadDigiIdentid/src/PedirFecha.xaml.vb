@@ -49,7 +49,7 @@ Public Class PedirFecha
 
     Private Sub BtnCancelar_Click(sender As Object, e As RoutedEventArgs)
         ValorSeleccionado = Nothing
-        FechaExpedicion = Nothing
+        FechaExpedición = Nothing
         HaCancelado = True
         Me.Close()
     End Sub
