@@ -93,6 +93,7 @@ Public Class ProcesarCarpetaCommand
             If String.IsNullOrEmpty(CarpetaOrigenProcesamiento) Then
                 ' Aviso
                 MessageBox.Show("La ruta elegida no es la correcta, por favor seleccione un origen de datos correcto.")
+                ventanaPrincipal.btnDarDeAltaSinImagen.IsEnabled = True
                 Return
             End If
 
