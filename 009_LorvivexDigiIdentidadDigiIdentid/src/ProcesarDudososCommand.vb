@@ -143,14 +143,17 @@ Public Class ProcesarDudososCommand
                 main.EditorDocIdentidad.MostrarBotones(False)
 
 
-                ' BackgroundWorker throws if it is already running. The Catch then restores the
-                ' cursor, the options button and the editor buttons.
+                ' BackgroundWorker throws if it is already running. The Catch then undoes the
+                ' busy-state changes made before the failure.
                 main.backgroundWorker.RunWorkerAsync(main.DigiIdentidad)
             End With
 
         Catch ex As System.Exception
             MsgBox(ex.Message)
 
+            main.EstoyProcesandoDudosos = False
+            main.btnCancelarProcesando.Visibility = Windows.Visibility.Collapsed
+            main.progressBar.Visibility = Windows.Visibility.Collapsed
             main.Cursor = Cursors.Arrow
             main.BtnMostrarOpciones.IsEnabled = True
             main.EditorDocIdentidad.MostrarBotones(True)
@@ -230,6 +233,9 @@ Public Class ProcesarDudososCommand
             ' Undoes the busy-state changes made before the failure.
             MsgBox(ex.Message)
 
+            main.EstoyProcesandoDudosos = False
+            main.btnCancelarProcesando.Visibility = Windows.Visibility.Collapsed
+            main.progressBar.Visibility = Windows.Visibility.Collapsed
             main.Cursor = Cursors.Arrow
             main.BtnMostrarOpciones.IsEnabled = True
             main.EditorDocIdentidad.MostrarBotones(True)
