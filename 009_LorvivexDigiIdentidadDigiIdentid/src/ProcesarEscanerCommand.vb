@@ -59,6 +59,7 @@ Public Class ProcesarEscanerCommand
                 ' Only an explicit False result aborts. Controls are re-enabled before
                 ' DigiIdentidad is replaced, so the previous documents stay intact.
                 If (winSelSede.ShowDialog = False) Then
+                    main.bEstoyProcesandoDesdeEscaner = False
                     main.EditorDocIdentidad.MostrarBotones(True)
                     main.BtnMostrarOpciones.IsEnabled = True
                     main.Cursor = Cursors.Arrow
@@ -99,6 +100,7 @@ Public Class ProcesarEscanerCommand
             If main.TxtNumDocDigitalizar.Text.Trim <> String.Empty Then
                 If Not Integer.TryParse(main.TxtNumDocDigitalizar.Text.Trim, numDocDigitalizar) Then
                     MsgBox("" & LocalizeResources.GetString(ResourceKeys.ProcesarEscanerCommand_Execute_MsgBoxElValor) & "" & main.TxtNumDocDigitalizar.Text & LocalizeResources.GetString(ResourceKeys.ProcesarEscanerCommand_Execute_MsgBoxNoEs) & "")
+                    main.bEstoyProcesandoDesdeEscaner = False
                     Main.EstoyProcesandoManual = False
                     main.btnDarDeAltaSinImagen.IsEnabled = True
                     Exit Sub
