@@ -146,22 +146,22 @@ Public Class SeleccionarDiccionariosARestaurar
             Next
 
             ' Each failing pass while numIntentos is 0 to 5 waits 500 ms, for six waits or about 3
-            ' s in all. Once numIntentos exceeds 5, the next pass shows the error message and ends
-            ' the loop, so there are at most seven passes. Sleep runs on the calling thread, so
+            ' s in all. Once numIntentos exceeds 5, the next failing pass shows the error message and
+            ' ends the loop, so there are at most seven passes. Sleep runs on the calling thread, so
             ' the window does not respond while waiting.
             If (fallidos = True And numIntentos <= 5) Then
                 Thread.Sleep(500)
                 numIntentos = numIntentos + 1
-            ElseIf (numIntentos > 5) Then
-                fallidos = False
+            ElseIf (fallidos = True And numIntentos > 5) Then
                 MsgBox(LocalizeResources.GetString(ResourceKeys.SeleccionarDiccionariosARestaurar_restaurarDiccionariosFabrica_MsgBoxLoArchivos), MsgBoxStyle.Critical, "DigiIdentidad")
+                Exit Do
             End If
         Loop While (fallidos = True)
 
         'Actualizamos los diccionarios procesados
-        If (numIntentos <= 5) Then
-            ' Dictionaries are reloaded and success is reported only when numIntentos stayed at 5
-            ' or below and at least one file was copied.
+        If (Not fallidos) Then
+            ' Dictionaries are reloaded and success is reported only when the last pass had no
+            ' failed copy and at least one file was copied.
             If (seHanCopiado.Contains(True)) Then
                 Diccionarios.VolverACargarDiccionarios()
                 MsgBox(LocalizeResources.GetString(ResourceKeys.SeleccionarDiccionariosARestaurar_restaurarDiccionariosFabrica_MsgBoxLosDiccionarios), MsgBoxStyle.Information, "DigiIdentidad")
