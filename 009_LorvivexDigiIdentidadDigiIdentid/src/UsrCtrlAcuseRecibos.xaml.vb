@@ -328,9 +328,10 @@ Public Class UsrCtrlAcuseRecibos
 
             ' This relies on pintarCodigoDeBarras having added the barcode TextBox as the last
             ' child of panelDeChecks, after every row.
-            Dim tb As TextBox = DirectCast(panelDeChecks.Children(panelDeChecks.Children.Count - 1), TextBox)
+            Dim tb As TextBox = TryCast(panelDeChecks.Children(panelDeChecks.Children.Count - 1), TextBox)
             ' When no barcode was detected, the box stays empty whatever Valor holds.
-            If acuseRecibo.CodigoBarras.TipoDetectado = GdPicture9.Barcode1DReaderType.BarcodeNONE Then
+            If tb Is Nothing Then
+            ElseIf acuseRecibo.CodigoBarras.TipoDetectado = GdPicture9.Barcode1DReaderType.BarcodeNONE Then
 
                 tb.Text = String.Empty
             Else
@@ -565,7 +566,7 @@ Public Class UsrCtrlAcuseRecibos
     End Sub
 
     Private Sub cmbSedes_TextChanged(sender As System.Object, e As System.Windows.Controls.TextChangedEventArgs)
-        If Cargando OrElse IsNothing(acuseCargado) Then
+        If Cargando OrElse Descargando OrElse IsNothing(acuseCargado) Then
             Return
         Else
             acuseCargado.Sede = cmbSedes.Text
@@ -628,11 +629,11 @@ Public Class UsrCtrlAcuseRecibos
 
 
     ''' <summary>
-    ''' Changes are ignored while loading or with no acuse. Otherwise the change is applied first,
+    ''' Changes are ignored while loading, unloading or with no acuse. Otherwise the change is applied first,
     ''' then the form is revalidated.
     ''' </summary>
     Private Sub GestionarCambioYValidacion(ByVal f As Action)
-        If Cargando Or IsNothing(acuseCargado) Then
+        If Cargando Or Descargando Or IsNothing(acuseCargado) Then
             Return
         Else
             f.Invoke()
