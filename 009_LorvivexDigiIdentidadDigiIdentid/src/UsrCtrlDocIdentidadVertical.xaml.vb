@@ -76,7 +76,9 @@ Partial Public Class UsrCtrlDocIdentidadVertical
     ''' </summary>
     Private ReadOnly NivelDeDesconfianza As Integer = 50
 
-    Private ReadOnly CamposResaltables As New List(Of IHighligh)() From {
+    Private ReadOnly Property CamposResaltables As List(Of IHighligh)
+        Get
+            Return New List(Of IHighligh)() From {
                                         txtDNI,
                                         txtNombre,
                                         txtNombrePropioBis,
@@ -95,7 +97,9 @@ Partial Public Class UsrCtrlDocIdentidadVertical
                                         txtLocalidad,
                                         cmbProvincias,
                                         cmbProvinciaNacimiento
-    }
+            }
+        End Get
+    End Property
 
     Public Property _Provincias As ObservableCollection(Of String)
     Public Property _Trigramas As ObservableCollection(Of String)
@@ -260,8 +264,8 @@ Partial Public Class UsrCtrlDocIdentidadVertical
         ' the acknowledgement control, which must already be in PanelDeCampos.
         If Documento.TipoDeDocumento = ntnTipoDocumento.AcuseRecibo Then
             CargarDocumentoAcuseRecibo(Documento)
-            CambioDoc = False
             reset()
+            CambioDoc = False
             Return
         End If
         reset()
@@ -282,7 +286,6 @@ Partial Public Class UsrCtrlDocIdentidadVertical
 
         RealizarCorrecciones()
 
-        NoResaltarNingúnCampo()
         ActualizarToolTip()
         ControlDiccionarioOffice()
 
@@ -779,8 +782,8 @@ Partial Public Class UsrCtrlDocIdentidadVertical
         'Si he estado preguntando antes de aniadir, guardo los terminos y correcciones para que el usuario decida
         If (OpcionesDiccionarios.Default.ConfirmarAgregarTerminos OrElse
             OpcionesDiccionarios.Default.ConfirmarAgregarCorrecciones) Then
-            ' At most one entry per word: the term alone, the term with the first reading, or the
-            ' term with both readings.
+            ' At most one entry per word: the term alone, the term with one reading, or the term
+            ' with both readings.
             If DebeConfirmarTermino AndAlso Not DebeConfirmarCorreccion1 AndAlso Not DebeConfirmarCorreccion2 Then
                 coleccion.Add(New TerminoCorreccionesDic(GetPropertyName(Of IDiccionarioGenerico)(Function() NombresPropios), nombreFinal))
 
@@ -791,6 +794,8 @@ Partial Public Class UsrCtrlDocIdentidadVertical
                 If DebeConfirmarCorreccion2 Then
                     coleccion.Add(New TerminoCorreccionesDic(GetPropertyName(Of IDiccionarioGenerico)(Function() NombresPropios), nombreFinal, nombreInicial1, nombreInicial2))
                 End If
+            ElseIf DebeConfirmarCorreccion2 Then
+                coleccion.Add(New TerminoCorreccionesDic(GetPropertyName(Of IDiccionarioGenerico)(Function() NombresPropios), nombreFinal, nombreInicial2))
             End If
         End If
 
@@ -1583,6 +1588,8 @@ Partial Public Class UsrCtrlDocIdentidadVertical
                 If DebeConfirmarCorreccion2 Then
                     coleccion.Add(New TerminoCorreccionesDic(GetPropertyName(Of IDiccionarioGenerico)(Function() Apellidos), ApellidoFinal, Apell1, Apell1Bis))
                 End If
+            ElseIf DebeConfirmarCorreccion2 Then
+                coleccion.Add(New TerminoCorreccionesDic(GetPropertyName(Of IDiccionarioGenerico)(Function() Apellidos), ApellidoFinal, Apell1Bis))
             End If
         End If
 
@@ -1700,6 +1707,8 @@ Partial Public Class UsrCtrlDocIdentidadVertical
                 If DebeConfirmarCorreccion2 Then
                     coleccion.Add(New TerminoCorreccionesDic(GetPropertyName(Of IDiccionarioGenerico)(Function() Apellidos), ApellidoFinal, Apell2, Apell2Bis))
                 End If
+            ElseIf DebeConfirmarCorreccion2 Then
+                coleccion.Add(New TerminoCorreccionesDic(GetPropertyName(Of IDiccionarioGenerico)(Function() Apellidos), ApellidoFinal, Apell2Bis))
             End If
         End If
 
@@ -2475,7 +2484,8 @@ Partial Public Class UsrCtrlDocIdentidadVertical
         documento.NombreApellidoSegundo = txtApellido2.Text
         documento.FechaCaducidad = txtFechaCaducidad.Text
         documento.FechaExpedicion = dateFechaExpedicion.Text
-        documento.ProvinciaNacimiento = txtLugarNacimiento.Text
+        documento.LugarNacimiento = txtLugarNacimiento.Text
+        documento.ProvinciaNacimiento = cmbProvinciaNacimiento.Text
         documento.Nacion = CStr(TTip_cmbNacion.Content)
         documento.FechaNacimiento = CStr(Ttip_txtFechaNacimiento.Content)
         documento.Sexo = CType(cmbSexo.SelectedValue, ntnSexo)
@@ -2693,8 +2703,10 @@ Partial Public Class UsrCtrlDocIdentidadVertical
             If IsDate(dateFechaExpedicion.Text) Then
                 ' A future expedition date shows its message only once per loaded document,
                 ' because reset clears bAvisoFechaExp.
-                If DateDiff(DateInterval.Day, dateFechaExpedicion.SelectedDate.Value, Date.Today) < 0 AndAlso Not bAvisoFechaExp Then
-                    MessageBox.Show(GetString(ResourceKeys.UsrCtrlDocIdentidadVerticalCodeBehind_dateFechaExpedicion_SelectedDateChanged_MsgBoxLaFecha), GetString(ResourceKeys.UsrCtrlDocIdentidadVerticalCodeBehind_dateFechaExpedicion_SelectedDateChanged_MsgBoxFechaExpedicion), MessageBoxButton.OK, MessageBoxImage.Information)
+                If DateDiff(DateInterval.Day, dateFechaExpedicion.SelectedDate.Value, Date.Today) < 0 Then
+                    If Not bAvisoFechaExp Then
+                        MessageBox.Show(GetString(ResourceKeys.UsrCtrlDocIdentidadVerticalCodeBehind_dateFechaExpedicion_SelectedDateChanged_MsgBoxLaFecha), GetString(ResourceKeys.UsrCtrlDocIdentidadVerticalCodeBehind_dateFechaExpedicion_SelectedDateChanged_MsgBoxFechaExpedicion), MessageBoxButton.OK, MessageBoxImage.Information)
+                    End If
 
                     ResaltarCampo(dateFechaExpedicion)
 
