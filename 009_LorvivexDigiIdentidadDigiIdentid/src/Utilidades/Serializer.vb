@@ -101,8 +101,11 @@ Friend Class Serializer
         'Serializar
         Dim Fs As FileStream = New FileStream(fileName, FileMode.Create)
         Dim Bf As BinaryFormatter = New BinaryFormatter
-        Bf.Serialize(Fs, obj)
-        Fs.Close()
+        Try
+            Bf.Serialize(Fs, obj)
+        Finally
+            Fs.Close()
+        End Try
     End Sub
 
     Public Function BinarySerializeToStream(ByVal obj As Object) As MemoryStream
@@ -128,8 +131,11 @@ Friend Class Serializer
         Fs = New FileStream(fileName, FileMode.Open)
         Bf = New BinaryFormatter()
         Dim p As T
-        p = DirectCast(Bf.Deserialize(Fs), T)
-        Fs.Close()
+        Try
+            p = DirectCast(Bf.Deserialize(Fs), T)
+        Finally
+            Fs.Close()
+        End Try
         Return p
     End Function
 
