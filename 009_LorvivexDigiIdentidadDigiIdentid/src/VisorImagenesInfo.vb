@@ -131,10 +131,10 @@ Friend Class VisorImagenesInfo
                 End If
             End If
         Else
-            ' Keeps only the first three characters of the MB value, e.g. 1536 KB gives 1.5, shown
+            ' Truncates the MB value to one decimal, e.g. 1536 KB gives 1.5, shown
             ' as "1,5 MB." when the culture uses a comma.
             peso = peso / 1024 'Si llega aquí son 1024 KB o más, lo paso a Megabytes.
-            resultado = If(peso.ToString().Length > 3, peso.ToString().Substring(0, 3), peso.ToString())
+            resultado = (Math.Truncate(peso * 10) / 10).ToString()
         End If
         Return resultado & unidad
     End Function
@@ -308,8 +308,8 @@ Friend Class VisorImagenesInfo
                 ' cut here as well, but the separately shortened filename is what gets used.
                 If Pathparts(i).Length > 15 Then Pathparts(i) = Pathparts(i).Substring(0, 10) & "..."
             Next
-            ' 2 es porque la primera posición (la 0) es la raíz del disco, y la segunda es la primera carpeta 
-            If Pathparts.Length = 2 Then result = Pathparts(1) & "\..\"
+            ' 2 es porque la primera posición (la 0) es la raíz del disco, y la segunda ya es el fichero
+            If Pathparts.Length = 2 Then result = String.Empty
             ' Si hay más de tres partes, entonces acortamos
             If Pathparts.Length > 3 Then result = Pathparts(1) & "\" & Pathparts(2) & "\..\"
 
