@@ -45,6 +45,7 @@ Public Class ntnOpcionesDiccionarios
 		' Waits until the editor exits, so the reload below sees what it saved; the panel does not
 		' respond meanwhile.
 		cc.WaitForExit()
+		cc.Dispose()
 		'Cuando cc termina es porque cerramos los diccionarios hay que recargarlos
 
 		Main.RecargarDiccionarios()
