@@ -182,7 +182,7 @@ Partial Public Class ntnOpcionesDigitalizacion
     Private Sub UserControl_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         Dim jpegName As String = LocalizeResources.GetString(ResourceKeys.ntnOpcionesDigitalizacion_OrigenJpgStrings)
         If Me.cmbListaScaner.Text.ToUpper = jpegName Then
-            Me.cmbListaScaner.SelectedValue = "ORIGENJPG"
+            Me.cmbListaScaner.SelectedValue = "OrigenJPG"
         End If
     End Sub
 
@@ -255,10 +255,12 @@ Partial Public Class ntnOpcionesDigitalizacion
                 If item.NombreEscanner <> jpegName Then
                     item.NombreEscanner = jpegName
 
-                    ' Clearing and restoring SelectedItem makes the combo redraw the renamed
-                    ' entry; both changes raise cmbListaScaner_SelectionChanged.
-                    Me.cmbListaScaner.SelectedItem = Nothing
-                    Me.cmbListaScaner.SelectedItem = item
+                    ' When the renamed entry is the selected one, clearing and restoring SelectedItem
+                    ' makes the combo redraw it; both changes raise cmbListaScaner_SelectionChanged.
+                    If Me.cmbListaScaner.SelectedItem Is item Then
+                        Me.cmbListaScaner.SelectedItem = Nothing
+                        Me.cmbListaScaner.SelectedItem = item
+                    End If
                 End If
             End If
         Next
