@@ -61,7 +61,7 @@ Partial Public Class ntnOpcionesFormatoSalida : Inherits UserControl
             ComboFormatoImagen.SelectedIndex = 1
 
 
-            ComboCompresionImagen.SelectedItem = 0
+            ComboCompresionImagen.SelectedIndex = 0
 
             chkObtenerFoto.IsChecked = False
             chkObtenerFirma.IsChecked = False
