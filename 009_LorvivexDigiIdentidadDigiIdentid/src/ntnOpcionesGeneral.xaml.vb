@@ -109,9 +109,9 @@ Partial Public Class ntnOpcionesGeneral
 
     Private Sub changeCulture(ByVal cultureName As String)
         Dim info = CultureInfo.CreateSpecificCulture(cultureName)
-        Dim dfi As New DateTimeFormatInfo()
-        ' The new DateTimeFormatInfo starts from invariant defaults, so only the short date is
-        ' dd/MM/yyyy and other date formats are not the chosen culture's.
+        Dim dfi As DateTimeFormatInfo = info.DateTimeFormat
+        ' The DateTimeFormatInfo keeps the chosen culture's formats; only the short date is
+        ' changed to dd/MM/yyyy.
         dfi.ShortDatePattern = "dd/MM/yyyy"
         info.DateTimeFormat = dfi
         ' Setting the invariant culture first makes the next assignment a real change, even when
