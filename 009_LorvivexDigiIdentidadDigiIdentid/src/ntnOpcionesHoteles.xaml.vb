@@ -276,6 +276,7 @@ Public Class ntnOpcionesHoteles
         ' Values come from the saved configuration, so unsaved edits on the form do not appear in
         ' the printout.
         Dim configuracion = cntrlHoteles.LeerConfiguracion()
+        If IsNothing(configuracion) Then Exit Sub
         Dim templatePath As String = cntrlHoteles.ExtraerDocumentoPrueba()
 
 
@@ -306,6 +307,7 @@ Public Class ntnOpcionesHoteles
     Private Sub BtnImprimirDocumentoPersonalizado_Click(sender As Object, e As RoutedEventArgs)
         Dim cntrlHoteles As ControlHoteles = New ControlHoteles()
         Dim configuracion = cntrlHoteles.LeerConfiguracion()
+        If IsNothing(configuracion) Then Exit Sub
         Dim templatePath As String = cntrlHoteles.ObtenerRutaPlantilla()
 
 
