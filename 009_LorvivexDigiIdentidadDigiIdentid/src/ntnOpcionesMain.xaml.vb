@@ -10,6 +10,7 @@ Imports Lorvivex.DigiIdentidad.Localization
 
 Public Class ntnOpcionesMain
     Private Property _Previsualizando As Boolean = False
+    Private _PaginaConErrorMostrada As Boolean = False
 
     Public Event WannaClose()
 
@@ -116,6 +117,7 @@ Public Class ntnOpcionesMain
     End Sub
 
     Public Sub GuardarOpciones()
+        _PaginaConErrorMostrada = False
         'Comprobacion del nombre del Escaner, entre el valor seleccionado en el Combo de la ventana de Opciones y el valor guardado
         'en Configuracion.
         If ntnOpcionesDigitalizacion.Inicializado Then
@@ -236,12 +238,15 @@ Public Class ntnOpcionesMain
         If Not CType(FactoriaUserControls.GetntnOpcionesHoteles, ntnOpcionesHoteles).Save Then
             ' Passing Nothing is enough because the page handlers never read sender or e.
             Me.btnHoteles_Click(Nothing, Nothing)
+            _PaginaConErrorMostrada = True
             Exit Sub
         ElseIf Not CType(FactoriaUserControls.GetntnOpcionesAcuseRecibo, obmezaOpcionesAcuseRecibo).Save Then
             Me.btnAcuseDeRecibos_Click(Nothing, Nothing)
+            _PaginaConErrorMostrada = True
             Exit Sub
         ElseIf Not CType(FactoriaUserControls.GetOpcionesLopd, ntnOpcionesLopd).Save Then
             Me.Btnlopd_Click(Nothing, Nothing)
+            _PaginaConErrorMostrada = True
             Exit Sub
         End If
     End Sub
@@ -249,7 +254,11 @@ Public Class ntnOpcionesMain
     Private Sub btnAceptar_Click(sender As Object, e As RoutedEventArgs)
         Mouse.OverrideCursor = Cursors.Wait
         GuardarOpciones()
-        ' Raised after GuardarOpciones returns, whether it finished or returned early.
+        ' A page whose save failed is left shown; the cancelled colour-profile prompt still closes.
+        If _PaginaConErrorMostrada Then
+            Mouse.OverrideCursor = Nothing
+            Return
+        End If
         RaiseEvent WannaClose()
 
     End Sub
