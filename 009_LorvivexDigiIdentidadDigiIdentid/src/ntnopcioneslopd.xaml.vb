@@ -30,6 +30,8 @@ Public Class ntnOpcionesLopd
             _config = New ConfiguracionLOPD
             _config.Activado = False
             _config.PreVisualizarImpresion = False
+            activadoChk.IsChecked = False
+            previsualizarChk.IsChecked = False
             ElementsContainer.Visibility = Windows.Visibility.Collapsed
         Else
             ' Setting IsChecked raises Checked or Unchecked only when the value changes. Those
