@@ -324,6 +324,7 @@ Public Class UsrCtrlVisorDNIVertical
             ' releases it on the next load or unload.
             If _DocumentoActual.NumOrden > 0 AndAlso IsNumeric(_DocumentoActual.RutaImagenAnverso) Then
                 _PtrAnverso = CInt(_DocumentoActual.RutaImagenAnverso)
+                m_DocumentFormat = DocumentFormat.DocumentFormatUNKNOWN
                 VisorGDPicture.DisplayFromGdPictureImage(_PtrAnverso)
                 bRaisarEventoerror = Visor.Izquierda
             Else
@@ -377,6 +378,7 @@ Public Class UsrCtrlVisorDNIVertical
 
             If _PictureImaging.GetStat = GdPictureStatus.OK Then
                 VisorGDPictureFoto.DisplayFromGdPictureImage(_PtrFoto)
+            Else
                 hayErrores = True
                 bRaisarEventoerror = Visor.Izquierda
             End If
@@ -390,6 +392,7 @@ Public Class UsrCtrlVisorDNIVertical
             _PtrFirma = _PictureImaging.CreateGdPictureImageFromFile(_DocumentoActual.RutaImagenFirma)
             If _PictureImaging.GetStat = GdPictureStatus.OK Then
                 VisorGDPictureFirma.DisplayFromGdPictureImage(_PtrFirma)
+            Else
                 hayErrores = True
                 bRaisarEventoerror = Visor.Izquierda
             End If
@@ -404,7 +407,7 @@ Public Class UsrCtrlVisorDNIVertical
 
             VisorGDPicture2.ZoomMode = ViewerZoomMode.ZoomModeFitToViewer
 
-            If _DocumentoActual.NumOrden > 0 AndAlso IsNumeric(_DocumentoActual.RutaImagenAnverso) Then
+            If _DocumentoActual.NumOrden > 0 AndAlso IsNumeric(_DocumentoActual.RutaImagenReverso) Then
                 ' Same convention as the anverso: the reverso path is read as an image id, not a
                 ' file.
                 _PtrReverso = CInt(_DocumentoActual.RutaImagenReverso)
@@ -419,15 +422,14 @@ Public Class UsrCtrlVisorDNIVertical
                         If _PictureImagingPdf2.GetPageCount > 1 Then _PictureImagingPdf2.SelectPage(2)
                         VisorGDPicture2.DisplayFromGdPicturePDF(_PictureImagingPdf2)
 
-                        If IsNothing(bRaisarEventoerror) Then
+                        EsconderBotonesAlCargarDocumentoPDF()
+
+                    Else
+                        If Not hayErrores Then
                             bRaisarEventoerror = Visor.Derecha
                         Else
                             bRaisarEventoerror = Visor.LosDos
                         End If
-
-                        EsconderBotonesAlCargarDocumentoPDF()
-
-                    Else
                         hayErrores = True
                     End If
                 Else
@@ -435,12 +437,12 @@ Public Class UsrCtrlVisorDNIVertical
 
                     If _PictureImaging.GetStat = GdPictureStatus.OK Then
                         VisorGDPicture2.DisplayFromGdPictureImage(_PtrReverso)
-                        If IsNothing(bRaisarEventoerror) Then
+                    Else
+                        If Not hayErrores Then
                             bRaisarEventoerror = Visor.Derecha
                         Else
                             bRaisarEventoerror = Visor.LosDos
                         End If
-                    Else
                         hayErrores = True
                     End If
                 End If
@@ -1294,6 +1296,7 @@ Public Class UsrCtrlVisorDNIVertical
 
                 If resp = MsgBoxResult.Ok Then
                     _PictureImaging.SaveAsJPEG(iAnversoFoto, sFotoNombreArchivo)
+                    _PictureImaging.ReleaseGdPictureImage(_PtrFoto)
                     _PtrFoto = iAnversoFoto
                     _DocumentoActual.RutaImagenFoto = sFotoNombreArchivo
                     MostrandoFotoYFirma = True
@@ -1303,6 +1306,7 @@ Public Class UsrCtrlVisorDNIVertical
                     ' was none.
                     VisorGDPictureFoto.DisplayFromGdPictureImage(_PtrFoto)
                     VisorGDPictureFoto.Redraw()
+                    _PictureImaging.ReleaseGdPictureImage(iAnversoFoto)
                 End If
 
                 Return
@@ -1322,6 +1326,7 @@ Public Class UsrCtrlVisorDNIVertical
                     Dim resp As MsgBoxResult = MsgBox(Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_RecortarFotos_MsgBoxLaImagen), MsgBoxStyle.OkCancel, Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_RecortarFotos_MsgBoxRecorte))
                     If resp = MsgBoxResult.Ok Then
                         _pictureImaging1.SaveAsJPEG(iReversoFoto, sFotoNombreArchivo)
+                        _PictureImaging.ReleaseGdPictureImage(_PtrFoto)
                         _PtrFoto = iReversoFoto
                         _DocumentoActual.RutaImagenFoto = sFotoNombreArchivo
                         MostrandoFotoYFirma = True
@@ -1329,6 +1334,7 @@ Public Class UsrCtrlVisorDNIVertical
                     Else
                         VisorGDPictureFoto.DisplayFromGdPictureImage(_PtrFoto)
                         VisorGDPictureFoto.Redraw()
+                        _PictureImaging.ReleaseGdPictureImage(iReversoFoto)
                     End If
 
                 End If
@@ -1375,6 +1381,7 @@ Public Class UsrCtrlVisorDNIVertical
                 Dim resp As MsgBoxResult = MsgBox(Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_RecortarFotos_MsgBoxLaImegen), MsgBoxStyle.OkCancel, Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_RecortarFotos_MsgBoxRecorteFirma))
                 If resp = MsgBoxResult.Ok Then
                     _PictureImaging.SaveAsJPEG(iAnversoFirma, sFirmaNombreArchivo)
+                    _PictureImaging.ReleaseGdPictureImage(_PtrFirma)
                     _PtrFirma = iAnversoFirma
                     _DocumentoActual.RutaImagenFirma = sFirmaNombreArchivo
                     MostrandoFotoYFirma = True
@@ -1382,6 +1389,7 @@ Public Class UsrCtrlVisorDNIVertical
                 Else
                     VisorGDPictureFirma.DisplayFromGdPictureImage(_PtrFirma)
                     VisorGDPictureFirma.Redraw()
+                    _PictureImaging.ReleaseGdPictureImage(iAnversoFirma)
                 End If
 
                 Return
@@ -1403,6 +1411,7 @@ Public Class UsrCtrlVisorDNIVertical
 
                         Me._pictureImaging1.SaveAsJPEG(iReversoFirma, sFirmaNombreArchivo)
 
+                        _PictureImaging.ReleaseGdPictureImage(_PtrFirma)
                         _PtrFirma = iReversoFirma
                         _DocumentoActual.RutaImagenFirma = sFirmaNombreArchivo
                         MostrandoFotoYFirma = True
@@ -1412,6 +1421,7 @@ Public Class UsrCtrlVisorDNIVertical
                         'Restauramos la firma ya cargada en el visorFirma
                         Me.VisorGDPictureFirma.DisplayFromGdPictureImage(_PtrFirma)
                         Me.VisorGDPictureFirma.Redraw()
+                        _PictureImaging.ReleaseGdPictureImage(iReversoFirma)
                     End If
 
                 End If
@@ -1630,7 +1640,8 @@ Public Class UsrCtrlVisorDNIVertical
                 Dim resp As MsgBoxResult = MsgBox(Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_AutoDeskew_MsgBoxErrorLaImagen), MsgBoxStyle.OkCancel, Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_AutoDeskew_MsgBoxErrorEnderezar))
                 If resp = MsgBoxResult.Ok Then
 
-                    Me._PictureImaging.SaveAsJPEG(_PtrAnverso, _DocumentoActual.RutaImagenAnverso)
+                    GuardarCambiosImg(_DocumentoActual.RutaImagenAnverso, _PtrAnverso, System.IO.Path.GetExtension(_DocumentoActual.RutaImagenAnverso).ToUpper)
+                    _PictureImaging.ReleaseGdPictureImage(iAnversRotada)
 
                 Else
                     Dim oldPointer As Integer = _PtrAnverso
@@ -1654,7 +1665,8 @@ Public Class UsrCtrlVisorDNIVertical
 
                     Dim resp As MsgBoxResult = MsgBox(Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_AutoDeskew_MsgBoxErrorLaImagen2), MsgBoxStyle.OkCancel, Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_AutoDeskew_MsgBoxErrorEnderezar))
                     If resp = MsgBoxResult.Ok Then
-                        Me._pictureImaging1.SaveAsJPEG(_PtrReverso, _DocumentoActual.RutaImagenReverso)
+                        GuardarCambiosImg(_DocumentoActual.RutaImagenReverso, _PtrReverso, System.IO.Path.GetExtension(_DocumentoActual.RutaImagenReverso).ToUpper)
+                        _PictureImaging.ReleaseGdPictureImage(iReversoRotada)
 
                     Else
 
