@@ -15,17 +15,20 @@ Public Class LanzadorDeEventos
     Public Sub LanzarProcesarDesdeEscaner()
         ' This opens the event if it exists, or creates it otherwise. AutoReset releases one
         ' waiting thread per Set.
-        Dim startEventHandle As New EventWaitHandle(False, EventResetMode.AutoReset, _nombreEventoDesdeEscaner, _isnewDesdeEscaner)
-        startEventHandle.Set()
+        Using startEventHandle As New EventWaitHandle(False, EventResetMode.AutoReset, _nombreEventoDesdeEscaner, _isnewDesdeEscaner)
+            startEventHandle.Set()
+        End Using
     End Sub
 
     Public Sub LanzarProcesarDesdeArchivo()
-        Dim startEventHandle As New EventWaitHandle(False, EventResetMode.AutoReset, _nombreEventoDesdeArchivo, _isnewDesdeArchivo)
-        startEventHandle.Set()
+        Using startEventHandle As New EventWaitHandle(False, EventResetMode.AutoReset, _nombreEventoDesdeArchivo, _isnewDesdeArchivo)
+            startEventHandle.Set()
+        End Using
     End Sub
 
     Public Sub LanzarProcesarDesdeCarpeta()
-        Dim startEventHandle As New EventWaitHandle(False, EventResetMode.AutoReset, _nombreEventoDesdeCarpeta, _isnewDesdeCarpeta)
-        startEventHandle.Set()
+        Using startEventHandle As New EventWaitHandle(False, EventResetMode.AutoReset, _nombreEventoDesdeCarpeta, _isnewDesdeCarpeta)
+            startEventHandle.Set()
+        End Using
     End Sub
 End Class
