@@ -23,7 +23,7 @@ Public Class LocalizadorDeDigiIdentidad
 
         '2do miro en el registro
         Dim regPath = CType(IIf(Environment.Is64BitOperatingSystem, registryPathX64, registryPathX86), String)
-        Dim instalationPathKey = Registry.LocalMachine.OpenSubKey(regPath)
+        Using instalationPathKey = Registry.LocalMachine.OpenSubKey(regPath)
         If Not IsNothing(instalationPathKey) Then
             ' A missing PATH value gives Nothing and falls through to the next search.
             Dim instalationPath As String = CStr(instalationPathKey.GetValue("PATH"))
@@ -35,9 +35,13 @@ Public Class LocalizadorDeDigiIdentidad
                 End If
             End If
         End If
+        End Using
 
         '3ro relativo al ejemplo para el desarrollador
         Dim localSolutionDirectory = Path.GetDirectoryName(Path.GetDirectoryName(Directory.GetCurrentDirectory()))
+        If IsNothing(localSolutionDirectory) Then
+            Return String.Empty
+        End If
         Dim localprojectDirectory = Path.Combine(localSolutionDirectory, "..\..\", "Lorvivex.DigiIdentidad.EjemploSDK_VbNet_WPF\bin\Debug")
         fullPath = Path.Combine(localprojectDirectory, ProcessName)
         If File.Exists(fullPath) Then
