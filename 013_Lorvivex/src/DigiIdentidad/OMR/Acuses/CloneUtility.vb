@@ -143,7 +143,7 @@ Public Class CloneUtility(Of T)
         ' Read-only and NotClonable properties are filtered out here, so in the clone they keep
         ' whatever the parameterless constructor gave them, for example the new Casilla from an
         ' initializer in Fila.
-        For Each field As PropertyInfo In sourceObject.GetType.GetProperties(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Where(Function(f) f.CanWrite And f.GetCustomAttributes(GetType(NotClonable), True).Count = 0)
+        For Each field As PropertyInfo In sourceObject.GetType.GetProperties(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Where(Function(f) f.CanWrite And f.GetIndexParameters().Length = 0 And f.GetCustomAttributes(GetType(NotClonable), True).Count = 0)
 
             If field.CanWrite Then
 
