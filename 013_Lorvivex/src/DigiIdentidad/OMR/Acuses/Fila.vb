@@ -4,6 +4,7 @@ Namespace DigiIdentidad.OMR.Acuses
 ''' Las filas encuadran casillas: una casilla izquierda y una casilla derecha.
 ''' </summary>
 ''' <remarks></remarks>
+<Serializable()>
 Public Class Fila
 
     Public Property NumeroFila As Object = 0
