@@ -22,7 +22,7 @@ Public Class ReflectionUtility
         ' source ones are listed.
         Dim propdestin As PropertyInfo = destinationObject.GetType().GetProperty(propcurrent.Name)
 
-        If propdestin IsNot Nothing Then
+        If propdestin IsNot Nothing AndAlso propdestin.CanWrite Then
           If propcurrent.PropertyType Is propdestin.PropertyType Then
 
             Dim Valor As Object = propcurrent.GetValue(sourceObject, Nothing)
