@@ -513,20 +513,20 @@ Public Class UtlRaster
         Dim l = x - radio
         Dim r = x + radio
         If l < rectanguloContenedor.Left Then l = rectanguloContenedor.Left
-        If r > rectanguloContenedor.Right Then r = rectanguloContenedor.Right
+        If r > rectanguloContenedor.Right - 1 Then r = rectanguloContenedor.Right - 1
         Dim t = y - radio
         Dim b = y + radio
 
         If t < rectanguloContenedor.Top Then t = rectanguloContenedor.Top
-        If b > rectanguloContenedor.Bottom Then b = rectanguloContenedor.Bottom
+        If b > rectanguloContenedor.Bottom - 1 Then b = rectanguloContenedor.Bottom - 1
 
         Return New Rectangle(l, t, r - l + 1, b - t + 1)
     End Function
 
     Public Function PosicionarRectanguloEnPuntoNoCheck(p As AForge.IntPoint, tamCuadrado As Integer, rectanguloContenedor As Rectangle) As Rectangle
-        ' CInt rounds halves to even. tamCuadrado 5 gives half 2 and side 5, 4 also gives side 5,
-        ' and 7 gives half 4 and side 9. Nothing is clamped to the container here.
-        Dim half = CInt(tamCuadrado / 2)
+        ' Integer division drops the remainder. tamCuadrado 5 gives half 2 and side 5, 4 also gives side 5,
+        ' and 7 gives half 3 and side 7. Nothing is clamped to the container here.
+        Dim half = tamCuadrado \ 2
         Dim l = p.X - half
         Dim r = p.X + half
         Dim t = p.Y - half
