@@ -648,6 +648,7 @@ Namespace DigiIdentidad.OMR.Acuses
 
             ElseIf casillaAusenteDomicilio1 <> CasillaTypeEnum.No_definida And casilla2 = CasillaTypeEnum.No_definida Then
                 ' Hay estado en primera visita y no hay en segunda
+                Me.LastErrorMessage = String.Empty
                 Me.Casillas.Resultado = casillaAusenteDomicilio1
                 ' A lone first-visit mark becomes the result, whether final or not. Example:
                 ' AusenteReparto1 alone gives AusenteReparto1.
@@ -674,6 +675,7 @@ Namespace DigiIdentidad.OMR.Acuses
                 Else
                     ' Any other right-column mark is accepted without a first-visit mark. Example:
                     ' an empty left column with Fallecido on the right gives Fallecido.
+                    Me.LastErrorMessage = String.Empty
                     Me.Casillas.Resultado = casilla2
                     Me.LogData()
 
