@@ -81,7 +81,7 @@ Partial Class EditCapProvForm
         '
         'cmdAccept
         '
-        Me.cmdAccept.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.cmdAccept.DialogResult = System.Windows.Forms.DialogResult.None
         Me.cmdAccept.Location = New System.Drawing.Point(324, 17)
         Me.cmdAccept.Name = "cmdAccept"
         Me.cmdAccept.Size = New System.Drawing.Size(75, 23)

@@ -62,7 +62,7 @@ Partial Class EditCountryInfo
         '
         'cmdAccept
         '
-        Me.cmdAccept.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.cmdAccept.DialogResult = System.Windows.Forms.DialogResult.None
         Me.cmdAccept.Location = New System.Drawing.Point(317, 12)
         Me.cmdAccept.Name = "cmdAccept"
         Me.cmdAccept.Size = New System.Drawing.Size(75, 23)

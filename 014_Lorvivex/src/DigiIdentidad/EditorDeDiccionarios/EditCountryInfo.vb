@@ -19,7 +19,7 @@ Public Class EditCountryInfo
     End Sub
 
     Private Sub cmdAccept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAccept.Click
-        ' The designer gives this button DialogResult Cancel; the dialog reports OK only when all
+        ' The designer gives this button DialogResult None; the dialog reports OK only when all
         ' three fields hold non-blank text.
         If Not String.IsNullOrWhiteSpace(txtPais.Text.Trim) AndAlso Not String.IsNullOrWhiteSpace(txtNacionalidad.Text) AndAlso Not String.IsNullOrWhiteSpace(txtTrigrama.Text) Then
             CurrentValue.Nombre = txtPais.Text.Trim
