@@ -96,6 +96,10 @@ Friend Class Class_Direccion
         Try
             ' No inner space means the address is parsed character by character. Otherwise it is
             ' parsed word by word.
+            If String.IsNullOrEmpty(_Direccion) Then
+                IndiceConfianza = 0
+                Exit Sub
+            End If
             If _Direccion.IndexOf(" ") < 0 Then
                 '1. Los datos de la dirección no están separados por espacios
                 SepararConEspacios()
@@ -353,7 +357,7 @@ Friend Class Class_Direccion
                 Escalera = s
             ElseIf s.Length = 1 Then
                 ' The first single letter becomes Puerta and the first single non-letter becomes
-                ' Piso. Further single letters are not kept anywhere.
+                ' Piso. Further single letters go to the leftover text.
                 If String.IsNullOrEmpty(Puerta) AndAlso EsCadenaSoloLetras(s) Then
                     Puerta = s
                 ElseIf String.IsNullOrEmpty(Piso) AndAlso Not EsCadenaSoloLetras(s) Then
@@ -361,6 +365,8 @@ Friend Class Class_Direccion
                 ElseIf String.IsNullOrEmpty(Bloque) AndAlso Not EsCadenaSoloLetras(s) Then
                     ' Bloque is still empty at this point, so any further single non-letter goes
                     ' to the leftover text.
+                    sResto &= (" " & s)
+                ElseIf EsCadenaSoloLetras(s) Then
                     sResto &= (" " & s)
                 End If
             Else
