@@ -395,6 +395,7 @@ L1:
                         End If
 
                     Else
+                        RutaImagenoReverso = String.Empty
                         Return True
                     End If
                 Else

@@ -123,4 +123,19 @@ Public Class RepositorioTests
         Assert.Empty(Directory.GetFiles(Path.Combine(carpeta, "temp")))
     End Sub
 
+    <Fact>
+    Public Sub UnDocumentoSoloEnTiffNoTomaElReversoDelAnterior()
+        Dim repo As New RepositorioDI(raiz, True)
+        repo.GuardarImagenesEstandar(Documento(Cara("a.jpg", Color.Red, ImageFormat.Jpeg), Cara("b.jpg", Color.Blue, ImageFormat.Jpeg)), Comportamiento.Sobrescribir)
+        Dim carpetaTiff = repo.GetPathDocumentoIdentidad("87654321X")
+        Directory.CreateDirectory(carpetaTiff)
+        File.Copy(Cara("c.tif", Color.Green, ImageFormat.Tiff), Path.Combine(carpetaTiff, "87654321X.tif"))
+
+        Assert.True(repo.ExisteObtenDI("12345678Z"))
+        Assert.True(repo.ExisteObtenDI("87654321X"))
+
+        Assert.Equal(Path.Combine(carpetaTiff, "87654321X.tif"), repo.RutaImagenAnverso)
+        Assert.Equal("", repo.RutaImagenoReverso)
+    End Sub
+
 End Class
