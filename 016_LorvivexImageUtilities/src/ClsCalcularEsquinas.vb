@@ -313,6 +313,7 @@ Public Class ClsCalcularEsquinas
                         cjto3.Add(pto)
                     End If
                 Next
+                If cjto3.Count = cjto.Count Then Exit While
                 cjto = cjto3
             End If
 
