@@ -473,7 +473,7 @@ Public Class ClsDividir
             Dim esquinaMaximaY = Math.Max(itemTopMaximo.Esquinas.Esquina21.Y, itemTopMaximo.Esquinas.Esquina22.Y)
 
             'Las esquinas que estan dentro del rectangulo (aRevisar.Where)
-            Dim listaABorrar = aRevisar.Where(Function(f) f.CentroGravedad.Y < esquinaMaximaY).OrderBy(Function(f) f.CentroGravedad.X).Select(Function(f) f)
+            Dim listaABorrar = aRevisar.Where(Function(f) f Is itemTopMaximo OrElse f.CentroGravedad.Y < esquinaMaximaY).OrderBy(Function(f) f.CentroGravedad.X).Select(Function(f) f)
 
             ' OrderBy reads the whole filtered set before yielding its first item, so removing
             ' from aRevisar inside this loop does not disturb the enumeration. Without the
