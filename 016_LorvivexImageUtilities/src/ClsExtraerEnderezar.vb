@@ -255,6 +255,7 @@ Public Class ClsExtraerEnderezar
 
         Dim ptsArray() As System.Drawing.Point = esquinas.ToPointArray
         rotMat.TransformPoints(ptsArray)
+        rotMat.Dispose()
 
         '4) desplazar por shift
         For i As Integer = ptsArray.GetLowerBound(0) To ptsArray.GetUpperBound(0)
