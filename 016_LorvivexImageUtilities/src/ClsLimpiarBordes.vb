@@ -44,7 +44,9 @@ Public Class ClsLimpiarBordes
         Dim bmpData As BitmapData = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadOnly, bmp.PixelFormat)
         Try
             Using uImg As New UnmanagedImage(bmpData)
-                bmpOut = LimpiarBordes(uImg, factorEscala).ToManagedImage
+                Using imgLimpia As UnmanagedImage = LimpiarBordes(uImg, factorEscala)
+                    bmpOut = imgLimpia.ToManagedImage
+                End Using
             End Using
         Catch ex As Exception
             Throw
@@ -65,7 +67,9 @@ Public Class ClsLimpiarBordes
         Dim bmpData As BitmapData = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadOnly, bmp.PixelFormat)
         Try
             Using uImg As New UnmanagedImage(bmpData)
-                bmpOut = LimpiarBordes(uImg, listaPuntosBorrar).ToManagedImage
+                Using imgLimpia As UnmanagedImage = LimpiarBordes(uImg, listaPuntosBorrar)
+                    bmpOut = imgLimpia.ToManagedImage
+                End Using
             End Using
         Catch ex As Exception
             Throw
@@ -205,13 +209,13 @@ Public Class ClsLimpiarBordes
         Dim listaPuntosBorrar As New List(Of AForge.IntPoint)
 
         Dim ancho As Integer = img.Width - 1
-        ' This scan goes column by column; the tested rows run from p0 through p1 and the
+        ' This scan goes column by column; the tested rows run from p0 to p1 - 1 and the
         ' erased rows are 0..p0-1, the rows at y = 0.
         For i = 0 To ancho
             Dim p0 As Integer = CInt(_conf.AnchoBandaNegraPegadaBorde * factorEscala)
             Dim p1 As Integer = CInt((_conf.AnchoBandaNegraPegadaBorde + _conf.LongitudSegmentoBlancoInterior) * factorEscala)
             Dim numPixelsBlancos As Integer = 0
-            For j = p0 To p1
+            For j = p0 To p1 - 1
                 If _utlPixels.EsBlanco(img.GetPixel(i, j), _conf.CoefMinLuminosidadParaBlanco) Then
                     numPixelsBlancos += 1
                 End If
