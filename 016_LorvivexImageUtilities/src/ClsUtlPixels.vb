@@ -211,7 +211,7 @@ Public Class ClsUtlPixels
         ' Whole bytes per pixel: 8bpp gives 1, 24bpp gives 3, 32bpp gives 4.
         Dim BytesPerPixel As Byte = System.Drawing.Image.GetPixelFormatSize(bmp.PixelFormat) / 8
         ' The grid is indexed (x, y), column first, matching the assignment inside the loop.
-        Dim MatrizColores(bmp.Size.Width, bmp.Size.Height) As System.Drawing.Color
+        Dim MatrizColores(bmp.Size.Width - 1, bmp.Size.Height - 1) As System.Drawing.Color
         Dim bitmapData As System.Drawing.Imaging.BitmapData = bmp.LockBits(New System.Drawing.Rectangle(0, 0, bmp.Width, bmp.Height), System.Drawing.Imaging.ImageLockMode.ReadOnly, bmp.PixelFormat)
 
         Try
@@ -259,6 +259,7 @@ Public Class ClsUtlPixels
                 Next j
             Next i
         Catch ex As Exception
+            Throw
         Finally
             ' Runs even after a failed read, so the bitmap is always unlocked and stays
             ' usable.
@@ -270,7 +271,7 @@ Public Class ClsUtlPixels
     Public Function GetColorMatrix(img As AForge.Imaging.UnmanagedImage) As Drawing.Color(,) Implements IUtlPixels.GetColorMatrix
         Dim Size = img.Height * img.Width
         Dim BytesPerPixel As Byte = System.Drawing.Image.GetPixelFormatSize(img.PixelFormat) / 8
-        Dim MatrizColores(img.Width, img.Height) As System.Drawing.Color
+        Dim MatrizColores(img.Width - 1, img.Height - 1) As System.Drawing.Color
 
         Dim Stride As Integer = img.Stride
         ' ImageData already points to unmanaged memory, so no locking is needed here.
