@@ -393,8 +393,8 @@ Public Class UtlRaster
             leftPos = rectanguloContenedor.Left
         End If
 
-        If rightPos > rectanguloContenedor.Right Then
-            rightPos = rectanguloContenedor.Right
+        If rightPos > rectanguloContenedor.Right - 1 Then
+            rightPos = rectanguloContenedor.Right - 1
         End If
 
         Dim topPos As Integer = y - radio
@@ -404,8 +404,8 @@ Public Class UtlRaster
             topPos = rectanguloContenedor.Top
         End If
 
-        If bottomPos > rectanguloContenedor.Bottom Then
-            bottomPos = rectanguloContenedor.Bottom
+        If bottomPos > rectanguloContenedor.Bottom - 1 Then
+            bottomPos = rectanguloContenedor.Bottom - 1
         End If
 
         ' The span is x-radio to x+radio inclusive, so the width is 2*radio+1. With x=5 and
@@ -426,10 +426,10 @@ Public Class UtlRaster
     ''' <returns></returns>
     ''' <remarks></remarks>
     Function PosicionarRectanguloEnPuntoNoCheck(ByVal p As AForge.IntPoint, ByVal tamCuadrado As Integer, ByVal rectanguloContenedor As Rectangle) As Rectangle Implements Interfaces.Utilities.IUtlRaster.PosicionarRectanguloEnPuntoNoCheck
-        ' tamCuadrado / 2 is a floating-point division, and storing it in an Integer rounds
-        ' half to even. So 5 gives 2 and 7 gives 4, and the width 2*radio+1 comes out as 5 for
-        ' 5, 9 for 7 and 5 for 4. rectanguloContenedor does not affect the result.
-        Dim radio As Integer = tamCuadrado / 2
+        ' tamCuadrado \ 2 is an integer division that truncates. So 5 gives 2 and 7 gives 3,
+        ' and the width 2*radio+1 comes out as 5 for 5, 7 for 7 and 5 for 4.
+        ' rectanguloContenedor does not affect the result.
+        Dim radio As Integer = tamCuadrado \ 2
         Dim leftPos As Integer = p.X - radio
         Dim rightPos As Integer = p.X + radio
         Dim topPos As Integer = p.Y - radio
