@@ -51,8 +51,8 @@ Public Class GetResultScan
 
             End Try
         ElseIf ifversion = 10 OrElse ifversion = 11 Then
-            ' Any exception in this branch, including a failed delete, shows an empty message
-            ' box and returns whatever was filled in so far.
+            ' Any exception while reading the ini is returned as DataFile with the exception
+            ' message. A failed delete is ignored and the result is still returned.
             Try
                 Dim iniUbication As String = Path.Combine(iniPath, String.Format("{0}.ini", iniName))
                 If Not File.Exists(iniUbication) Then
@@ -82,9 +82,15 @@ Public Class GetResultScan
                     Next
                 End If
 
-                File.Delete(iniUbication)
+                Try
+                    File.Delete(iniUbication)
+                Catch exDelete As Exception
+
+                End Try
             Catch ex As Exception
-                MsgBox("")
+                result.Message = ex.Message
+                result.ResulCode = EnumResulScan.DataFile
+                result.ScannedFiles = New List(Of String)
             End Try
 
 
