@@ -73,9 +73,11 @@ Friend Class IniGenerator
         If Not IsNothing(iniProfile.Scanning.SearchableLang) Then newValues.Add(New EntryValues(INISections.SectionMembers(INIKeys.SearchableLang), INIKeys.SearchableLang, CType(iniProfile.Scanning.SearchableLang, Integer).ToString))
         If Not IsNothing(iniProfile.Scanning.PDFA) Then newValues.Add(New EntryValues(INISections.SectionMembers(INIKeys.PDFA), INIKeys.PDFA, CType(iniProfile.Scanning.PDFA, Integer).ToString))
 
-        ' ScanningSide is always written: 0 or missing gives 0, any other value gives 1, so a 2 is
-        ' stored as 1.
-        If iniProfile.Scanning.ScanningSide = 0 Or IsNothing(iniProfile.Scanning.ScanningSide) Then
+        ' ScanningSide is always written: missing gives 1 when isDefaultDuplex is set and 0 otherwise,
+        ' 0 gives 0, any other value gives 1, so a 2 is stored as 1.
+        If IsNothing(iniProfile.Scanning.ScanningSide) Then
+            newValues.Add(New EntryValues(INISections.SectionMembers(INIKeys.ScanningSide), INIKeys.ScanningSide, If(isDefaultDuplex, 1, 0).ToString))
+        ElseIf iniProfile.Scanning.ScanningSide = 0 Then
             newValues.Add(New EntryValues(INISections.SectionMembers(INIKeys.ScanningSide), INIKeys.ScanningSide, 0.ToString))
         Else
             newValues.Add(New EntryValues(INISections.SectionMembers(INIKeys.ScanningSide), INIKeys.ScanningSide, 1.ToString))
