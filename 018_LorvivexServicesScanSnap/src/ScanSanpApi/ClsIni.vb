@@ -19,8 +19,16 @@ Partial Public Class ClsIni
                         ByVal lpReturnedString As StringBuilder, _
                         ByVal nSize As Integer, _
                         ByVal lpFileName As String) As Integer
+
+    Private Declare Auto Function GetPrivateProfileString _
+    Lib "kernel32.dll" (ByVal lpAppName As String, _
+                        ByVal lpKeyName As String, _
+                        ByVal lpDefault As String, _
+                        <Out()> ByVal lpReturnedString As Char(), _
+                        ByVal nSize As Integer, _
+                        ByVal lpFileName As String) As Integer
     ''' <summary>
-    ''' One buffer of 32768 characters is reused by every read on this instance. A section list
+    ''' Every read on this instance is sized at 32768 characters. A section list
     ''' longer than that is cut off by the API rather than causing an error.
     ''' </summary>
     Private ReadOnly buffer As StringBuilder = New StringBuilder(32768)
@@ -34,7 +42,7 @@ Partial Public Class ClsIni
         Dim fi As IO.FileInfo
         fi = New IO.FileInfo(Archivo)
         If Not fi.Exists Then
-            fi.Create()
+            fi.Create().Dispose()
         End If
         ' Keeps the full path because the profile functions look for a bare file name in the
         ' Windows directory, not the current folder.
@@ -63,14 +71,16 @@ Partial Public Class ClsIni
 
     Public Function ReadSection_Base(ByVal strSeccion As String, Optional ByVal Archivo As String = "") As String()
         Dim entradas As String = String.Empty
+        Dim caracteres(buffer.Capacity - 1) As Char
+        Dim copiados As Integer
         If Not String.IsNullOrEmpty(Archivo) Then
             ' A Nothing key asks the API for the key names in the section, separated by null
             ' characters.
-            GetPrivateProfileString(strSeccion, Nothing, "", buffer, buffer.Capacity, Archivo)
+            copiados = GetPrivateProfileString(strSeccion, Nothing, "", caracteres, caracteres.Length, Archivo)
         Else
-            GetPrivateProfileString(strSeccion, Nothing, "", buffer, buffer.Capacity, ruta)
+            copiados = GetPrivateProfileString(strSeccion, Nothing, "", caracteres, caracteres.Length, ruta)
         End If
-        Dim Temporal = buffer.ToString
+        Dim Temporal = New String(caracteres, 0, copiados).TrimEnd(Chr(0))
         ' Split keeps empty entries, so callers may receive empty strings.
         Return Temporal.Split(Chr(0))
     End Function
