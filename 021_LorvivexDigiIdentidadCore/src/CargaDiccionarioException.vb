@@ -1,5 +1,6 @@
 Imports System.Runtime.Serialization
 
+<Serializable>
 Public Class CargaDiccionarioException
     Inherits Exception
 
