@@ -343,7 +343,7 @@ Friend Class ClassDNIObtenerDatos
                         If IsNumeric(strCadAux) Then
                             _DNI.NumerDocumentoCaraA = strCadAux
                         ElseIf Char.IsLetter(strCadAux, 8) Then
-                            strCadAux = strCadAux.Substring(0, 7)
+                            strCadAux = strCadAux.Substring(0, 8)
                             strCadAux = ArreglarPosibleNumero(strCadAux)
                             If IsNumeric(strCadAux) Then
                                 strCadAux = strCadAux & Trim(strLinea)(strLinea.Length - 1)
@@ -1328,8 +1328,11 @@ Friend Class ClassDNIObtenerDatos
     ''' <returns>True si cumple la condicion, False en caso contrario</returns>
     Public Function EsCaraBLeidaenColumnas(arrLin() As String) As Boolean
 
-        ' The array must have at least 9 elements, because elements 6 to 8 are read before the
-        ' length test.
+        ' Only an array of exactly 11 elements can match; any other length returns False before
+        ' elements 6 to 8 are read.
+        If arrLin.GetUpperBound(0) <> 10 Then
+            Return False
+        End If
         If EsLineaSexo(arrLin(6)) Then
             If arrLin(8).IndexOf("<") > 0 Then
                 If arrLin.GetUpperBound(0) = 10 Then

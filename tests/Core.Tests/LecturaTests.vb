@@ -1,8 +1,16 @@
 ''' <summary>
-''' Reading a document from its images (Procesar.ProcesarArchivo once the licence is granted), and
-''' its barcodes.
+''' Reading a document from its images (Procesar.ProcesarArchivo once the licence is granted), the
+''' fields the readers take from OCR lines, and its barcodes.
 ''' </summary>
 Public Class LecturaTests
+
+    ''' <summary>
+    ''' The readings take the engine's settings and dictionaries from the data folder Entorno
+    ''' prepares, so it is prepared before any of them, even one that loads no image.
+    ''' </summary>
+    Public Sub New()
+        Assert.True(Directory.Exists(Raiz))
+    End Sub
 
     ''' <summary>
     ''' A passport data page, 12.5 x 8.8 cm at 300 dpi, with its two MRZ lines.
@@ -154,6 +162,73 @@ Public Class LecturaTests
         Leer(enBlanco)
         Assert.Equal(ntnTipoDocumento.Desconocido, enBlanco.TipoDeDocumento)
         Assert.True(String.IsNullOrEmpty(enBlanco.NumeroDocumento))
+    End Sub
+
+    <Fact>
+    Public Sub UnNumeroDelAnversoConUnaCifraMalLeidaConservaSusOchoCifras()
+        ' The number line with its first 1 read as an I: repaired, it keeps its eight digits and
+        ' its letter.
+        Dim documento As New ntnDocumentoIdentidad
+
+        Call New ClassDNIObtenerDatos(documento).ObtenerDatosDniA({"FERNANDEZ", "RODRIGUEZ", "CARMEN", "I2345686E"})
+
+        Assert.Equal("12345686E", documento.NumerDocumentoCaraA)
+    End Sub
+
+    <Fact>
+    Public Sub UnaMRZDeTresLineasLeidaDeArribaAbajoDaElNumeroDeLaPrimera()
+        Dim documento As New ntnDocumentoIdentidad
+
+        Call New Class_ExtranjerosObtenerDatos(documento).ObtenerDatos_Extrajeros_A(
+            {"IDPRT1234567897<<<<<<<<<<<<<<<", "8503127F2906151PRT<<<<<<<<<<<4", "SILVA<<JOAO<<<<<<<<<<<<<<<<<<<"})
+
+        Assert.Equal("123456789", documento.NumerDocumentoOCRB)
+        Assert.Equal("7", documento.DigitoControl1NumDocOCRB)
+    End Sub
+
+    <Fact>
+    Public Sub ElPieDelPermisoFrancesDaElNumeroDeSuLineaLarga()
+        ' The long line at the bottom of the strip, shorter lines above it.
+        Dim documento As New ntnDocumentoIdentidad
+
+        Call New ClassPConducir_ObtenerDatos(documento).ObtenerPie_PConducir_NuevoFrances(
+            {"REPUBLIQUE FRANCAISE", "PERMIS DE CONDUIRE", "1. MARTIN", "2. PAUL", "4c. PREF", "D1FRA13AA00002A290615MARTIN<<<"})
+
+        Assert.Equal("13AA00002", documento.NumeroDocumento)
+        Assert.Equal("15/06/2029", documento.FechaCaducidad)
+    End Sub
+
+    <Fact>
+    Public Sub UnaLineaConRuidoDelanteDaLasPalabrasDelFinal()
+        ' OCR noise before a locality of two words.
+        Assert.Equal("DOS HERMANAS", ModFuncionesCadenas.EsCadenaSoloLetrasconSuciedadAlInicio("1 2 DOS HERMANAS"))
+    End Sub
+
+    <Fact>
+    Public Sub UnaFechaDeNueveCifrasSinBarrasSeLeeBien()
+        ' A date read without its slashes and with one digit too many.
+        Assert.Equal("18/05/1970", ModTomaDecisionesFechas.SolucionarProblemaContrabarraFechasLongitud10("180519709"))
+    End Sub
+
+    <Fact>
+    Public Sub UnaLineaVaciaNoEsLaDelSexo()
+        ' An empty OCR line above the holder's data.
+        Assert.False(ModExpresionesRegulares.EsLineaSexo_eDniCaraA(""))
+    End Sub
+
+    <Fact>
+    Public Sub UnaCaraDeNieQueNoSeRecortaSeLeeSinLiberarLaImagenRecibida()
+        ' Too narrow for the ICAO or data area, so the readers fall back to the whole face.
+        Dim imagen = Imaging.CreateGdPictureImageFromBitmap(Entorno.Pagina(6, 40, Color.White))
+
+        Dim reverso As New Obtener_NieAntiguo_CaraB With {.ResDocIdentidad = New ntnDocumentoIdentidad}
+        reverso.Obtener_Datos_NieAntiguo_CaraB(imagen)
+        Assert.Equal(6, Imaging.GetWidth(imagen))
+
+        Dim verde As New Obtener_NIEVerde_CaraA With {.ResDocIdentidad = New ntnDocumentoIdentidad}
+        verde.Obtener_Datos_NIEVerde_CaraA(imagen)
+        Assert.Equal(6, Imaging.GetWidth(imagen))
+        Imaging.ReleaseGdPictureImage(imagen)
     End Sub
 
 End Class
