@@ -308,7 +308,9 @@ Friend Class ClassDNITomaDecisiones
                     _DNI.NumeroDocumentoConfianza = 0
                     Exit Sub
                 Else
-                    _DNI.NumeroDocumento = _DNI.NumerDocumentoOCRB
+                    If Not String.IsNullOrEmpty(_DNI.NumerDocumentoOCRB) Then
+                        _DNI.NumeroDocumento = _DNI.NumerDocumentoOCRB
+                    End If
                     _DNI.NumeroDocumentoConfianza = 0
                     Exit Sub
                 End If
