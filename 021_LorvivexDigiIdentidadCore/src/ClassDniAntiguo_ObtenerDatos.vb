@@ -54,7 +54,7 @@ Friend Class ClassDniAntiguo_ObtenerDatos
                                 ' pass.
                                 i -= 1
                                 If i >= 0 Then
-                                    If strTmp.ToUpper = strTmp Then
+                                    If arrOCRLimp(i).ToUpper = arrOCRLimp(i) Then
                                         If EsCadenaSoloLetras(arrOCRLimp(i)) Then
                                             If Not EsCadenaSoloLetrasConsonantes(arrOCRLimp(i)) Then
 
