@@ -1129,14 +1129,14 @@ Friend Class ClassPConducir_ObtenerDatos
 
         Try
 
-            ' The scan runs upward from the last line. It stops at the first line shorter than 14
+            ' The scan runs upward from the last line. It stops at the first line of at least 14
             ' characters without spaces, or at index 3 or below, and TextoLinea keeps that line.
             For i As Integer = arrOCRLimp.GetUpperBound(0) To 0 Step -1
                 TextoLinea = arrOCRLimp(i).Replace(" ", "")
 
                 If TextoLinea.Length >= 14 Then
-                    If i <= 3 Then Exit For
-                Else
+                    Exit For
+                ElseIf i <= 3 Then
                     Exit For
                 End If
             Next
