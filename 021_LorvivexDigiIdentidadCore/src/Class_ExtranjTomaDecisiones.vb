@@ -214,8 +214,9 @@ Friend Class Class_ExtranjTomaDecisiones
             ' Substring(1, 8) needs both numbers to have at least 9 characters. A shorter one
             ' throws, and the handler in TomaDecisiones then skips the rest of this method.
             If _DNI.NumerDocumentoCaraA.Substring(1, 8) = _DNI.NumerDocumentoOCRB.Substring(1, 8) Then
-                _DNI.NumeroDocumento = _DNI.NumeroDocumento
+                _DNI.NumeroDocumento = _DNI.NumerDocumentoOCRB
                 _DNI.NumeroDocumentoConfianza = 100
+                Exit Sub
             End If
         End If
 
@@ -387,7 +388,7 @@ Friend Class Class_ExtranjTomaDecisiones
                     If Not EsCadenaSoloNumeros(NombresarrayProcesar(NombresarrayProcesar.GetUpperBound(0)).Trim) Then
                         _DNI.NombreApellidoPrimeroBis = NombresarrayProcesar(NombresarrayProcesar.GetUpperBound(0)).Trim
                     End If
-                Else
+                ElseIf contSubcadena < NombresarrayProcesar.GetUpperBound(0) Then
 
                     For i As Integer = contSubcadena To NombresarrayProcesar.GetUpperBound(0) - 1
                         _DNI.NombreApellidoPrimeroBis = _DNI.NombreApellidoPrimeroBis & " " & NombresarrayProcesar(i).Trim
