@@ -88,9 +88,10 @@ Friend Class Class_ExtranjerosObtenerDatos
                         ' full length of one line of a three-line MRZ.
                         If arrOCRLimp(n + 1).IndexOf("<") > 0 OrElse arrOCRLimp(n + 1).Length >= 30 Then
                             Me.AsignarSegundaLineaICAOExtranejeroB(arrOCRLimp(n + 1))
+                            Me.AsignarPrimeraLineaICAO_Extranejro(strcad)
                             If (n + 2) <= arrOCRLimp.GetUpperBound(0) Then
                                 If arrOCRLimp(n + 2).IndexOf("<") > 0 Then
-                                    Me.AsignarPrimeraLineaICAO_Extranejro(arrOCRLimp(n + 2))
+                                    Me.AsignarTerceraLineaICaODniB(arrOCRLimp(n + 2))
                                     ' Skipping the two lines already consumed keeps them from
                                     ' being tested again as a new marker line.
                                     n = n + 2
@@ -757,13 +758,13 @@ Friend Class Class_ExtranjerosObtenerDatos
     End Sub
 
     ''' <summary>
-    ''' Reads elements 6 and 8 before testing the array size. The array needs at least 9 elements,
-    ''' and the result is True only when it has exactly 11.
+    ''' The result is True only when the array has exactly 11 elements; the size is tested before
+    ''' elements 6 and 8 are read.
     ''' </summary>
     Public Function EsCaraBLeidaenColumnas(ByVal arrLin() As String) As Boolean
         'Hay dni que la cara b no esta leida en zonas, si las posiciones de zona comentada son correctas es que
         'esta leida en columnas
-        If ModExpresionesRegulares.EsLineaSexo(arrLin(6)) AndAlso arrLin(8).IndexOf("<") > 0 AndAlso arrLin.GetUpperBound(0) = 10 Then
+        If arrLin.GetUpperBound(0) = 10 AndAlso ModExpresionesRegulares.EsLineaSexo(arrLin(6)) AndAlso arrLin(8).IndexOf("<") > 0 Then
             Return True
         Else
             Return False
@@ -1105,7 +1106,7 @@ Friend Class Class_ExtranjerosObtenerDatos
                         'Caso 2. Solo el número
                         _DNI.NumerDocumentoOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(strcadAux)
                         'El digito es el primer caracter de la segunda cadena
-                        If Not alineasSep(1) Is Nothing AndAlso alineasSep(1).Length > 0 Then
+                        If ultimaPos >= 1 AndAlso Not alineasSep(1) Is Nothing AndAlso alineasSep(1).Length > 0 Then
                             _DNI.DigitoControl1NumDocOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(alineasSep(1).Substring(0, 1))
                         End If
                     End If
@@ -1277,7 +1278,7 @@ Friend Class Class_ExtranjerosObtenerDatos
                 Case "GTM" 'Guatemala, solo llevan números y el dig en el CUI 15
                     ' The number is the first 14 digits and the check digit is read from index 15.
                     ' Index 14 is skipped.
-                    If strcadAux.Length >= 15 Then
+                    If strcadAux.Length >= 16 Then
                         _DNI.DigitoControl1NumDocOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(strcadAux.Substring(15, 1))
                     End If
                     If strcadAux.Length >= 14 Then
@@ -1295,7 +1296,7 @@ Friend Class Class_ExtranjerosObtenerDatos
                         _DNI.NumerDocumentoOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(strcadAux)
                     Else
                         _DNI.NumerDocumentoOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(strcadAux)
-                        If Not alineasSep(1) Is Nothing AndAlso alineasSep(1).Length > 0 Then
+                        If ultimaPos >= 1 AndAlso Not alineasSep(1) Is Nothing AndAlso alineasSep(1).Length > 0 Then
                             _DNI.DigitoControl1NumDocOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(alineasSep(1).Substring(0, 1))
                         End If
                     End If
@@ -1504,19 +1505,16 @@ Friend Class Class_ExtranjerosObtenerDatos
     Private Function AsignarProvincia_NIECaraA(ByVal strcad As String) As Boolean
 
         Dim bResultado As Boolean = False
-        Dim intpos As Integer = 0
 
         If String.IsNullOrEmpty(strcad) Then Return bResultado
 
-        ' "IXESP" is removed wherever it appears. A leading "IXESF" keeps only the text before the
-        ' last space, which needs at least one space.
+        ' "IXESP" is removed wherever it appears, and so is a leading "IXESF".
         If strcad.IndexOf("IXESP") >= 0 Then
             _DNI.Provincia = strcad.Replace("IXESP", "").Trim
         Else
             If strcad.IndexOf("IXESF") = 0 Then
                 'Puede venir equivocado IXESF y no IXESP
-                intpos = strcad.LastIndexOf(" ")
-                _DNI.Provincia = strcad.Substring(0, intpos).Trim
+                _DNI.Provincia = strcad.Replace("IXESF", "").Trim
             Else
                 _DNI.Provincia = strcad.Replace("IXESF", "")
             End If
@@ -1591,7 +1589,7 @@ Friend Class Class_ExtranjerosObtenerDatos
                     _DNI.Nacion = "ALEMANIA"
                     _DNI.CodigoPaisConfianza = 100
                     Exit Sub
-                ElseIf _DNI.CodigoPaisOCRB.Substring(0, 2) = "SI" Then
+                ElseIf _DNI.CodigoPaisOCRB.StartsWith("SI") Then
                     _DNI.CodigoPais = "SVN"
                     _DNI.Nacion = "ESLOVENIA"
                     _DNI.CodigoPaisConfianza = 100
@@ -2029,7 +2027,7 @@ Friend Class Class_ExtranjerosObtenerDatos
                     _DNI.NumerDocumentoOCRB = STRCAD.Substring(0, 11)
                     _DNI.NumerDocumentoOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(_DNI.NumerDocumentoOCRB)
 
-                    _DNI.DigitoControl1NumDocOCRB = STRCAD.Substring(12, 1)
+                    _DNI.DigitoControl1NumDocOCRB = STRCAD.Substring(11, 1)
                     iSeparador1CarRelleno = STRCAD.IndexOf("<")
                     If iSeparador1CarRelleno = -1 Then
                         Return bResultado
@@ -2090,13 +2088,13 @@ Friend Class Class_ExtranjerosObtenerDatos
 
                     _DNI.DigitoControl1NumDocOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(8, 1))
 
-                    _DNI.FechaNacimientoOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(11, 6))
+                    _DNI.FechaNacimientoOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(12, 6))
                     _DNI.FechaNacimientoOCRB = ModFuncionesCadenas.DarFormatoFeccha(_DNI.FechaNacimientoOCRB, True)
-                    _DNI.digitoControl2FecNacOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(16, 1))
-                    _DNI.FechaCaducidadOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(18, 6))
+                    _DNI.digitoControl2FecNacOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(18, 1))
+                    _DNI.FechaCaducidadOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(20, 6))
                     _DNI.FechaCaducidadOCRB = ModFuncionesCadenas.DarFormatoFeccha(_DNI.FechaCaducidadOCRB, True)
 
-                    _DNI.digitoControl3FecCadOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(27, 1))
+                    _DNI.digitoControl3FecCadOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(26, 1))
                     _DNI.digitoControl4DigConOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(STRCAD.Length - 1, 1))
                 ElseIf STRCAD.Substring(11, 1) = "<" AndAlso STRCAD.Substring(12, 1) <> "<" Then
                     _DNI.FechaNacimientoOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(12, 6))
@@ -2222,7 +2220,7 @@ Friend Class Class_ExtranjerosObtenerDatos
                     _DNI.NacionEmisora = "ALEMANIA"
                     _DNI.CodigoPaisEmisorConfianza = 100
                     Exit Sub
-                ElseIf _DNI.CodigoPaisCaraA.Substring(0, 2) = "SI" Then
+                ElseIf _DNI.CodigoPaisCaraA.StartsWith("SI") Then
                     _DNI.CodigoPaisEmisor = "SVN"
                     _DNI.NacionEmisora = "ESLOVENIA"
                     _DNI.CodigoPaisEmisorConfianza = 100
