@@ -112,7 +112,7 @@ Friend Class Class_NIEObtenerDatos
 
                     ' A letters-only line right after the name is taken as the second surname and
                     ' consumed here.
-                    If EsCadenaSoloLetras(arrOCRLimp(Lin + 1)) Then
+                    If Lin < arrOCRLimp.GetUpperBound(0) AndAlso EsCadenaSoloLetras(arrOCRLimp(Lin + 1)) Then
                         _DNI.NombreApellidoSegundoBis = arrOCRLimp(Lin + 1)
                         Lin += 1
                     End If
@@ -151,9 +151,9 @@ Friend Class Class_NIEObtenerDatos
                             ' The next line is appended as a continuation unless it looks like a
                             ' document number: 8 or 9 characters without spaces that start with a
                             ' letter.
-                            If ModFuncionesCadenas.EsCadenaDomicilio(arrOCRLimp(Lin + 1), True) OrElse
+                            If Lin < arrOCRLimp.GetUpperBound(0) AndAlso (ModFuncionesCadenas.EsCadenaDomicilio(arrOCRLimp(Lin + 1), True) OrElse
                            ((Not ModFuncionesCadenas.EsCadenaSoloLetras(ModFuncionesCadenas.LimpiarSuciedadAlInicioDomicilioPermisoRes(arrOCRLimp(Lin + 1))) OrElse ModFuncionesCadenas.EsCadenaSoloLetrasConsonantes(arrOCRLimp(Lin + 1))) AndAlso
-                                 ((arrOCRLimp(Lin + 1).Replace(" ", "").Length <> 9 AndAlso arrOCRLimp(Lin + 1).Replace(" ", "").Length <> 8) OrElse Not Char.IsLetter(arrOCRLimp(Lin + 1).Chars(0)))) Then
+                                 ((arrOCRLimp(Lin + 1).Replace(" ", "").Length <> 9 AndAlso arrOCRLimp(Lin + 1).Replace(" ", "").Length <> 8) OrElse Not Char.IsLetter(arrOCRLimp(Lin + 1).Chars(0))))) Then
                                 _DNI.Domicilio &= " " & arrOCRLimp(Lin + 1)
                                 Lin += 1
                             End If
@@ -754,7 +754,7 @@ Friend Class Class_NIEObtenerDatos
     End Sub
     Public Function EsCaraBLeidaenColumnas(ByVal arrLin() As String) As Boolean
 
-        If EsLineaSexo(arrLin(6)) AndAlso arrLin(8).IndexOf("<") > 0 AndAlso arrLin.GetUpperBound(0) = 10 Then
+        If arrLin.GetUpperBound(0) = 10 AndAlso EsLineaSexo(arrLin(6)) AndAlso arrLin(8).IndexOf("<") > 0 Then
             'Si estamos dentro de una cadena de este tipo, si está el carácter arroba, es porque el dni es español.
             EsCaraBLeidaenColumnas = True
         Else
@@ -1052,12 +1052,10 @@ Friend Class Class_NIEObtenerDatos
 
     End Function
     ''' <summary>
-    ''' The "IXESP" and "IXESF" markers are stripped. A line starting with "IXESF" keeps only the
-    ''' text before its last space.
+    ''' The "IXESP" and "IXESF" markers are stripped.
     ''' </summary>
     Private Function AsignarProvincia_NIECaraA(strcad As String) As Boolean
         Dim b As Boolean = False
-        Dim i As Integer = 0
 
 
         If String.IsNullOrEmpty(strcad) Then Return b
@@ -1066,8 +1064,7 @@ Friend Class Class_NIEObtenerDatos
         If strcad.IndexOf("IXESP") >= 0 Then
             _DNI.Provincia = strcad.Replace("IXESP", "").Trim
         ElseIf strcad.IndexOf("IXESF") = 0 Then
-            i = strcad.LastIndexOf(" ")
-            _DNI.Provincia = strcad.Substring(0, i).Trim
+            _DNI.Provincia = strcad.Replace("IXESF", "").Trim
         Else
             _DNI.Provincia = strcad.Replace("IXESF", "")
         End If
@@ -1101,10 +1098,10 @@ Friend Class Class_NIEObtenerDatos
 
             If sFecCad = "" Then
                 n = strcad.IndexOf(" ")
-                If n > 0 And strcad.Length - n >= 8 Then
+                If n > 0 And strcad.Length - n >= 9 Then
                     sFecCad = strcad.Substring(n + 1, 8).Trim
                 End If
-                If sFecCad = "" Then sFecCad = strcad.Substring(0, 8)
+                If sFecCad = "" Then sFecCad = Left(strcad, 8)
             End If
         Else
             MyTokens = strcad.Split(" ")
