@@ -43,11 +43,11 @@ Friend Class Class_PConducir_TomaDecisiones
         'OmR-Mejora--> AQUI decidimos que si es una cadena vacia se pondra ESPAÑA, si es un 0 se pondra tambien
         'si es ESTADO ESPAÑOL O ESP o cualquier variante del pais se pondra ESPAÑA
         'Para el resto de tipos entendemos que es extranjero y los dejamos en manos de la busqueda fuzzy del Diccionario de paises
-        If String.IsNullOrEmpty(_DNI.ProvinciaNacimiento) Then
+        If String.IsNullOrEmpty(_DNI.ProvinciaNacimiento) OrElse _DNI.ProvinciaNacimiento = "0" Then
             Me._DNI.ProvinciaNacimiento = "ESPAÑA"
             Me._DNI.ProvinciaNacimientoConfianza = 100
             Me._DNI.ProvinciaNacimientoEsUnPais = True
-        ElseIf String.IsNullOrEmpty(_DNI.ProvinciaNacimiento) OrElse _DNI.ProvinciaNacimiento.Substring(0, 3) <> "ESP" Then
+        ElseIf String.IsNullOrEmpty(_DNI.ProvinciaNacimiento) OrElse Not _DNI.ProvinciaNacimiento.StartsWith("ESP", StringComparison.Ordinal) Then
             Me._DNI.ProvinciaNacimientoEsUnPais = True
             If Diccionarios.Paises.ExisteClave(_DNI.ProvinciaNacimiento) = True Then
                 Me._DNI.ProvinciaNacimientoConfianza = 100
@@ -57,9 +57,9 @@ Friend Class Class_PConducir_TomaDecisiones
                 If Not String.IsNullOrEmpty(ProvinciaCorregida) Then
                     Me._DNI.ProvinciaNacimiento = ProvinciaCorregida
                     Me._DNI.ProvinciaNacimientoConfianza = 100
+                Else
+                    Me._DNI.ProvinciaNacimientoConfianza = 0
                 End If
-
-                Me._DNI.ProvinciaNacimientoConfianza = 0
             End If
         Else
             ' Any value starting with "ESP", such as "ESP" or "ESPAÑA", becomes "ESPAÑA".
