@@ -51,8 +51,8 @@ CuandoEncuentreDomicilio:
                 If String.IsNullOrEmpty(_DNI.FechaCaducidad) AndAlso s.Length >= 6 AndAlso (IsNumeric(lineaSinEspacio) OrElse
                                                                                            (s.Length = 6 And IsNumeric(ArreglarPosibleNumero(lineaSinEspacio)))) Then
 
-                    _DNI.FechaCaducidad = SolucionarProblemadelCuatro(_DNI.FechaCaducidad)
-                    _DNI.FechaCaducidad = DarFormatoFeccha(lineaSinEspacio, False)
+                    _DNI.FechaCaducidad = SolucionarProblemadelCuatro(lineaSinEspacio)
+                    _DNI.FechaCaducidad = DarFormatoFeccha(_DNI.FechaCaducidad, False)
                     ' bLeidoLoEspereado marks the line as used, and every later block checks it,
                     ' so each line fills at most one field.
                     bLeidoLoEspereado = True
@@ -73,7 +73,6 @@ CuandoEncuentreDomicilio:
                            String.IsNullOrEmpty(_DNI.Domicilio) Then
                             bLeidoLoEspereado = True
                             _DNI.Domicilio = LimpiarSuciedadAlInicioDomicilioPermisoRes(s)
-                            i += 1
 
                             'Compruebo que sea un domicilio incompleto y hay que extenderlo con la siguiente linea
                             If ((Not EsCadenaSoloLetras(arrOCRLimp(i + 1)) OrElse EsCadenaSoloLetrasConsonantes(arrOCRLimp(i + 1))) And
@@ -572,7 +571,7 @@ CuandoEncuentreDomicilio:
                     _DNI.digitoControl2FecNacOCRB = ArreglarPosibleNumero(STRCAD.Substring(6, 1))
                     _DNI.SexoOCRB = ArreglarPosibleLetras(STRCAD.Substring(7, 1))
                     If IsNumeric(_DNI.SexoOCRB) Then
-                        _DNI.SexoOCRB = "M"""
+                        _DNI.SexoOCRB = "M"
                     End If
 
                 ElseIf ind >= 6 Then
@@ -721,6 +720,7 @@ CuandoEncuentreDomicilio:
                         End If
 
                     End If
+                    rt = True
 
                 Case Is < 2
                     ' Desmenuzamos el primer Apellido.
@@ -821,8 +821,8 @@ CuandoEncuentreDomicilio:
     Public Function EsCaraBLeidaenColumnas(ByVal arrLin() As String) As Boolean
 
         ' Es n DNI de España de caraBLeído en columnas
-        If ModExpresionesRegulares.EsLineaSexo(arrLin(6)) AndAlso
-            arrLin(8).IndexOf("<") > 0 AndAlso arrLin.GetUpperBound(0) = 10 Then
+        If arrLin.GetUpperBound(0) = 10 AndAlso ModExpresionesRegulares.EsLineaSexo(arrLin(6)) AndAlso
+            arrLin(8).IndexOf("<") > 0 Then
             Return True
         End If
 
