@@ -27,7 +27,7 @@ Class Class_PasaportesObtenerDatos
         Dim IndexSegundaLineaIcao As Integer = 0
         Try
             ' Fast path only for exactly two lines that both have '<' past the first character.
-            If arrOCRLimp(0).IndexOf("<") > 0 AndAlso arrOCRLimp(1).IndexOf("<") > 0 AndAlso arrOCRLimp.GetUpperBound(0) = 1 Then
+            If arrOCRLimp.GetUpperBound(0) = 1 AndAlso arrOCRLimp(0).IndexOf("<") > 0 AndAlso arrOCRLimp(1).IndexOf("<") > 0 Then
                 IndexSegundaLineaIcao = 1
                 If Not AsignarPrimeraLineaIcaoPasaporte(arrOCRLimp(0)) Then
                     Errores += 1
@@ -46,9 +46,8 @@ Class Class_PasaportesObtenerDatos
                     ' The first test applies only until a second line is found. It wants a '<' and
                     ' 4 to 49 other characters. The second test takes any line of exactly 44
                     ' characters with no '<' after position 0, even after a match.
-                    If (IndexSegundaLineaIcao = 0 AndAlso UnItemIcao.IndexOf("<") >= 0 AndAlso UnItemIcao.Replace("<", "").Length > 3 AndAlso UnItemIcao.Replace("<", "").Length < 50) OrElse (UnItemIcao.IndexOf("<") <= 0 AndAlso UnItemIcao.Length = 44) Then
+                    If ((IndexSegundaLineaIcao = 0 AndAlso UnItemIcao.IndexOf("<") >= 0 AndAlso UnItemIcao.Replace("<", "").Length > 3 AndAlso UnItemIcao.Replace("<", "").Length < 50) OrElse (UnItemIcao.IndexOf("<") <= 0 AndAlso UnItemIcao.Length = 44)) AndAlso AsignarSegundaLineaICaO_Pasaporte(UnItemIcao) Then
                         IndexSegundaLineaIcao = 1
-                        AsignarSegundaLineaICaO_Pasaporte(UnItemIcao)
                         bEstaleidoPimerRenglon = True
 
                         ' The line above is the first line. If the two lines above both carry '<'
@@ -358,6 +357,7 @@ Class Class_PasaportesObtenerDatos
                 _DNI.CodigoPaisOCRB = STRCAD.Substring(9, 3)
 
             ElseIf _DNI.NumerDocumentoOCRB.Contains("/") AndAlso Not EsCadenaSoloLetras(_DNI.CodigoPaisOCRB) Then
+                ErroresEsperados = 1
                 _DNI.NumerDocumentoOCRB = STRCAD.Substring(0, 8).Replace("<", "")
                 _DNI.DigitoControl1NumDocOCRB = STRCAD.Substring(8, 1)
                 _DNI.CodigoPaisOCRB = STRCAD.Substring(9, 3)
@@ -431,10 +431,15 @@ Class Class_PasaportesObtenerDatos
         End If
 
 
-        ' The last two characters always give the date check digits, whatever the shift. For 44
-        ' characters these are indices 42 and 43.
-        _DNI.digitoControl2FecNacOCRB = ArreglarPosibleNumero(STRCAD.Substring(STRCAD.Length - 2, 1))
-        _DNI.digitoControl3FecCadOCRB = ArreglarPosibleNumero(STRCAD.Substring(STRCAD.Length - 1, 1))
+        ' For 44 characters the date check digits follow each date, at 19 and 27 before any shift.
+        ' Otherwise the last two characters give them.
+        If STRCAD.Length = 44 Then
+            _DNI.digitoControl2FecNacOCRB = ArreglarPosibleNumero(STRCAD.Substring(19 - ErroresEsperados, 1))
+            _DNI.digitoControl3FecCadOCRB = ArreglarPosibleNumero(STRCAD.Substring(27 - ErroresEsperados, 1))
+        Else
+            _DNI.digitoControl2FecNacOCRB = ArreglarPosibleNumero(STRCAD.Substring(STRCAD.Length - 2, 1))
+            _DNI.digitoControl3FecCadOCRB = ArreglarPosibleNumero(STRCAD.Substring(STRCAD.Length - 1, 1))
+        End If
 
         ' Past the length test this always returns True.
         lRes = True
