@@ -595,15 +595,16 @@ Class Class_Pasaportes_TomaDecisiones
             _DNIDefinitivo.Sexo = _DNISegundo.Sexo
         End If
 
-        ' Only codes and confidences are taken from the second reading; Nacion and NacionEmisora
-        ' stay as in the first.
+        ' Codes, confidences and country names are taken together from the second reading.
         If _DNI.CodigoPaisConfianza < _DNISegundo.CodigoPaisConfianza Then
             _DNIDefinitivo.CodigoPaisConfianza = _DNISegundo.CodigoPaisConfianza
             _DNIDefinitivo.CodigoPais = _DNISegundo.CodigoPais
+            _DNIDefinitivo.Nacion = _DNISegundo.Nacion
         End If
         If _DNI.CodigoPaisEmisorConfianza < _DNISegundo.CodigoPaisEmisorConfianza Then
             _DNIDefinitivo.CodigoPaisEmisorConfianza = _DNISegundo.CodigoPaisEmisorConfianza
             _DNIDefinitivo.CodigoPaisEmisor = _DNISegundo.CodigoPaisEmisor
+            _DNIDefinitivo.NacionEmisora = _DNISegundo.NacionEmisora
         End If
 
         Return _DNIDefinitivo
