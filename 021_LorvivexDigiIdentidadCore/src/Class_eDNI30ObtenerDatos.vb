@@ -82,7 +82,7 @@ Friend Class Class_eDNI30ObtenerDatos
                     lineaFechasYSexo = True
                     'Siempre es la misma palabra tiene un sexo asignado en la cara A que debemos comprobar siempre
 
-                    If sCadNormal <> "ESP" Or sCadNormal <> "ESF" Then 'Para cabeceras de pais algunos dnis dile cuadno termina el  reconocimido en vez de por "<" por *
+                    If sCadNormal <> "ESP" AndAlso sCadNormal <> "ESF" Then 'Para cabeceras de pais algunos dnis dile cuadno termina el  reconocimido en vez de por "<" por *
                         ' The replacements turn common misreads into M or F, and "T1" is removed.
                         ' Leading digits are then skipped: "12F" gives "F", "1F" gives "F". At
                         ' least two characters must remain after the replacements. Otherwise
@@ -123,9 +123,9 @@ Friend Class Class_eDNI30ObtenerDatos
                                 ' to 6, so the sex line is not read twice.
                                 If i > 3 Then
                                     i = i - 1
+                                    procesarUnaLineaMenos = True
                                 End If
                                 usarStrings = False
-                                procesarUnaLineaMenos = True
                             End If
                         Else
                             ' At position 3 letter repair runs before the leading-dirt removal and
@@ -176,15 +176,15 @@ Friend Class Class_eDNI30ObtenerDatos
                             End If
                         Else
                             ' With nothing at i - 2, both surnames move one line up, to i - 3 and
-                            ' i - 4. Here the raw lines are stored, not the cleaned scad.
+                            ' i - 4.
                             scad = EsCadenaSoloLetrasconSuciedadAlInicio(ArreglarPosibleLetras(arrOCRLimp(i - 3)), False)
                             If scad <> "" Then
-                                _DNI.NombreApellidoSegundoBis = ArreglarNombresyApellidosOCRB(arrOCRLimp(i - 3))
+                                _DNI.NombreApellidoSegundoBis = ArreglarNombresyApellidosOCRB(scad)
                                 usarStrings = False
                                 If (i > 3) Then
                                     scad = EsCadenaSoloLetrasconSuciedadAlInicio(ArreglarPosibleLetras(arrOCRLimp(i - 4)), False)
                                     If scad <> "" Then
-                                        _DNI.NombreApellidoPrimeroBis = ArreglarNombresyApellidosOCRB(arrOCRLimp(i - 4))
+                                        _DNI.NombreApellidoPrimeroBis = ArreglarNombresyApellidosOCRB(scad)
                                     End If
                                 End If
                             End If
@@ -303,7 +303,7 @@ SeguirAunqueExistaNombre:
                         End If
                     Else
                         scad = EsCadenaSoloLetrasconSuciedadAlInicio(sCadNormal, False)
-                        If scad.Length > 2 AndAlso EsCadenaSoloLetrasNombresValidos(scad) AndAlso Not String.IsNullOrEmpty(_DNI.NombreApellidoPrimeroBis) Then
+                        If scad.Length > 2 AndAlso EsCadenaSoloLetrasNombresValidos(scad) AndAlso String.IsNullOrEmpty(_DNI.NombreApellidoPrimeroBis) Then
                             _DNI.NombreApellidoPrimeroBis = ArreglarNombresyApellidosOCRB(ArreglarInicioNombres(sCadNormal))
                             lineaFechasYSexo = True
                             usarStrings = False
@@ -378,8 +378,9 @@ SeguirAunqueExistaNombre:
                         _DNI.FechaNacimientoCaraA = ""
                     Else
                         'las fehcas estan al revés
-                        _DNI.FechaCaducidad = db1
-                        _DNI.FechaNacimientoCaraA = db2
+                        Dim sFechaCad As String = _DNI.FechaCaducidad
+                        _DNI.FechaCaducidad = _DNI.FechaNacimientoCaraA
+                        _DNI.FechaNacimientoCaraA = sFechaCad
                         _DNI.FechaNacimientoConfianza = 75
 
                     End If
@@ -480,7 +481,7 @@ SeguirAunqueExistaNombre:
                         If IsNumeric(scad) Then
                             _DNI.NumerDocumentoCaraA = scad
                         ElseIf Char.IsLetter(scad, 8) Then
-                            scad = scad.Substring(0, 7)
+                            scad = scad.Substring(0, 8)
                             scad = ArreglarPosibleNumero(scad)
                             If IsNumeric(scad) Then
                                 scad = scad + Microsoft.VisualBasic.Trim(sCadNormal)(sCadNormal.Length - 1)
@@ -567,7 +568,7 @@ SeguirAunqueExistaNombre:
         fecha = ArreglarPosibleNumero(strcad.Substring(0, 8))
         aux = DarFormatoFeccha(fecha, True)
         If IsDate(aux) Then
-            _DNI.FechaNacimientoCaraA = strcad.Substring(0, 8)
+            _DNI.FechaNacimientoCaraA = fecha
             Return True
         ElseIf IsNumeric(strcad) Then
 
@@ -803,7 +804,7 @@ SeguirAunqueExistaNombre:
                         Else
                             _DNI.SexoOCRB = ArreglarPosibleLetras(STRCAD.Substring(7, 1))
                             If IsNumeric(_DNI.SexoOCRB) Then
-                                _DNI.SexoOCRB = "M"""
+                                _DNI.SexoOCRB = "M"
                             End If
                             _DNI.FechaCaducidadOCRB = ArreglarPosibleNumero(STRCAD.Substring(8, 6))
                         End If
@@ -816,7 +817,7 @@ SeguirAunqueExistaNombre:
                         Else
                             _DNI.SexoOCRB = ArreglarPosibleLetras(STRCAD.Substring(7, 1))
                             If IsNumeric(_DNI.SexoOCRB) Then
-                                _DNI.SexoOCRB = "M"""
+                                _DNI.SexoOCRB = "M"
                             End If
 
                         End If
@@ -1186,8 +1187,10 @@ SeguirAunqueExistaNombre:
                 If Not res Then
                     For i As Integer = 0 To vacios.GetUpperBound(0)
                         If vacios(i).Trim.length = 9 Then
-                            If EsCadenaNumeroSoportePorFormatoeDNI30(vacios(i)) Then _DNI.NumeroSoporteCaraA = vacios(i)
-                            res = True
+                            If EsCadenaNumeroSoportePorFormatoeDNI30(vacios(i)) Then
+                                _DNI.NumeroSoporteCaraA = vacios(i)
+                                res = True
+                            End If
                             Exit For
                         End If
                     Next
@@ -1233,10 +1236,10 @@ SeguirAunqueExistaNombre:
         Dim res As String = strcad
 
         res = ArreglarPosibleLetras(ArreglarInicioNombres(strcad))
-        If res.StartsWith("I ") Then
-            res = res.Substring(2, res.Length - 2)
-        ElseIf res.StartsWith("I IA ") Then
+        If res.StartsWith("I IA ") Then
             res = res.Substring(5, res.Length - 5).Trim
+        ElseIf res.StartsWith("I ") Then
+            res = res.Substring(2, res.Length - 2)
         ElseIf res.StartsWith("IA" & vbCr) Then
             res = res.Substring(3, res.Length - 3).Trim
         End If
@@ -1347,7 +1350,7 @@ SeguirAunqueExistaNombre:
                 linea += 1
             End If
             'Ponemos la provincia pode ser que salga el mismo LUGAR DE TOLEDO TOLEDO
-            If (UltimalineaArray = 9 AndAlso linea_domicilio = 0) OrElse UltimalineaArray = 10 Then
+            If (UltimalineaArray = 9 AndAlso linea_domicilio = 3) OrElse UltimalineaArray = 10 Then
                 _DNI.LugarNacimiento = _DNI.LugarNacimiento + vbCr + ArreglarPosibleLetras(arrOCRLimp(linea_domicilio + 4))
                 linea_domicilio += 1
             End If
