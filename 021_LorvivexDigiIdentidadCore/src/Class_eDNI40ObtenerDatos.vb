@@ -35,8 +35,8 @@ Friend Class Class_eDNI40ObtenerDatos
         Dim col As New Collection
         Try
             nLinea = 0
-            ' With seven or more lines the first one is dropped before parsing. The size check
-            ' below runs on the shortened array, so seven lines become six and still pass.
+            ' With seven or more lines the first one is dropped before parsing when it is noise.
+            ' The size check below runs on the resulting array, so seven lines still pass.
             If arrOCRLimp.GetUpperBound(0) >= 6 Then
                 arrOCRLimp = LimpiarArrayOCR_eDNICaraADatosGrande(arrOCRLimp)
             End If
@@ -217,7 +217,7 @@ Friend Class Class_eDNI40ObtenerDatos
         Dim strOriginal As String = strcad
         strcad = ArreglarDoblesEspacios(strcad)
         '12 22 10  25 03 0 72
-        If strOriginal.Substring(2, 2) = "  " AndAlso strcad.Replace(" ", "").Length > 16 Then
+        If strOriginal.Length >= 4 AndAlso strOriginal.Substring(2, 2) = "  " AndAlso strcad.Replace(" ", "").Length > 16 Then
             If Not EsCadenaSoloNumeros(strOriginal.Substring(0, 2)) OrElse EsCadenaSoloNumeros(strcad) Then
 
                 strcad = strcad.Substring(2, strcad.Length - 2).Trim
@@ -259,6 +259,7 @@ Friend Class Class_eDNI40ObtenerDatos
         If strcad.Length >= 16 Then
             _DNI.FechaExpedicion = ArreglarPosibleNumero(Left(strcad, 8))
             _DNI.FechaCaducidad = ArreglarPosibleNumero(strcad.Substring(8, 8))
+            resultado = True
         End If
         Return resultado
     End Function
@@ -331,15 +332,15 @@ Friend Class Class_eDNI40ObtenerDatos
         Dim resultado() As String = Nothing
         Dim index As Integer = 0
         Dim str As String
-        Dim indiceborra As Integer = 0
-        str = Trim(arrOrig(indiceborra))
+        Dim indiceborra As Integer = -1
+        str = Trim(arrOrig(0))
 
         If EsCadenaSoloNumeros(str) OrElse str = "MEYÚ" Then
             indiceborra = 0
         End If
 
-        ' Copies every line except index 0, keeping their order. The only caller passes seven or
-        ' more lines, so the result has at least six entries and is never Nothing.
+        ' Copies every line except index 0 when that line is noise, keeping their order. The only
+        ' caller passes seven or more lines, so the result has at least six entries and is never Nothing.
         For i As Integer = 0 To arrOrig.GetUpperBound(0)
             str = arrOrig(i)
             If i <> indiceborra Then
@@ -422,7 +423,7 @@ Friend Class Class_eDNI40ObtenerDatos
         If strcad.Length >= 8 Then
             fecNac = ArreglarPosibleNumero(strcad.Substring(0, 8))
             If IsDate(DarFormatoFeccha(fecNac, True)) Then
-                _DNI.FechaNacimientoCaraA = strcad.Substring(0, 8)
+                _DNI.FechaNacimientoCaraA = fecNac
                 resultado = True
             ElseIf IsNumeric(strcad) Then
                 Dim Posicionfin As Integer = strOriginal.IndexOf(" ")
@@ -1076,10 +1077,10 @@ Friend Class Class_eDNI40ObtenerDatos
     Private Function CorregirCadenasLocalidadLugaNac(ByVal strcad As String) As String
         Dim resultado As String = strcad
         resultado = ArreglarPosibleLetras(ArreglarInicioNombres(strcad))
-        If resultado.StartsWith("I ") Then
-            resultado = resultado.Substring(2, resultado.Length - 2)
-        ElseIf resultado.StartsWith("I IA ") Then
+        If resultado.StartsWith("I IA ") Then
             resultado = resultado.Substring(5, resultado.Length - 5).Trim
+        ElseIf resultado.StartsWith("I ") Then
+            resultado = resultado.Substring(2, resultado.Length - 2)
         ElseIf resultado.StartsWith("IA" & vbCr) Then
             resultado = resultado.Substring(3, resultado.Length - 3).Trim
         End If
