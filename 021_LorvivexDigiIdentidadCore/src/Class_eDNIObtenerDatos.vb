@@ -68,7 +68,7 @@ Friend Class Class_eDNIObtenerDatos
                     'sabemos que ha llegado a la linea del apellido segundo(segundo apellido)
                     'Sabe si ya esta los padres y empieza aconotar los nombres
                     lineadomiciliocont = True
-                    If strcad <> "ESP" Or strcad <> "ESF" Then
+                    If strcad <> "ESP" AndAlso strcad <> "ESF" Then
                         ' Ñ and H are turned into M and a stray "T1" is removed. Only the first
                         ' character is then kept, so "H" becomes "M".
                         _DNI.SexoCaraB = strcad.Replace("Ñ", "M").Replace("H", "M").Replace("T1", "").Trim
@@ -120,14 +120,14 @@ Friend Class Class_eDNIObtenerDatos
                             'Buscamos el XIMER APELLIDO   (si es un error de lectura, con ARREGLAR LETRAS CONFUNDIDAS MRZ le cambiaremos los numeros en letras)        
                             sCad = EsCadenaSoloLetrasconSuciedadAlInicio(ArreglarPosibleLetras(arrOCRLimp(j - 3)), False)
                             If sCad <> "" Then
-                                _DNI.NombreApellidoSegundoBis = ArreglarNombresyApellidosOCRB(arrOCRLimp(j - 3))
+                                _DNI.NombreApellidoSegundoBis = ArreglarNombresyApellidosOCRB(sCad)
                                 unalinea = False
 
                                 'Buscamos el XIMER APELLIDO   (si es un error de lectura, con ARREGLAR LETRAS CONFUNDIDAS MRZ le cambiaremos los numeros en letras)                     
                                 If j > 3 Then
                                     sCad = EsCadenaSoloLetrasconSuciedadAlInicio(ArreglarPosibleLetras(arrOCRLimp(j - 4)), False)
                                     If sCad <> "" Then
-                                        _DNI.NombreApellidoPrimeroBis = ArreglarNombresyApellidosOCRB(arrOCRLimp(j - 4))
+                                        _DNI.NombreApellidoPrimeroBis = ArreglarNombresyApellidosOCRB(sCad)
 
                                     End If
                                 End If
@@ -450,7 +450,7 @@ Friend Class Class_eDNIObtenerDatos
                             _DNI.NumerDocumentoCaraA = strcad
                         ElseIf Char.IsLetter(strcad, 8) Then
 
-                            strcad = strcad.Substring(0, 7)
+                            strcad = strcad.Substring(0, 8)
                             strcad = ArreglarPosibleNumero(strcad)
 
                             If IsNumeric(strcad) Then
@@ -1987,7 +1987,7 @@ Friend Class Class_eDNIObtenerDatos
 
     Public Function EsCaraBLeidaenColumnas(ByVal arrLin() As String) As Boolean
         Dim resultado As Boolean
-        If EsLineaSexo(arrLin(6)) = True AndAlso arrLin(8).IndexOf("<") > 0 AndAlso arrLin.GetUpperBound(0) = 10 Then
+        If arrLin.GetUpperBound(0) = 10 AndAlso EsLineaSexo(arrLin(6)) = True AndAlso arrLin(8).IndexOf("<") > 0 Then
             resultado = True
         Else
             resultado = False
