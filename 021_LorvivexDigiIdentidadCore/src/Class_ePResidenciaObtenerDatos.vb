@@ -71,8 +71,8 @@ Friend Class Class_ePResidenciaObtenerDatos
 				cad = strLinea.Replace(" ", "")
 
 				' The first line of 4 or more characters becomes the surname line, and
-				' intFinTituloCaraA stops a second one. If this is the last line, reading i +
-				' 1 throws and the Catch ends parsing with what was already assigned.
+				' intFinTituloCaraA stops a second one. If this is the last line, the
+				' look-ahead below is skipped.
 				If intFinTituloCaraA = 0 And strLinea.Length >= 4 Then
 					_DNI.NombreApellidoSegundoBis = strLinea.Trim
 					intFinTituloCaraA = 1
@@ -81,11 +81,11 @@ Friend Class Class_ePResidenciaObtenerDatos
 					' uppercase and parses. Otherwise it is tried as an expiry date, and
 					' failing both it is a given name. One more letters-only line containing
 					' lowercase is added as a second given name.
-					If Not ModFuncionesCadenas.EsCadenaConLetrasSoloMayusculas(arrOCRLimp(i + 1)) OrElse Not Me.AsignarSexoNacionalidadFechaNacimieto_CaraA(arrOCRLimp(i + 1)) Then
+					If i < arrOCRLimp.GetUpperBound(0) AndAlso (Not ModFuncionesCadenas.EsCadenaConLetrasSoloMayusculas(arrOCRLimp(i + 1)) OrElse Not Me.AsignarSexoNacionalidadFechaNacimieto_CaraA(arrOCRLimp(i + 1))) Then
 						If Not Me.AsignarFechaCad_ePResidenciaCaraA(arrOCRLimp(i + 1)) Then
 							_DNI.NombrePropioBis = arrOCRLimp(i + 1)
 							i = i + 1
-							If ModFuncionesCadenas.EsCadenaSoloLetras(arrOCRLimp(i + 1)) AndAlso arrOCRLimp.Length >= 4 AndAlso arrOCRLimp(i + 1).ToUpper <> arrOCRLimp(i + 1) AndAlso Not ModFuncionesCadenas.EsCadenaSoloNumeros(arrOCRLimp(i + 1)) Then
+							If i < arrOCRLimp.GetUpperBound(0) AndAlso ModFuncionesCadenas.EsCadenaSoloLetras(arrOCRLimp(i + 1)) AndAlso arrOCRLimp.Length >= 4 AndAlso arrOCRLimp(i + 1).ToUpper <> arrOCRLimp(i + 1) AndAlso Not ModFuncionesCadenas.EsCadenaSoloNumeros(arrOCRLimp(i + 1)) Then
 								_DNI.NombrePropioBis = _DNI.NombrePropioBis & " " & arrOCRLimp(i + 1)
 								i = i + 1
 							End If
@@ -358,7 +358,7 @@ Friend Class Class_ePResidenciaObtenerDatos
 			' "W" is dropped.
 			If Arr.Length <= 2 AndAlso Not String.IsNullOrEmpty(_DNI.NombrePropioBis) Then
 				_DNI.NombreApellidoPrimeroBis = Arr(0)
-				If Arr(1).Length > 1 OrElse Arr(1) <> "W" Then
+				If Arr.Length = 2 AndAlso (Arr(1).Length > 1 OrElse Arr(1) <> "W") Then
 					If ModFuncionesCadenas.EsCadenaConLetrasSoloMinusculas(Arr(1)) Then
 						NombreApellidoPrimero = Arr(1)
 					Else
@@ -629,11 +629,13 @@ Friend Class Class_ePResidenciaObtenerDatos
 				Dim posStopDos As Integer = strcad.IndexOf(" ", posStop + 1)
 
 				If posStopDos - posStop = 5 AndAlso posStopDos < strcad.Length Then
-					Dim tempPROBABLEANO As String = strcad.Substring(posStop + 1, posStopDos - posStop)
+					Dim tempPROBABLEANO As String = strcad.Substring(posStop + 1, posStopDos - posStop - 1)
 					If ModFuncionesCadenas.EsCadenaSoloNumeros(tempPROBABLEANO) AndAlso Val(tempPROBABLEANO) >= 2019 Then
 						'Hay probabilidad de que en vez de 21022019 se lea 2102 2019 TEXTO TEXTO....
 						posStop = strcad.IndexOf(" ", 1)
 						strFechaCorta = strcad.Substring(posStop + 1, posStopDos - posStop).Trim
+					Else
+						strFechaCorta = strcad.Substring(0, posStop) 'buscar la fecha
 					End If
 				Else
 					strFechaCorta = strcad.Substring(0, posStop) 'buscar la fecha
@@ -884,10 +886,10 @@ LARGO:
 		'la elimino cuando lee espacios intercalados
 		strCadCorr = ModFuncionesCadenas.ArreglarPosibleLetras(ModFuncionesCadenas.ArreglarInicioNombres(strcad))
 
-		If strCadCorr.StartsWith("I ") Then
-			strCadCorr = strCadCorr.Substring(2, strCadCorr.Length - 2)
-		ElseIf strCadCorr.StartsWith("I IA ") Then
+		If strCadCorr.StartsWith("I IA ") Then
 			strCadCorr = strCadCorr.Substring(5, strCadCorr.Length - 5).Trim
+		ElseIf strCadCorr.StartsWith("I ") Then
+			strCadCorr = strCadCorr.Substring(2, strCadCorr.Length - 2)
 		ElseIf strCadCorr.StartsWith("IA" & vbCr) Then
 			strCadCorr = strCadCorr.Substring(3, strCadCorr.Length - 3).Trim
 		End If
@@ -1319,7 +1321,7 @@ LARGO:
 
 	Public Function EsCaraBLeidaenColumnas(ByVal arrLin() As String) As Boolean
 
-		If ModExpresionesRegulares.EsLineaSexo(arrLin(6)) AndAlso arrLin(8).IndexOf("<") > 0 AndAlso arrLin.GetUpperBound(0) = 10 Then
+		If arrLin.GetUpperBound(0) = 10 AndAlso ModExpresionesRegulares.EsLineaSexo(arrLin(6)) AndAlso arrLin(8).IndexOf("<") > 0 Then
 			Return True
 		Else
 			Return (False)
@@ -1518,7 +1520,7 @@ LARGO:
 
 		If strcad.IndexOf("IXESP") >= 0 Then
 			_DNI.Provincia = strcad.Replace("IXESP", "").Trim
-		ElseIf strcad.IndexOf("IXESF") <> 0 Then
+		ElseIf strcad.IndexOf("IXESF") >= 0 Then
 			_DNI.Provincia = strcad.Replace("IXESF", "")
 		Else
 			i = strcad.LastIndexOf(" ")
