@@ -125,11 +125,11 @@ Class DetectarPorColores
 
             End If
 
-            REM  Liberamos las imagen virtual
-            oGdPictureImaging.ReleaseGdPictureImage(imgid)
-
         Catch ex As Exception
 
+        Finally
+            REM  Liberamos las imagen virtual
+            If imgid > 0 Then oGdPictureImaging.ReleaseGdPictureImage(imgid)
         End Try
 
 
