@@ -179,7 +179,7 @@ Class DetectarPorColoresHelper
             resultado = 100
         ElseIf (arHistoR(051) < 45000) AndAlso (arHistoG(204) > 390000) AndAlso (arHistoB(204) < 300000) Then
             resultado = 100
-        ElseIf ((arHistoB(255) < 10000) AndAlso (arHistoG(255) < 10000) AndAlso (arHistoB(255) < 10000)) Then
+        ElseIf ((arHistoR(255) < 10000) AndAlso (arHistoG(255) < 10000) AndAlso (arHistoB(255) < 10000)) Then
             ' G204 = 100000 matches neither inner test, since the first needs more than 100000 and
             ' the second less.
             If (arHistoG(204) > 100000) AndAlso (arHistoG(051) > 95000) Then
