@@ -106,6 +106,7 @@ Public Class DiccionarioGenerico
             AutoLoad()
         End If
         With DirectCast(DicTerminos(Key), List(Of String))
+            If .Contains(Correcccion) = False Then Correcccion = Correcccion.Replace(" ", String.Empty)
             If .Contains(Correcccion) = True Then
                 .Remove(Correcccion)
             End If

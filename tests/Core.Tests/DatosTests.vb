@@ -4,6 +4,14 @@
 ''' </summary>
 Public Class DatosTests
 
+    ''' <summary>
+    ''' The dictionaries load from the data folder Entorno prepares, so it is prepared before any
+    ''' test here, even one that writes no file.
+    ''' </summary>
+    Public Sub New()
+        Assert.True(Directory.Exists(Raiz))
+    End Sub
+
     <Fact>
     Public Sub UnDocumentoExportadoAXmlSeLeeIgual()
         Dim documento As New ntnDocumentoIdentidad With {
@@ -71,6 +79,55 @@ Public Class DatosTests
         provincia = "XQWZ"
         Assert.Equal(50, ModTomaDecisionesGeneral.CorregirUnaProvincia(provincia, ""))
         Assert.Equal("XQWZ", provincia)
+    End Sub
+
+    <Fact>
+    Public Sub UnDiccionarioGuardadoSeLeeConSuSensibilidadYSinLaCorreccionBorrada()
+        Dim archivo = Path.Combine(Raiz, "diccionario.xml")
+        File.WriteAllText(archivo, "<?xml version=""1.0"" encoding=""utf-8""?><DiccionarioGenerico><DicTerminos><dictionary>" &
+                          "<I><K>LA RIOJA</K><GDV /></I></dictionary></DicTerminos><Sensibilidad>0</Sensibilidad></DiccionarioGenerico>")
+        Dim diccionario As New DiccionarioGenerico(archivo)
+        diccionario.AnadirNuevaCorreccion("LA RIOJA", "LA R1OJA")
+        diccionario.AnadirNuevaCorreccion("LA RIOJA", "LA RI0JA")
+        ' Removed with the same text it was added with.
+        diccionario.EliminarCorreccion("LA RIOJA", "LA R1OJA")
+        diccionario.EstablecerSensibilidad(2)
+        diccionario.Guardar()
+
+        Dim leido As New DiccionarioGenerico(archivo)
+        leido.ForzarCarga()
+
+        Assert.Equal({"LARI0JA"}, leido.ObtenerArrayDeCorrecciones("LA RIOJA"))
+        Assert.Equal(2, leido.Sensibilidad)
+    End Sub
+
+    <Fact>
+    Public Sub UnNombreDeTresPalabrasConArticuloGuardaSuApellido()
+        Dim division As New DividirCadenaEnNombresApellidos
+        division.DividirNombresApellidos("JUAN DEL RIO")
+
+        Assert.Equal("JUAN", division.NombrePropio)
+        Assert.Equal("DEL RIO", division.PrimerApellido)
+    End Sub
+
+    <Fact>
+    Public Sub UnLugarDeNacimientoEnUnaLineaGuardaElPuebloDelanteDeMurcia()
+        Dim lugar = "SAN JAVIER MURCIA"
+
+        ModTomaDecisionesGeneral.DecidirLocalidadNacimiento(lugar)
+
+        Assert.Equal("SAN JAVIER" & vbCr & "MURCIA", lugar)
+    End Sub
+
+    <Fact>
+    Public Sub UnNombreCompuestoHechoDeDosLecturasNoPasaDeCien()
+        ' Each reading has a misread letter, in a different word.
+        Dim documento As New ntnDocumentoIdentidad With {.NombrePropioBis = "MARIA CARMEX", .NombrePropioCaraOCRB = "MARIX CARMEN"}
+
+        ModTomaDecisionesGeneral.DecidirNombrePropio(documento)
+
+        Assert.Equal("MARIA CARMEN", documento.NombrePropio)
+        Assert.Equal(100, documento.NombrePropioConfianza)
     End Sub
 
 End Class
