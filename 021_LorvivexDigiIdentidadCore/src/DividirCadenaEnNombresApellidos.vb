@@ -103,9 +103,9 @@ Friend Class DividirCadenaEnNombresApellidos
     End Sub
 
     ''' <summary>
-    ''' The second word joins the given name only if it is just a name; otherwise words 2 and 3 are
-    ''' the two surnames. Example: W1 W2 W3 with W2 only a name gives given name W1 W2 and first
-    ''' surname W3.
+    ''' The second word joins the given name only if it is just a name; an article joins word 3 as
+    ''' the first surname; otherwise words 2 and 3 are the two surnames. Example: W1 W2 W3 with W2
+    ''' only a name gives given name W1 W2 and first surname W3.
     ''' </summary>
     Private Sub ResolverCadena_3(ByVal arrpalabras As String())
         Dim _tmp As String = String.Empty
@@ -114,6 +114,8 @@ Friend Class DividirCadenaEnNombresApellidos
         _tmp = arrpalabras(1).Trim()
         existe_1 = EsNombrePropioApellidoConocido(_tmp)
         Select Case existe_1
+            Case ResDividirNombre.EsArticulo
+                sApeUno = _tmp & " " & arrpalabras(2).Trim()
             Case ResDividirNombre.NoEsApellidoNiNombre, ResDividirNombre.EsApellido, ResDividirNombre.EsApellidoYNombre
                 sApeUno = _tmp
                 _tmp = arrpalabras(2).Trim()
