@@ -55,6 +55,7 @@ Public Class DocumentoIdentidadPDFHelper
                 ImageIDReverso = oGdPictureImaging.CreateGdPictureImageFromFile(_DocDI.RutaImagenReverso)
                 oGDPicPDF.AddImageFromGdPictureImage(ImageIDReverso, False, True)
                 ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(ImageIDReverso)
+                ImageIDReverso = 0
             End If
             oGDPicPDF.SaveToFile(NombreArchivo)
             oGDPicPDF.CloseDocument()
@@ -108,6 +109,7 @@ Public Class DocumentoIdentidadPDFHelper
                 UnaPaginaImageID = ModComponenteGdPicture.oGdPictureImaging.CreateGdPictureImageFromFile(_DocDI.RutaImagenAnverso)
             End If
             NombrePDF = ExportarDNIToPDFUnaPagina(UnaPaginaImageID)
+            UnaPaginaImageID = 0
         Catch ex As Exception
             NombrePDF = ""
         End Try
@@ -121,7 +123,10 @@ Public Class DocumentoIdentidadPDFHelper
         Dim NombreArchivo As String = String.Empty
         Dim oGDPicPDF As New GdPicture9.GdPicturePDF  'Objeto de Documento PDF
         Try
-            If String.IsNullOrEmpty(_NombreDocumento) Then Return String.Empty
+            If String.IsNullOrEmpty(_NombreDocumento) Then
+                ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(ImageUnida)
+                Return String.Empty
+            End If
             NombreArchivo = _NombreDocumento
 
             oGDPicPDF.NewPDF()
