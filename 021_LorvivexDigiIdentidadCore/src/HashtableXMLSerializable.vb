@@ -14,6 +14,7 @@ Public Class HashtableXMLSerializable : Inherits Hashtable : Implements IXmlSeri
     End Function
 
     Public Sub ReadXml(ByVal reader As XmlReader) Implements IXmlSerializable.ReadXml
+        Dim wrapperDepth As Integer = reader.Depth
         ' Moves past the element that holds this object before expecting the dictionary element.
         reader.Read()
         reader.ReadStartElement("dictionary")
@@ -25,6 +26,12 @@ Public Class HashtableXMLSerializable : Inherits Hashtable : Implements IXmlSeri
         Catch ex As Exception
             DeserializeMethod2(reader)
         End Try
+
+        ' Consumes the closing tag of the element that holds this object, if still pending.
+        reader.MoveToContent()
+        If reader.NodeType = XmlNodeType.EndElement AndAlso reader.Depth = wrapperDepth Then
+            reader.ReadEndElement()
+        End If
 
     End Sub
 
