@@ -43,6 +43,7 @@ Module MODMessageBox
 
         EsForm = False
         msgCaption = caption
+        msgTimer = New Timer
         msgTimer.Interval = 30
         msgTimer.Start()
 
@@ -57,6 +58,7 @@ Module MODMessageBox
     Public Function FormPrimerPlano(ByVal form As Form) As DialogResult
         EsForm = True
         msgCaption = form.Text
+        msgTimer = New Timer
         msgTimer.Interval = 30
         msgTimer.Start()
 
