@@ -140,13 +140,13 @@ Module ModArrayOCR
         ' taken before Trim, so a lone space counts as one character. Example with five lines: if
         ' only the last has length 1, i = 1 and indices 0 to 3 are kept. If only the
         ' second-to-last has length 1, i = 2 and indices 0 to 2 are kept, so the last line is
-        ' dropped whatever its length. If both have length 1, i = 3 and indices 0 to 1 are kept.
+        ' dropped whatever its length. If both have length 1, i = 2 and indices 0 to 2 are kept.
         If arrOrig(arrOrig.GetUpperBound(0)).Length = 1 Then
             i = i + 1
         End If
 
         If arrOrig(arrOrig.GetUpperBound(0) - 1).Length = 1 Then
-            i = i + 2
+            i = 2
         End If
 
         For n As Integer = 0 To arrOrig.GetUpperBound(0) - i
