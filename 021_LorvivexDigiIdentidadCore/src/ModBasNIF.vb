@@ -275,7 +275,7 @@ ErrRecalcularLetra:
                 'Rellenamos con ceros a la izquierda hasta llegar a 7
                 If Len(strNumero) < 7 Then
                     strNumero = strNumero.PadLeft(7, "0"c)
-                ElseIf Len(strNumero) > 8 Then
+                ElseIf Len(strNumero) > 7 Then
                     strMensajeError = "Nº de dígitos incorrecto. Un DNI/NIF/CIF/NIE puede tener un máximo de 8 dígitos o 7 si empieza y termina por una letra."
                     bResultado = False
                     GoTo Error_Comprobacion
