@@ -122,7 +122,7 @@ Module ModCreacionPlantillas
 
                 ImagClon = oGdPictureImaging.CreateClonedGdPictureImage(gdImage)
                 oGdPictureImaging.Scale(ImagClon, 300.0!, Drawing2D.InterpolationMode.HighQualityBicubic)
-                oGdPictureImaging.SaveAsTIFF(ImagClon, strZonePruebas + file.Name & Trim(Str(intnumPag)) & "Pr1.tif", TiffCompression.TiffCompressionNONE)
+                oGdPictureImaging.SaveAsTIFF(ImagClon, strZonePruebas + file.Name & Trim(Str(intnumPag)) & "Pr9.tif", TiffCompression.TiffCompressionNONE)
                 ' Uses a fixed threshold of 125 instead of the adaptive conversion used in PR4,
                 ' PR6 and PR7.
                 oGdPictureImaging.ConvertTo1Bpp(ImagClon, 125)
@@ -185,10 +185,10 @@ Module ModCreacionPlantillas
         'ruta donde debe estar el original
         strZonePruebas = "D:\IdentidadSinRrocesar\Fi6130MarioLopez\DITarjeta\Split_Tarjeta\PResidencia\"
         rutassss = "D:\IdentidadSinRrocesar\Fi6130MarioLopez\DITarjeta\Split_Tarjeta\PResidencia\"
-        ' The folder name is fixed, so MkDir raises an exception on a second run unless the folder
-        ' has been removed.
+        ' The folder name is fixed; an existing folder is kept, so a second run writes into it
+        ' again.
         strZonePruebas += "129712201580367357\"
-        MkDir(strZonePruebas)
+        Directory.CreateDirectory(strZonePruebas)
         oGdPictureImaging.TiffOpenMultiPageForWrite(True)
         Dim intnumPag As Integer
         For Each file As System.IO.FileInfo In New DirectoryInfo(rutassss).GetFiles("*.TIF")
@@ -350,10 +350,9 @@ Module ModCreacionPlantillas
             oGdPictureImaging.TiffOpenMultiPageForWrite(True)
             Dim gdImage As Integer = oGdPictureImaging.TiffCreateMultiPageFromFileICM(file.FullName)
             If gdImage > 0 Then
-                ' Replace compares with exact case, so the output name drops "Origen" only when
-                ' spelled that way. GetFiles matches "origen" in any case, and a name without that
-                ' exact spelling saves over its own source file.
-                strNombreNuevo = Replace(file.FullName, "Origen", "")
+                ' Replace ignores case, like GetFiles, so the output name drops "origen" in any
+                ' spelling and never matches its own source file.
+                strNombreNuevo = file.DirectoryName & "\" & Replace(file.Name, "Origen", "", 1, -1, CompareMethod.Text)
                 oGdPictureImaging.Crop(gdImage, intX, intY, intancho, intalto)
                 ' Keeps the compression the source already had.
                 oGdPictureImaging.SaveAsTIFF(gdImage, strNombreNuevo, oGdPictureImaging.GetTiffCompression(gdImage))
@@ -374,7 +373,7 @@ Module ModCreacionPlantillas
         For Each file As System.IO.FileInfo In New DirectoryInfo(strzona).GetFiles("*origen*.*")
             Dim gdImage As Integer = oGdPictureImaging.CreateGdPictureImageFromFile(file.FullName)
             If gdImage > 0 Then
-                strNombreNuevo = Replace(file.FullName, "Origen", "")
+                strNombreNuevo = file.DirectoryName & "\" & Replace(file.Name, "Origen", "", 1, -1, CompareMethod.Text)
                 oGdPictureImaging.Crop(gdImage, intX, intY, intancho, intalto)
                 ' Quality 100 keeps JPEG loss at its lowest for the pattern images.
                 oGdPictureImaging.SaveAsJPEG(gdImage, strNombreNuevo, 100)
