@@ -580,11 +580,11 @@ Module ModDetectarTipoDocumento
 
             Case Lorvivex.DigiIdentidad.DeteccionTipos.ntnTipoCarasDocumento.BulgariaCaraA
                 tipoDocumento = ntnTipoDocumento.Extranjero
-                Return ntnTipoCarasDocumento.AlemaniaPermisoConducirCaraA
+                Return ntnTipoCarasDocumento.IDBulgariaCaraA
 
             Case Lorvivex.DigiIdentidad.DeteccionTipos.ntnTipoCarasDocumento.BulgariaCaraB
                 tipoDocumento = ntnTipoDocumento.Extranjero
-                Return ntnTipoCarasDocumento.AlemaniaPermisoConducirCaraB
+                Return ntnTipoCarasDocumento.IDBulgariaCaraB
 
             Case Lorvivex.DigiIdentidad.DeteccionTipos.ntnTipoCarasDocumento.PortugalCaraA
                 tipoDocumento = ntnTipoDocumento.Extranjero
@@ -594,11 +594,11 @@ Module ModDetectarTipoDocumento
                 tipoDocumento = ntnTipoDocumento.Extranjero
                 Return ntnTipoCarasDocumento.PortugalResidenciaCaraB
             Case Lorvivex.DigiIdentidad.DeteccionTipos.ntnTipoCarasDocumento.PermisoConducirEspañaB
-                tipoDocumento = ntnTipoDocumento.Extranjero
-                Return ntnTipoCarasDocumento.EspañaResidenciaCaraBVerdeNuevo
+                tipoDocumento = ntnTipoDocumento.PermisoConducirExtranjero
+                Return ntnTipoCarasDocumento.PermisoConducirEspañaB
             Case Lorvivex.DigiIdentidad.DeteccionTipos.ntnTipoCarasDocumento.PermisoConducirEspañaA
-                tipoDocumento = ntnTipoDocumento.Extranjero
-                Return ntnTipoCarasDocumento.EspañaResidenciaCaraAVerdeNuevo
+                tipoDocumento = ntnTipoDocumento.PermisoConducirExtranjero
+                Return ntnTipoCarasDocumento.PermisoConducirEspañaA
 
 
             Case Lorvivex.DigiIdentidad.DeteccionTipos.ntnTipoCarasDocumento.FinlandiaCaraA
@@ -660,7 +660,7 @@ Module ModDetectarTipoDocumento
 
             Case Lorvivex.DigiIdentidad.DeteccionTipos.ntnTipoCarasDocumento.CypriaCaraA
                 tipoDocumento = ntnTipoDocumento.Extranjero
-                Return ntnTipoCarasDocumento.CroaciaResidenciaCaraA
+                Return GetCaraContrariaMismoDoc(ntnTipoCarasDocumento.IdNacionalCypriaCaraB)
 
             Case Lorvivex.DigiIdentidad.DeteccionTipos.ntnTipoCarasDocumento.CypriaCaraB
                 tipoDocumento = ntnTipoDocumento.Extranjero
@@ -1333,6 +1333,7 @@ Module ModDetectarTipoDocumento
             If ResulTipos Is Nothing Then
                 oResultado.Codigo = EResultado.ErrorRutas
                 oResultado.Texto = "Error en la Detección de Tipos: No se han podido leer los patrones. Revise su instalación."
+                oGdPictureImaging.ReleaseGdPictureImage(ImageID)
                 Return oResultado
             End If
 
