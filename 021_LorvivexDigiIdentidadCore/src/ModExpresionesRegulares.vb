@@ -52,7 +52,7 @@ Module ModExpresionesRegulares
             If objmatch.Length > 0 Then
                 strExp = objmatch.ToString()
                 ' Removing the space turns "12345678 Z" into the nine-character "12345678Z".
-                strExp = strExp.Replace(" ", "")
+                strExp = strExp.Replace(" ", "").Replace("-", "")
                 If Len(strExp) > 9 Then
                     strExp = Right(strExp, 9)
                 End If
@@ -72,7 +72,7 @@ Module ModExpresionesRegulares
                     objmatch = r2.Match(strtext)
                     If objmatch.Length > 0 Then
                         strExp = objmatch.ToString()
-                        strExp = strExp.Replace(" ", "")
+                        strExp = strExp.Replace(" ", "").Replace("-", "")
                         If strExp.Length > 9 Then
                             strExp = Right(strExp, 9)
                         End If
@@ -222,7 +222,7 @@ Module ModExpresionesRegulares
 
                             strExp = strFechaExp
                             strFechaExp = ""
-                            strPat = "[EXPE|EXP|XPE]"
+                            strPat = "(EXPE|EXP|XPE)"
                             Dim rS2 As New Regex(strPat, RegexOptions.None)
                             objmatch = rS2.Match(strtext)
                             If objmatch.Length > 0 Then
@@ -430,7 +430,7 @@ Module ModExpresionesRegulares
                 lRetorno = True
             Else
 
-                strPat = "( [MF|VM|M4|F|M|V]$)"
+                strPat = "( (MF|VM|M4|F|M|V)$)"
 
                 Dim r As New Regex(strPat, RegexOptions.None)
                 If r.Match(strtext).Length > 0 Then
@@ -517,7 +517,7 @@ Module ModExpresionesRegulares
             Else
                 ' Plain substring search, so any fragment of this list also counts as a match.
                 strPat = "|M ESP|H ESP|H ESF|H EP|F ESP|F  ESP||FE5P|M E S P|F E S P|M FSP|F FSP|M F S P|F F S P|F E5P|M E 5 P|MESP|F ES|ÑESF|M ES P|H M ESP|F EQP|HE5P|F        E 5 P| M M|ESP WW|"
-                If strPat.IndexOf(strtext) >= 0 Then
+                If strtext <> "" AndAlso strPat.IndexOf(strtext) >= 0 Then
                     lRetorno = True
                 Else
 
@@ -526,12 +526,12 @@ Module ModExpresionesRegulares
                     strTmp = strtext.Replace(" ", "")
                     strPat = "|IESP|MESP|HESP|HESF|HEP|FESP|FESP||FE5P|MESP|FESP|MFSP|FFSP|MFSP|FFSP|FE5P|ME5P|MESP|FES|ÑESF|MESP|HMESP|FEQP|HE5P|FE5P|T1MESP|FIESFI|FESPW|M3AESPW|ESPMX|FESPMX|MESPMX|HESPMX|"
                     ' Requires strTmp to be followed by "|", so it must match the end of an entry.
-                    If strPat.IndexOf(strTmp & "|") >= 0 Then
+                    If strTmp <> "" AndAlso strPat.IndexOf(strTmp & "|") >= 0 Then
                         lRetorno = True
                     Else
                         ' The same list is reused as a regular expression, where each "|"
                         ' separates alternatives that may match anywhere in strTmp.
-                        Dim rS As New Regex(strPat, RegexOptions.None)
+                        Dim rS As New Regex(strPat.Trim("|"c).Replace("||", "|"), RegexOptions.None)
                         If rS.Match(strTmp).Length > 0 Then
                             lRetorno = True
                         End If
