@@ -999,7 +999,7 @@ Module ModFuncionesCadenas
 
                             For i As Integer = arrWords.GetUpperBound(0) To 0 Step -1
                                 If arrWords(i).Length >= 2 AndAlso EsCadenaSoloLetras(arrWords(i)) Then
-                                    strSalida = strSalida & " " & arrWords(0)
+                                    strSalida = (arrWords(i) & " " & strSalida).Trim
                                 Else
                                     Exit For
                                 End If
@@ -1916,7 +1916,7 @@ Siguiente:
                     ' JUAN" becomes "JUAN".
                     intNum = arrOrig(i).IndexOf("/", 0)
                     'Vamos a ver si sólo hay letras al principio
-                    If EsCadenaCorrectaSoloLetras(arrOrig(i).Replace("/", "")) AndAlso arrOrig(i).Substring(1, 1) <> Chr(32) Then
+                    If EsCadenaCorrectaSoloLetras(arrOrig(i).Replace("/", "")) AndAlso (arrOrig(i).Length < 2 OrElse arrOrig(i).Substring(1, 1) <> Chr(32)) Then
                         arrLimpio(i) = arrOrig(i)
                         Continue For
                     ElseIf intNum < 3 AndAlso intNum > 0 AndAlso i > 0 AndAlso intNum < arrOrig(i).Length Then
