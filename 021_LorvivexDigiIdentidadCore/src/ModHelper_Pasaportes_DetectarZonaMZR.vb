@@ -78,6 +78,10 @@ Friend Module ModHelper_Pasaportes_DetectarZonaMZR
             ' while this ID is still 0.
             If Id_AnchorTemplatePassportA6 = 0 Then
                 Id_AnchorTemplatePassportA6 = ModComponenteGdPicture.oGdPictureImaging.CreateAnchorTemplate(Id_TemplatePassportA6, oClassPlantillas_Pasaportes.m_AnchorLeft, oClassPlantillas_Pasaportes.m_AnchorTop, oClassPlantillas_Pasaportes.m_AnchorWidth, oClassPlantillas_Pasaportes.m_AnchorHeight)
+                If Id_AnchorTemplatePassportA6 = 0 Then
+                    Res_.Codigo = EResultado.OMR
+                    Res_.Texto = "Error al Crear Zona OMR en Plantilla Pasaportes en CrearAnchorTemplatePaspportA6"
+                End If
             End If
         Catch ex As Exception
             Res_.Codigo = EResultado.OMR
@@ -96,6 +100,10 @@ Friend Module ModHelper_Pasaportes_DetectarZonaMZR
             Dim oClassPlantillas_Pasaportes As New Class_ZonasPlantillasPasaporteA5
             If Id_AnchorTemplatePassportA5 = 0 Then
                 Id_AnchorTemplatePassportA5 = ModComponenteGdPicture.oGdPictureImaging.CreateAnchorTemplate(Id_TemplatePassportA5, oClassPlantillas_Pasaportes.m_AnchorLeft, oClassPlantillas_Pasaportes.m_AnchorTop, oClassPlantillas_Pasaportes.m_AnchorWidth, oClassPlantillas_Pasaportes.m_AnchorHeight)
+                If Id_AnchorTemplatePassportA5 = 0 Then
+                    Res_.Codigo = EResultado.OMR
+                    Res_.Texto = "Error al Crear Zona OMR en Plantilla Pasaportes en CrearAnchorTemplatePaspportA5"
+                End If
             End If
         Catch ex As Exception
             Res_.Codigo = EResultado.OMR
@@ -114,6 +122,10 @@ Friend Module ModHelper_Pasaportes_DetectarZonaMZR
             Dim oClassPlantillas_Pasaportes As New Class_ZonasPlantillasPasaporteA5Invertidas
             If Id_AnchorTemplatePassportA5Invertido = 0 Then
                 Id_AnchorTemplatePassportA5Invertido = ModComponenteGdPicture.oGdPictureImaging.CreateAnchorTemplate(Id_TemplatePassportA5Invertido, oClassPlantillas_Pasaportes.m_AnchorLeft, oClassPlantillas_Pasaportes.m_AnchorTop, oClassPlantillas_Pasaportes.m_AnchorWidth, oClassPlantillas_Pasaportes.m_AnchorHeight)
+                If Id_AnchorTemplatePassportA5Invertido = 0 Then
+                    Res_.Codigo = EResultado.OMR
+                    Res_.Texto = "Error al Crear Zona OMR en Plantilla Pasaportes en CrearAnchorTemplatePaspportA5Invertido"
+                End If
             End If
         Catch ex As Exception
             Res_.Codigo = EResultado.OMR
@@ -132,6 +144,10 @@ Friend Module ModHelper_Pasaportes_DetectarZonaMZR
             Dim oClassPlantillas_Pasaportes As New Class_ZonasPlantillasPasaporteA6Invertidas
             If Id_AnchorTemplatePassportA6Invertido = 0 Then
                 Id_AnchorTemplatePassportA6Invertido = ModComponenteGdPicture.oGdPictureImaging.CreateAnchorTemplate(Id_TemplatePassportA6Invertido, oClassPlantillas_Pasaportes.m_AnchorLeft, oClassPlantillas_Pasaportes.m_AnchorTop, oClassPlantillas_Pasaportes.m_AnchorWidth, oClassPlantillas_Pasaportes.m_AnchorHeight)
+                If Id_AnchorTemplatePassportA6Invertido = 0 Then
+                    Res_.Codigo = EResultado.OMR
+                    Res_.Texto = "Error al Crear Zona OMR en Plantilla Pasaportes en CrearAnchorTemplatePaspportA6Invertido"
+                End If
             End If
         Catch ex As Exception
             Res_.Codigo = EResultado.OMR
@@ -140,14 +156,16 @@ Friend Module ModHelper_Pasaportes_DetectarZonaMZR
         Return Res_
     End Function
     ''' <summary>
-    ''' Frees the A5 anchor template and template image. The module fields keep their current
-    ''' values.
+    ''' Frees the A5 anchor template and template image. The module fields are reset to 0 so
+    ''' they can be loaded and built again.
     ''' </summary>
     Public Sub LiberarIDTemplatePassportA5()
         ' An anchor ID of 0 means none was built, so there is nothing to delete.
         If Id_AnchorTemplatePassportA5 <> 0 Then
             ModComponenteGdPicture.oGdPictureImaging.DeleteAnchorTemplate(Id_AnchorTemplatePassportA5)
+            Id_AnchorTemplatePassportA5 = 0
         End If
         ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(Id_TemplatePassportA5)
+        Id_TemplatePassportA5 = 0
     End Sub
 End Module
