@@ -994,7 +994,7 @@ Module ModOCRDNIe20
                         colCodigoBarras.Add("A" & Numbarras.Substring(1, 2))
                     End If
 
-                ElseIf Numbarras.Length < 9 AndAlso EsCadenaSoloLetras(Numbarras.Substring(1, 2)) Then
+                ElseIf Numbarras.Length < 9 AndAlso Numbarras.Length >= 3 AndAlso EsCadenaSoloLetras(Numbarras.Substring(1, 2)) Then
                     colCodigoBarras.Add("A" & Numbarras.Substring(1, 2))
                 End If
             Next
@@ -1182,7 +1182,7 @@ Module ModOCRDNIe20
             End If
 
             If Not String.IsNullOrEmpty(ResDocIdentidad.NumeroSoporteCaraA) AndAlso ResDocIdentidad.NumeroSoporteCaraA.Contains("H") Then
-                If colNumSoporteSinletraOcr.Contains(ResDocIdentidad.NumeroSoporteCaraA.Replace("H", "M")) Then
+                If colNumSoporteOcr.Contains(ResDocIdentidad.NumeroSoporteCaraA.Replace("H", "M")) Then
                     ResDocIdentidad.NumeroSoporteCaraA = ResDocIdentidad.NumeroSoporteCaraA.Replace("H", "M")
                     Confianza = Confianza - 5
                 End If
