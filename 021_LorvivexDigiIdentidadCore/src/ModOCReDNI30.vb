@@ -1410,7 +1410,7 @@ Module ModOCReDNI30
 
                     End If
 
-                ElseIf (NumSoporteLeido.Length < 9) AndAlso EsCadenaSoloLetras(NumSoporteLeido.Substring(1, 2)) Then
+                ElseIf (NumSoporteLeido.Length < 9) AndAlso (NumSoporteLeido.Length >= 3) AndAlso EsCadenaSoloLetras(NumSoporteLeido.Substring(1, 2)) Then
 
                     Serie.Add("B" & NumSoporteLeido.Substring(1, 2))
 
@@ -1676,7 +1676,7 @@ Module ModOCReDNI30
 
             If Not String.IsNullOrEmpty(ResDocIdentidad.NumeroSoporteCaraA) _
                     AndAlso ResDocIdentidad.NumeroSoporteCaraA.Contains("H") _
-                    AndAlso NumBlockList.Contains(ResDocIdentidad.NumeroSoporteCaraA.Replace("H", "M")) Then
+                    AndAlso NumSoporteList.Contains(ResDocIdentidad.NumeroSoporteCaraA.Replace("H", "M")) Then
 
                 ResDocIdentidad.NumeroSoporteCaraA = ResDocIdentidad.NumeroSoporteCaraA.Replace("H", "M")
 
