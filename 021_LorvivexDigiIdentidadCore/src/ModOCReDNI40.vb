@@ -1131,15 +1131,15 @@ Friend Module ModOCReDNI40
         ' =================================================================
         If ResDocIdentidad.FechaExpedicionConfianza < 75 AndAlso
             ResDocIdentidad.FechaExpedicion <> SegundoDocIdentidad.FechaExpedicion Then
-            ' The digit test reads index 4 of the candidate's FechaCaducidad, not of its
-            ' FechaExpedicion; "15062031" gives '2', which passes. A shorter string or a
+            ' The digit test reads index 4 of the candidate's FechaExpedicion; "15062021"
+            ' gives '2', which passes. A shorter string or a
             ' non-digit there throws, and the calling pass ends in its Catch with
             ' EResultado.General.
             If String.IsNullOrEmpty(ResDocIdentidad.FechaExpedicion) OrElse
                 (Not String.IsNullOrEmpty(SegundoDocIdentidad.FechaExpedicion) AndAlso
                     Not ResDocIdentidad.FechaExpedicion.Replace("/", "") = SegundoDocIdentidad.FechaExpedicion AndAlso
                     IsDate(DarFormatoFeccha(SegundoDocIdentidad.FechaExpedicion, True)) AndAlso
-                    Int(SegundoDocIdentidad.FechaCaducidad.Substring(4, 1)) < 3) Then
+                    Int(SegundoDocIdentidad.FechaExpedicion.Substring(4, 1)) < 3) Then
 
                 ResDocIdentidad.FechaExpedicion = SegundoDocIdentidad.FechaExpedicion
                 bDecidirFechaYNacimiento = True
@@ -1529,10 +1529,9 @@ Friend Module ModOCReDNI40
                         'DIGDNI-21
                         'EXISTE UN ERROR A LA HORA DE OBTENER EL NÚMERO DE SOPORTE CON VARIAS PASADAS
                         'Y NACEN NÚMEROS DE SOPORTE DE 8 CARACTERES EXEDENTES QUE SE TIENEN QUE TRATAR
-                        If numero.Length < 9 AndAlso EsCadenaSoloLetras(numero.Substring(1, 2)) Then
+                        If numero.Length < 9 AndAlso numero.Length >= 3 AndAlso EsCadenaSoloLetras(numero.Substring(1, 2)) Then
                             ' Shorter strings contribute only "B" plus their characters at
-                            ' positions 1 and 2; a string under 3 characters throws in
-                            ' Substring and ends in the Catch.
+                            ' positions 1 and 2; a string under 3 characters is skipped.
                             lstNumSoporteLetras.Add("B" & numero.Substring(1, 2))
                         End If
                     End If
@@ -1767,7 +1766,7 @@ Friend Module ModOCReDNI40
             'siempre y cuando el numero M312341 es prioritario frente al numero H312341
 
             If Not String.IsNullOrEmpty(ResDocIdentidad.NumeroSoporteCaraA) AndAlso ResDocIdentidad.NumeroSoporteCaraA.Contains("H") _
-                    AndAlso lstNumeroSoporte.Contains(ResDocIdentidad.NumeroSoporteCaraA.Replace("H", "M")) Then
+                    AndAlso listResultaado.Contains(ResDocIdentidad.NumeroSoporteCaraA.Replace("H", "M")) Then
                 ResDocIdentidad.NumeroSoporteCaraA = ResDocIdentidad.NumeroSoporteCaraA.Replace("H", "M")
                 contador = contador - 5
             End If
