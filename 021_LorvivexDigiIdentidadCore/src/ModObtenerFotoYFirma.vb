@@ -1161,6 +1161,7 @@ Friend Module ModObtenerFotoYFirma
             ' Frees the clone after the save. ImageIDCaraA is not released here and stays with the
             ' caller.
             oGdPictureImaging.ReleaseGdPictureImage(imageID)
+            imageID = 0
             ' Set only after the save. If any step above throws, RutaImagenFoto keeps its earlier
             ' value and the Catch reports the failure.
             DocLeido.RutaImagenFoto = sRutaFoto
@@ -1170,6 +1171,10 @@ Friend Module ModObtenerFotoYFirma
             ' here as EResultado.General with its message; nothing is rethrown.
             oResultado.Codigo = EResultado.General
             oResultado.Texto = ex.Message
+
+            If (imageID <> 0) Then
+                oGdPictureImaging.ReleaseGdPictureImage(imageID)
+            End If
 
         End Try
 
@@ -1207,6 +1212,8 @@ Friend Module ModObtenerFotoYFirma
         ' True once imageID already holds a blank white image. The clone, contrast and crop steps
         ' are then skipped, and the blank is saved as the signature.
         Dim bFirmaNoEncontrada As Boolean = False
+        Dim ImagenA_DPI_Horizontal_OCR As Single
+        Dim ImagenA_DPI_Vertical_OCR As Single
 
         Try
             'Se Obtiene la Ruta de la Carpeta del Almacen 
@@ -1219,8 +1226,8 @@ Friend Module ModObtenerFotoYFirma
             End If
 
             'Correccion de distorsion DPIs
-            Dim ImagenA_DPI_Horizontal_OCR As Single = oGdPictureImaging.GetHorizontalResolution(ImageIDCaraA)
-            Dim ImagenA_DPI_Vertical_OCR As Single = oGdPictureImaging.GetVerticalResolution(ImageIDCaraA)
+            ImagenA_DPI_Horizontal_OCR = oGdPictureImaging.GetHorizontalResolution(ImageIDCaraA)
+            ImagenA_DPI_Vertical_OCR = oGdPictureImaging.GetVerticalResolution(ImageIDCaraA)
 
             ' Unlike in ObtenerFotoDNI, this override is applied to ImageIDCaraA itself, the
             ' caller's image, not to a clone. The original values are written back further down,
@@ -1767,7 +1774,7 @@ Friend Module ModObtenerFotoYFirma
                             imageID = oGdPictureImaging.CreateNewGdPictureImage(widthDNI, heigthDNI, System.Drawing.Imaging.PixelFormat.Format24bppRgb, oGdPictureImaging.ARGB(255, 255, 255, 255))
                             bFirmaNoEncontrada = True
 
-                        Case ntnTipoCarasDocumento.IDEcuadorCaraB
+                        Case ntnTipoCarasDocumento.IDEcuadorCaraA, ntnTipoCarasDocumento.IDEcuadorCaraB
                             ' Obtener la firma del DNI
                             xInicialDNI = CInt(2.91 / 2.54 * ImagenA_DPI_Horizontal_DataMatrix)
                             yInicialDNI = CInt(3.69 / 2.54 * ImagenA_DPI_Vertical_DataMatrix)
@@ -2106,6 +2113,7 @@ Friend Module ModObtenerFotoYFirma
             ' Frees either the cropped clone or the blank image. ImageIDCaraA stays with the
             ' caller.
             oGdPictureImaging.ReleaseGdPictureImage(imageID)
+            imageID = 0
             DocLeido.RutaImagenFirma = sRutaFirma
 
         Catch ex As Exception
@@ -2113,6 +2121,19 @@ Friend Module ModObtenerFotoYFirma
             ' keeps its earlier value.
             oResultado.Codigo = EResultado.General
             oResultado.Texto = ex.Message
+
+            If (imageID <> 0) Then
+                oGdPictureImaging.ReleaseGdPictureImage(imageID)
+            End If
+
+        Finally
+            If (ImagenA_DPI_Horizontal_OCR <> 0 AndAlso oGdPictureImaging.GetHorizontalResolution(ImageIDCaraA) <> ImagenA_DPI_Horizontal_OCR) Then
+                oGdPictureImaging.SetHorizontalResolution(ImageIDCaraA, ImagenA_DPI_Horizontal_OCR)
+            End If
+
+            If (ImagenA_DPI_Vertical_OCR <> 0 AndAlso oGdPictureImaging.GetVerticalResolution(ImageIDCaraA) <> ImagenA_DPI_Vertical_OCR) Then
+                oGdPictureImaging.SetVerticalResolution(ImageIDCaraA, ImagenA_DPI_Vertical_OCR)
+            End If
 
         End Try
 
