@@ -85,10 +85,11 @@ Public Module ModProcesarDocumentos
         Dim di As New System.IO.DirectoryInfo(directorio)
         Dim auxFi As System.IO.FileInfo() = di.GetFiles(strTipoArchivos)
         Dim auxAllFi As Linq.IOrderedEnumerable(Of System.IO.FileInfo) = auxFi.OrderBy(Function(ByVal FileInfo As System.IO.FileInfo) FileInfo.Name)   'Ordenar los resultados
+        auxFi = auxAllFi.ToArray()
         If IsNothing(aryFi) Then
             aryFi = auxFi
         Else
-            ' Files are appended after those already gathered, in the order GetFiles returns them.
+            ' Files are appended after those already gathered, in name order.
             ' ProcesarCarpeta pairs each front with the next file, so this order decides which
             ' images form a front and back.
             For ri As Integer = 0 To auxFi.Count - 1
@@ -102,19 +103,19 @@ Public Module ModProcesarDocumentos
         ' ProcesarCarpeta still follows that pattern.
         If aryFi.Length = 0 Then
             strTipoArchivos = "*.jpeg"
-            aryFi = di.GetFiles(strTipoArchivos)
+            aryFi = di.GetFiles(strTipoArchivos).OrderBy(Function(ByVal FileInfo As System.IO.FileInfo) FileInfo.Name).ToArray()
         End If
         If aryFi.Length = 0 Then
             strTipoArchivos = "*.tif"
-            aryFi = di.GetFiles(strTipoArchivos)
+            aryFi = di.GetFiles(strTipoArchivos).OrderBy(Function(ByVal FileInfo As System.IO.FileInfo) FileInfo.Name).ToArray()
         End If
         If aryFi.Length = 0 Then
             strTipoArchivos = "*.png"
-            aryFi = di.GetFiles(strTipoArchivos)
+            aryFi = di.GetFiles(strTipoArchivos).OrderBy(Function(ByVal FileInfo As System.IO.FileInfo) FileInfo.Name).ToArray()
         End If
         If aryFi.Length = 0 Then
             strTipoArchivos = "*.jpg"
-            aryFi = di.GetFiles(strTipoArchivos)
+            aryFi = di.GetFiles(strTipoArchivos).OrderBy(Function(ByVal FileInfo As System.IO.FileInfo) FileInfo.Name).ToArray()
         End If
     End Sub
 
@@ -381,7 +382,7 @@ Public Module ModProcesarDocumentos
                                         ' error is recorded and work goes on with the turned image
                                         ' in memory.
                                         If Not oGdPictureImaging.GetStat = GdPicture9.GdPictureStatus.OK Then
-                                            Dim JPGAux As String = arrFi(archivos).FullName.Replace(strTipoArchivos, "_rotada" + strTipoArchivos)
+                                            Dim JPGAux As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(arrFi(archivos).FullName), System.IO.Path.GetFileNameWithoutExtension(arrFi(archivos).FullName) & "_rotada" & arrFi(archivos).Extension)
                                             oGdPictureImaging.SaveAsJPEG(ImagenCaraA, JPGAux, 100)
                                             If Not oGdPictureImaging.GetStat = GdPicture9.GdPictureStatus.OK Then
                                                 resultadoGeneral.Codigo = EResultado.ErrorImagen
@@ -423,11 +424,10 @@ Public Module ModProcesarDocumentos
                                             DocIdentidad.RotacionCaraA = intAnverso
                                         End If
                                     End If
-                                    ' auxiliar is Integer, so the old height loses its fraction
-                                    ' when it becomes the width, while the new height keeps the
-                                    ' exact old width: 8.56 x 12.7 becomes 13 x 8.56. Every later
-                                    ' size test sees these values.
-                                    Dim auxiliar As Integer = dAltoCentimetros
+                                    ' The old height becomes the width and the old width the
+                                    ' new height, both exact: 8.56 x 12.7 becomes 12.7 x 8.56.
+                                    ' Every later size test sees these values.
+                                    Dim auxiliar As Double = dAltoCentimetros
                                     dAltoCentimetros = dAnchoCentimetros
                                     dAnchoCentimetros = auxiliar
                                     DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Pasaporte
@@ -450,7 +450,7 @@ Sigue:
                                             If strTipoArchivos = "*.jpg" OrElse strTipoArchivos = "*.jpeg" Then
                                                 oGdPictureImaging.SaveAsJPEG(ImagenCaraA, arrFi(archivos).FullName, 100)
                                                 If Not oGdPictureImaging.GetStat = GdPicture9.GdPictureStatus.OK Then
-                                                    Dim JPGAux As String = arrFi(archivos).FullName.Replace(strTipoArchivos, "_rotada" + strTipoArchivos)
+                                                    Dim JPGAux As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(arrFi(archivos).FullName), System.IO.Path.GetFileNameWithoutExtension(arrFi(archivos).FullName) & "_rotada" & arrFi(archivos).Extension)
                                                     oGdPictureImaging.SaveAsJPEG(ImagenCaraA, JPGAux, 100)
                                                     If Not oGdPictureImaging.GetStat = GdPicture9.GdPictureStatus.OK Then
                                                         resultadoGeneral.Codigo = EResultado.ErrorImagen
@@ -486,7 +486,7 @@ Sigue:
                                                     DocIdentidad.RotacionCaraA = intAnverso
                                                 End If
                                             End If
-                                            Dim auxiliar As Integer = dAltoCentimetros
+                                            Dim auxiliar As Double = dAltoCentimetros
                                             dAltoCentimetros = dAnchoCentimetros
                                             dAnchoCentimetros = auxiliar
                                         End If
@@ -542,7 +542,7 @@ Sigue:
                                                 If strTipoArchivos = "*.jpg" OrElse strTipoArchivos = "*.jpeg" Then
                                                     oGdPictureImaging.SaveAsJPEG(ImagenCaraA, arrFi(archivos).FullName, 100)
                                                     If Not oGdPictureImaging.GetStat = GdPicture9.GdPictureStatus.OK Then
-                                                        Dim JPGAux As String = arrFi(archivos).FullName.Replace(strTipoArchivos, "_rotada" + strTipoArchivos)
+                                                        Dim JPGAux As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(arrFi(archivos).FullName), System.IO.Path.GetFileNameWithoutExtension(arrFi(archivos).FullName) & "_rotada" & arrFi(archivos).Extension)
                                                         oGdPictureImaging.SaveAsJPEG(ImagenCaraA, JPGAux, 100)
                                                         If Not oGdPictureImaging.GetStat = GdPicture9.GdPictureStatus.OK Then
                                                             resultadoGeneral.Codigo = EResultado.ErrorImagen
@@ -578,7 +578,7 @@ Sigue:
                                                         DocIdentidad.RotacionCaraA = intAnverso
                                                     End If
                                                 End If
-                                                Dim auxiliar As Integer = dAltoCentimetros
+                                                Dim auxiliar As Double = dAltoCentimetros
                                                 dAltoCentimetros = dAnchoCentimetros
                                                 dAnchoCentimetros = auxiliar
                                             End If
@@ -676,6 +676,7 @@ Sigue:
                                 If Not oGdPictureImaging.GetStat() = GdPicture9.GdPictureStatus.OK Then
                                     resultadoGeneral.Codigo = EResultado.ErrorImagen
                                     resultadoGeneral.Texto = "Error de Imagen. Error en el archivo " & arrFi(archivos).FullName & vbCr & oGdPictureImaging.GetStat().ToString
+                                    oGdPictureImaging.ReleaseGdPictureImage(ImagenCaraA)
                                     Return resultadoGeneral
                                 End If
                                 obmezaFiltros.Ajustar_300Dpi(ImagenCaraB)
@@ -687,18 +688,18 @@ Sigue:
                                 'Decidir si rotar el segundo documento 
                                 If dAnchoCentimetros < dAltoCentimetros Then
                                     ' The back is turned 270 degrees, opposite to the fronts: 0
-                                    ' becomes 270, and 90 becomes 0. Only the exact pattern *.jpg
-                                    ' is saved as JPEG here; *.jpeg goes to the TIFF save.
+                                    ' becomes 270, and 90 becomes 0. The patterns *.jpg and
+                                    ' *.jpeg are saved as JPEG here.
                                     If Not EsTamannoMasGrandeDocConocido(dAnchoCentimetros, dAltoCentimetros) Then
                                         oGdPictureImaging.Rotate(ImagenCaraB, Drawing.RotateFlipType.Rotate270FlipNone)
                                         Dim anversoReverso As Integer = (DocIdentidad.RotacionCaraB + 270) Mod 360
                                         DocIdentidad.RotacionCaraB = anversoReverso
-                                        If strTipoArchivos = "*.jpg" Then
+                                        If strTipoArchivos = "*.jpg" OrElse strTipoArchivos = "*.jpeg" Then
                                             oGdPictureImaging.SaveAsJPEG(ImagenCaraB, arrFi(archivos).FullName, 100)
                                         Else
                                             oGdPictureImaging.SaveAsTIFF(ImagenCaraB, arrFi(archivos).FullName, GdPicture9.TiffCompression.TiffCompressionCCITT4)
                                         End If
-                                        Dim auxiliar As Integer = dAltoCentimetros
+                                        Dim auxiliar As Double = dAltoCentimetros
                                         dAltoCentimetros = dAnchoCentimetros
                                         dAnchoCentimetros = auxiliar
                                     End If
@@ -1039,7 +1040,7 @@ Sigue:
                                     If resulta2 = False Then
                                         ResDocIdentidad.TipoDeDocumento = obmezaTipoDocumento.eDNI30
                                         ResDocIdentidad.TipoDeDocumentoAnverso = obmezaTipoCarasDocumento.eDNI30CaraA
-                                        ResDocIdentidad.TipoDeDocumentoReverso = obmezaTipoCarasDocumento.eDNI40CaraB
+                                        ResDocIdentidad.TipoDeDocumentoReverso = obmezaTipoCarasDocumento.eDNI30CaraB
                                     Else
                                         ResDocIdentidad.TipoDeDocumento = obmezaTipoDocumento.eDNI30
                                         ResDocIdentidad.TipoDeDocumentoAnverso = obmezaTipoCarasDocumento.eDNI30CaraB
@@ -1413,9 +1414,9 @@ Sigue:
                         End If
                     Else
                         resultado = ObtenereDniTarjeta40(ResDocIdentidad, ImageIDCaraA, ImageIDCaraB)
+                        If resultado.Codigo = EResultado.ImagenVolteada Then Return resultado
                         Dim TomaDescisiones As New ClassDNITomaDecisiones(ResDocIdentidad)
                         resultado = TomaDescisiones.TomaDecisiones
-                        If resultado.Codigo = EResultado.ImagenVolteada Then Return resultado
                         If ResDocIdentidad.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.eDNI40CaraB Then
                             If glObtenerFoto Then
                                 ObtenerFotoDNI(ResDocIdentidad, ImageIDCaraA)
@@ -1963,7 +1964,7 @@ Continuar:
                         intAnverso = (DocIdentidad.RotacionCaraA + 90) Mod 360
                         oGdPictureImaging.Rotate(imaganecaraA, Drawing.RotateFlipType.Rotate90FlipNone)
                         DocIdentidad.RotacionCaraA = intAnverso
-                        Dim auxiliar As Integer = dAltoCentimetros
+                        Dim auxiliar As Double = dAltoCentimetros
                         dAltoCentimetros = dAnchoCentimetros
                         dAnchoCentimetros = auxiliar
                     ElseIf dAnchoCentimetros < dAltoCentimetros Then
@@ -1984,9 +1985,7 @@ Continuar:
                                 oGdPictureImaging.Rotate(imaganecaraA, Drawing.RotateFlipType.Rotate90FlipNone)
                                 DocIdentidad.RotacionCaraA = intAnverso
                             End If
-                            ' auxiliar is Integer, so the old height loses its fraction as it
-                            ' becomes the width.
-                            Dim auxiliar As Integer = dAltoCentimetros
+                            Dim auxiliar As Double = dAltoCentimetros
                             dAltoCentimetros = dAnchoCentimetros
                             dAnchoCentimetros = auxiliar
                         End If
@@ -2029,11 +2028,11 @@ Sigue:
                                 If DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Pasaporte Then
                                     If dAnchoCentimetros < 12.4 AndAlso dAltoCentimetros < 10.3 Then   'Caso particular de pasaportes francés, aleman y rumano. Acabamos de detectar alguno de ellos por tamaño.
                                         Dim resultadoAuxiliar As New Resultado
-                                        Dim imagenAux As Integer = ImagenCaraA
+                                        Dim imagenAux As Integer = imaganecaraA
                                         Dim auximagenB As Integer = ImagenCaraB
                                         resultadoAuxiliar = DetectarTipoPatron(DocIdentidad, imagenAux, auximagenB)       'Caso particular de pasaportes francés, aleman y rumano. Acabamos de detectar alguno de ellos por tamaño.
                                         ImagenCaraB = auximagenB
-                                        ImagenCaraA = imagenAux
+                                        imaganecaraA = imagenAux
                                         If resultadoAuxiliar.Codigo > 0 OrElse DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Desconocido OrElse
                                             (DocIdentidad.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDFranciaCaraA AndAlso DocIdentidad.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDAlemaniaAntiguoCaraA AndAlso DocIdentidad.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDRumaniaCaraA) Then
                                             DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Pasaporte
@@ -2060,7 +2059,7 @@ Sigue:
 
                                 Dim esA As Boolean = False
                                 Dim objDetectarCaraB As New DetectarSiAnversoReversoCara
-                                objDetectarCaraB.OCrDetectar_EsCaraB(ImagenCaraA, esA)
+                                objDetectarCaraB.OCrDetectar_EsCaraB(imaganecaraA, esA)
                                 If esA = True Then
                                     DocIdentidad.TipoDeDocumentoAnverso = obmezaTipoCarasDocumento.DNICaraA
                                 Else
@@ -2118,7 +2117,7 @@ Sigue:
                                     oGdPictureImaging.Rotate(imagenCaraB, Drawing.RotateFlipType.Rotate270FlipNone)
                                     Dim anversoReverso As Integer = (DocIdentidad.RotacionCaraB + 270) Mod 360
                                     DocIdentidad.RotacionCaraB = anversoReverso
-                                    Dim auxiliar As Integer = dAltoCentimetros
+                                    Dim auxiliar As Double = dAltoCentimetros
                                     dAltoCentimetros = dAnchoCentimetros
                                     dAnchoCentimetros = auxiliar
                                 End If
@@ -2157,6 +2156,7 @@ Sigue:
                                     Case obmezaTipoDocumento.DNIAntiguo
                                         'Deberia ser 2 documentos
                                         archivos = archivos - 1  'Solo hay un DNIAntiguo
+                                        imagenCaraB = 0
                                     Case obmezaTipoDocumento.DNI
                                         If DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Desconocido Or DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.PermisoConducir Then
                                             DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.DNI
