@@ -132,7 +132,7 @@ Module ModTomaDecisionesFechas
 
                 _DNI.FechaExpedicion = ModFuncionesCadenas.DarFormatoFeccha(_DNI.FechaExpedicion, True)
                 'Solucionamos los problemas de fechas no validas
-                If _DNI.FechaCaducidad.IndexOf("PERM") >= 0 OrElse _DNI.FechaCaducidadOCRB = "991231" OrElse _DNI.FechaCaducidadOCRB = "990101" OrElse _DNI.FechaCaducidad = "10101999" Then
+                If _DNI.FechaCaducidad.IndexOf("PERM") >= 0 OrElse _DNI.FechaCaducidadOCRB = "991231" OrElse _DNI.FechaCaducidadOCRB = "990101" OrElse _DNI.FechaCaducidad = "01019999" Then
 
                     If IsDate(_DNI.FechaExpedicion) Then
                         _DNI.FechaExpedicionConfianza = 90
@@ -403,18 +403,18 @@ Module ModTomaDecisionesFechas
 
                     ' Parsed Date values are compared, so the same day written differently still
                     ' counts as agreement, and both fields then take the printed formatting.
-                    If TFechaCadTemp = TFechaCadOcrbTemp Then 'Las fechas son iguales mejor. Ninguna tiene error
+                    If TFechaCadTemp = TFechaCadOcrbTemp AndAlso IsDate(FechaCadTemp) Then 'Las fechas son iguales mejor. Ninguna tiene error
                         _DNI.FechaCaducidadOCRB = FechaCadTemp
                         _DNI.FechaCaducidad = FechaCadTemp
                         _DNI.FechaCaducidadConfianza = 90
                     Else
                         'Son las dos correctas. Cogemos la más de nosotros
                         If Not TFechaCadOcrbTemp = Nothing Then
-                            ' A nonzero computed check digit makes the OCRB expiry win outright.
+                            ' A matching OCRB check digit makes the OCRB expiry win outright.
                             ' Otherwise the later of the two dates always becomes FechaCaducidad
                             ' and the earlier one is kept in FechaCaducidadOCRB, both at
                             ' confidence 50.
-                            If CalcularDigitoControlCampoOCRB(_DNI.FechaCaducidadOCRB) <> 0 Then
+                            If DigitoControlFechaCadCorrecto(_DNI) Then
                                 'la fecha OCR tiene el formato de año correctamente introducido porque el OCR NO se confunde. 0 por 9
                                 _DNI.FechaCaducidad = FechaCadOCRBTemp
                                 _DNI.FechaCaducidadOCRB = FechaCadOCRBTemp
@@ -430,7 +430,7 @@ Module ModTomaDecisionesFechas
                             End If
                         Else
                             _DNI.FechaCaducidad = FechaCadTemp
-                            _DNI.FechaCaducidadConfianza = 50
+                            _DNI.FechaCaducidadConfianza = If(IsDate(FechaCadTemp), 50, 0)
                         End If
                     End If
                     'Calculamos la fecha de expedición
@@ -639,7 +639,7 @@ Module ModTomaDecisionesFechas
             ano = _DNI.FechaCaducidad.Substring(6, 4)
             If (dia = dia2) Then
                 If mes = mes2 Then
-                    ano = ano2
+                    ano = (Val(ano2) + 10).ToString
                 Else
                     mes = mes2
                 End If
@@ -679,7 +679,7 @@ Module ModTomaDecisionesFechas
     ''' date parses; otherwise the earlier confidence stays.
     ''' </summary>
     Public Sub DecidirEntreFechasNacimientoPorDigitoControl(ByRef _DNI As ntnDocumentoIdentidad)
-        If CalcularDigitoControlCampoOCRB(_DNI.FechaNacimientoOCRB) = _DNI.digitoControl2FecNacOCRB Then
+        If DigitoControlFechaNacCorrecto(_DNI) Then
             _DNI.FechaNacimientoOCRB = ModFuncionesCadenas.DarFormatoFeccha(_DNI.FechaNacimientoOCRB, True)
             _DNI.FechaNacimiento = _DNI.FechaNacimientoOCRB
             If IsDate(_DNI.FechaNacimiento) Then
@@ -769,15 +769,11 @@ Module ModTomaDecisionesFechas
                     _DNI.FechaNacimiento = FechaCadTemp
                     _DNI.FechaNacimientoConfianza = 90
                 Else
-                    ' A day of "00" becomes "06" before a second parse attempt, and a date that
-                    ' then parses is kept at confidence 0.
+                    ' A day of "00" becomes "06"; the date is kept at confidence 0 whether or not it
+                    ' then parses.
                     If FechaCadTemp.Substring(0, 2) = "00" Then FechaCadTemp = "06" & FechaCadTemp.Substring(2, FechaCadTemp.Length - 2)
-                    If IsDate(FechaCadTemp) Then '
-                        _DNI.FechaNacimiento = FechaCadTemp
-                        _DNI.FechaNacimientoConfianza = 0
-                    Else
-                        Dim tmp = CDbl(FechaCadTemp.Substring(4, 1))
-                    End If
+                    _DNI.FechaNacimiento = FechaCadTemp
+                    _DNI.FechaNacimientoConfianza = 0
                 End If
             End If
             Exit Sub
@@ -920,7 +916,7 @@ Module ModTomaDecisionesFechas
         ' A parsed expiry before 1990 has its century forced to 20, so 15/03/1925 becomes
         ' 15/03/2025. This runs after every branch above, including the ones confirmed by check
         ' digit.
-        If (Not String.IsNullOrEmpty(_DNI.FechaCaducidad) AndAlso _DNI.FechaCaducidad.Length = 10) Then
+        If (Not String.IsNullOrEmpty(_DNI.FechaCaducidad) AndAlso _DNI.FechaCaducidad.Length = 10 AndAlso IsDate(_DNI.FechaCaducidad)) Then
             If (Year(_DNI.FechaCaducidad) < 1990) Then
                 _DNI.FechaCaducidad = _DNI.FechaCaducidad.Substring(0, 6) & "20" & Right(_DNI.FechaCaducidad, 2)
             End If
@@ -1288,7 +1284,7 @@ Module ModTomaDecisionesFechas
             Fecha = strFecha.Substring(0, 2) & "/" & strFecha.Substring(3, 2) & "/" & Right(strFecha, 4)
         End If
         If Fecha.Length = 9 AndAlso Not strFecha.Contains("/") Then
-            Fecha = strFecha.Substring(0, 2) & "/" & strFecha.Substring(3, 2) & "/" & Right(strFecha, 4)
+            Fecha = strFecha.Substring(0, 2) & "/" & strFecha.Substring(2, 2) & "/" & strFecha.Substring(4, 4)
         End If
         ' With a slash at index 2, "08/052017" becomes "08/05/2017", while a year whose first
         ' digit is 5 gets a 1 in its place.
