@@ -585,12 +585,12 @@ Partial Module ModTomaDecisionesGeneral
 						'Si no existe en el diccionario se intenta corregir
 						sNombreApellidoSegundoCorregido = Diccionarios.Apellidos.ObtenerCorreccion(Di.NombreApellidoSegundo)
 						If String.IsNullOrEmpty(sNombreApellidoSegundoCorregido) Then
-							' Unlike the plain correction, this path stores the corrected value in
-							' the OCRB field as well.
+							' As with the plain correction, the read before correction is kept in
+							' the OCRB field.
 							sAux2 = Diccionarios.Apellidos.ObtenerCorreccion(sNombreApellidoSegundoOCRB_M)
 							If String.IsNullOrEmpty(sAux2) = False Then
 								Di.NombreApellidoSegundo = sAux2
-								Di.NombreApellidoSegundoOCRB = Di.NombreApellidoSegundo
+								Di.NombreApellidoSegundoOCRB = Di.NombreApellidoSegundoBis
 								Di.NombreApellidoSegundoBis = sAux2
 								Di.NombreApellidoSegundoConfianza = 90
 							End If
