@@ -155,7 +155,7 @@ Partial Module ModTomaDecisionesGeneral
 		Dim sProvincia2 As String = ""
 		Dim intConfianzaLugar As Integer = 0
 		Dim strLocaNacPais As String = ""
-		intIndiceConfianzaLugar = intConfianzaLugar
+		intConfianzaLugar = intIndiceConfianzaLugar
 
 		' sLocalidad must not be Nothing, since Contains and IndexOf are called on it before any
 		' null check. DONOSTIA gives GUIPUZCOA at 100 whatever the province read.
@@ -375,10 +375,10 @@ Partial Module ModTomaDecisionesGeneral
 				intConflinea2 = CorregirUnaLocalidad(vLocalidadArray(1))
 				' The lines are rejoined with vbNewLine whatever separator the input had.
 				sLocalidad = sLocalidad + vbNewLine + vLocalidadArray(1)
-				' Combined score: 50 and 50 gives 50, 100 and 100 gives 100, any other pair, such
-				' as 100 and 50, gives 75.
-				If intConflinea1 = Constantes.cnstConfianza50 And intConflinea2 = Constantes.cnstConfianza50 Then
-					Return Constantes.cnstConfianza50
+				' Combined score: two lines at 50 or less give the higher of the two, 100 and 100
+				' gives 100, any other pair, such as 100 and 50, gives 75.
+				If intConflinea1 <= Constantes.cnstConfianza50 And intConflinea2 <= Constantes.cnstConfianza50 Then
+					Return Math.Max(intConflinea1, intConflinea2)
 				ElseIf intConflinea1 = Constantes.cnstConfianza100 And intConflinea2 = Constantes.cnstConfianza100 Then
 					Return Constantes.cnstConfianza100
 				Else
@@ -515,9 +515,9 @@ corregirLocalidadCiudad:
 			Dim vLocalidadesCiudades As String()
 
 			Dim vLocalidadCorreccion As Integer = 0
-			' A read starting with a carriage return is split on spaces; any other read is split
-			' on vbCr, which gives one piece when there is no vbCr.
-			If sLocalidad.IndexOf(vbCr) = 0 Then
+			' A read without a carriage return is split on spaces; any other read is split
+			' on vbCr.
+			If sLocalidad.IndexOf(vbCr) < 0 Then
 				vLocalidadesCiudades = sLocalidad.Split(New Char() {" "c})
 			Else
 				vLocalidadesCiudades = sLocalidad.Split(vbCr)
