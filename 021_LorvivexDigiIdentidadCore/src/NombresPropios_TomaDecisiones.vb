@@ -137,7 +137,7 @@ Friend Class NombresPropios_TomaDecisiones
                     ElseIf _DNI.NombrePropioBis.Contains(_DNI.NombrePropioCaraOCRB) OrElse NombreUnoConfianza = 0 Then
                         _DNI.NombrePropio = _DNI.NombrePropioBis
                         _DNI.NombrePropioConfianza = nombrebisconfianzaunico
-                    ElseIf _DNI.NombrePropioBis.Contains(_DNI.NombrePropioCaraOCRB) OrElse
+                    ElseIf _DNI.NombrePropioCaraOCRB.Contains(_DNI.NombrePropioBis) OrElse
                         nombrebisconfianzaunico = 0 Then
                         _DNI.NombrePropio = _DNI.NombrePropioCaraOCRB
                         _DNI.NombrePropioConfianza = NombreUnoConfianza
@@ -180,7 +180,7 @@ Friend Class NombresPropios_TomaDecisiones
                     Else
                         _DNI.NombrePropio = _DNI.NombrePropioBis
                         _DNI.NombrePropioConfianza = nombrebisconfianzaunico
-                        _DNI.NombrePropioBis = __DNI.NombrePropioCaraOCRB
+                        _DNI.NombrePropioBis = _DNI.NombrePropioCaraOCRB
                     End If
                 Else
 
@@ -430,7 +430,7 @@ Friend Class NombresPropios_TomaDecisiones
             End If
 
         Next
-        confianza = Int(confianza / numeronombres)
+        If numeronombres > 0 Then confianza = Int(confianza / numeronombres)
         stempNomCompuesto = NombreModificado.Trim()
         Return confianza
     End Function
@@ -501,7 +501,7 @@ Friend Class NombresPropios_TomaDecisiones
 
                 End If
             Next
-            NombreUnoConfianza = Int(confianza / numerosC)
+            NombreUnoConfianza = Int(confianza / (numerosC + 1))
             NombreUno = salida.Trim()
         Else
             ' OCRB has more words. Ties go to OCRB, and its extra words are always appended.
@@ -519,7 +519,7 @@ Friend Class NombresPropios_TomaDecisiones
                     confianza += NombreCompuestoDivididoConfianza(i)
                 End If
             Next
-            NombreUnoConfianza = Int(confianza / numerosB)
+            NombreUnoConfianza = Int(confianza / (numerosB + 1))
             NombreUno = salida.Trim()
         End If
 
