@@ -83,12 +83,18 @@ Friend Class ObtenerPermisoConducirA
 
             ' The codes and the EsNuevo and EsExtranjero flags set by this pass decide everything
             ' that follows.
-            ProcesarPrimeroSegmentado()
+            Dim ResPrimeraPasada As Resultado = ProcesarPrimeroSegmentado()
+            If ResObtenerAnverso.Codigo = EResultado.Correcto Then
+                ResObtenerAnverso = ResPrimeraPasada
+            End If
 
             oGdPictureImaging.ReleaseGdPictureImage(imageid3)
+            imageid3 = 0
 
             If ResObtenerAnverso.Codigo <> EResultado.Correcto Then
-                oGdPictureImaging.ReleaseGdPictureImage(ImagenCompletaBinarizada)
+                If ImagenCompletaBinarizada <> ImageOriginalColor Then
+                    oGdPictureImaging.ReleaseGdPictureImage(ImagenCompletaBinarizada)
+                End If
                 Return ResObtenerAnverso
             End If
 
@@ -112,19 +118,19 @@ Friend Class ObtenerPermisoConducirA
                 Select Case intCorregirDocTipoCorrecion
                     Case 1
                         ValorContraste = 30
-                        ProcesarSegundoSoloNumero()
+                        ResObtenerAnverso = ProcesarSegundoSoloNumero()
                     Case 2
                         ValorContraste = 10
-                        ProcesarSegundoSoloDatos()
+                        ResObtenerAnverso = ProcesarSegundoSoloDatos()
                     Case 3
                         ValorContraste = 10
-                        ProcesarSegundoDatosNumero()
+                        ResObtenerAnverso = ProcesarSegundoDatosNumero()
                     Case 5
                         ValorContraste = 10
-                        ProcesarSegundoDatosNumero()
+                        ResObtenerAnverso = ProcesarSegundoDatosNumero()
                     Case 6
                         ValorContraste = 10
-                        ProcesarSegundoDatosNumero()
+                        ResObtenerAnverso = ProcesarSegundoDatosNumero()
                 End Select
 
                 If ResObtenerAnverso.Codigo <> EResultado.Correcto Then
@@ -158,7 +164,7 @@ Friend Class ObtenerPermisoConducirA
                             Return ResObtenerAnverso
                         End If
                     Else
-                        Return ResObtenerAnverso
+                        Exit Try
                     End If
                     ValidarSegundos_DatosICAO()
                     If intCorregirDocTipoCorrecion > 0 Then
@@ -170,7 +176,7 @@ Friend Class ObtenerPermisoConducirA
                             Return ResObtenerAnverso
                         End If
                     Else
-                        Return ResObtenerAnverso
+                        Exit Try
                     End If
                     ValidarSegundos_DatosICAO()
                     If intCorregirDocTipoCorrecion > 0 Then
@@ -182,7 +188,7 @@ Friend Class ObtenerPermisoConducirA
                             Return ResObtenerAnverso
                         End If
                     Else
-                        Return ResObtenerAnverso
+                        Exit Try
                     End If
                     ValidarSegundos_DatosICAO()
                     If intCorregirDocTipoCorrecion > 0 Then
@@ -194,7 +200,7 @@ Friend Class ObtenerPermisoConducirA
                             Return ResObtenerAnverso
                         End If
                     Else
-                        Return ResObtenerAnverso
+                        Exit Try
                     End If
 
                     ValidarSegundos_DatosICAO()
@@ -207,11 +213,11 @@ Friend Class ObtenerPermisoConducirA
                             Return ResObtenerAnverso
                         End If
                     Else
-                        Return ResObtenerAnverso
+                        Exit Try
                     End If
 
                 Else
-                    Return ResObtenerAnverso
+                    Exit Try
                 End If
             End If
 
@@ -234,13 +240,17 @@ Friend Class ObtenerPermisoConducirA
             End If
 
         Catch ex As Exception
-
+            ResObtenerAnverso.Codigo = EResultado.General
+            ResObtenerAnverso.Texto = ex.Message
         End Try
 
-        ' Any exception from the passes lands here with ResObtenerAnverso as last assigned. The
-        ' ROI and both working images are released on every path that reaches this point.
+        ' Any exception from the passes lands here with ResObtenerAnverso set to General and the
+        ' exception message. The ROI and both working images are released on every path that
+        ' reaches this point.
         oGdPictureImaging.ResetROI()
-        oGdPictureImaging.ReleaseGdPictureImage(ImagenCompletaBinarizada)
+        If ImagenCompletaBinarizada <> ImageOriginalColor Then
+            oGdPictureImaging.ReleaseGdPictureImage(ImagenCompletaBinarizada)
+        End If
         oGdPictureImaging.ReleaseGdPictureImage(imageid3)
         Return ResObtenerAnverso
 
@@ -1276,19 +1286,19 @@ salta:
             Select Case intCorregirDocTipoCorrecion
                 Case 1
                     ValorContraste = 10
-                    ProcesarSegundoSoloNumeroNuevo()
+                    ResDevuelto = ProcesarSegundoSoloNumeroNuevo()
                 Case 2
                     ValorContraste = 10
-                    ProcesarSegundoSoloDatos_Nuevo()
+                    ResDevuelto = ProcesarSegundoSoloDatos_Nuevo()
                 Case 3
                     ValorContraste = 10
-                    ProcesarSegundoDatosNumeroNuevo()
+                    ResDevuelto = ProcesarSegundoDatosNumeroNuevo()
                 Case 5
                     ValorContraste = 10
-                    ProcesarSegundoDatosNumeroNuevo()
+                    ResDevuelto = ProcesarSegundoDatosNumeroNuevo()
                 Case 6
                     ValorContraste = 10
-                    ProcesarSegundoDatosNumeroNuevo()
+                    ResDevuelto = ProcesarSegundoDatosNumeroNuevo()
             End Select
 
             If ResDevuelto.Codigo <> EResultado.Correcto Then
@@ -1305,19 +1315,19 @@ salta:
                 If ResDocIdentidad.ProvinciaNacimiento = "FRANCIA" Then 'si es verde
                     ValorContraste = 0
                     ValorBrillo = 120
-                    ProcesarSegundoSoloDatos_Nuevo()
+                    ResDevuelto = ProcesarSegundoSoloDatos_Nuevo()
 
                 Else
                     Select Case intCorregirDocTipoCorrecion
                         Case 1
                             ValorContraste = 40
-                            ProcesarSegundoSoloNumeroNuevo()
+                            ResDevuelto = ProcesarSegundoSoloNumeroNuevo()
                         Case 2
                             ValorContraste = 40
-                            ProcesarSegundoSoloDatos_Nuevo()
+                            ResDevuelto = ProcesarSegundoSoloDatos_Nuevo()
                         Case Else ' 3, 5, 6
                             ValorContraste = 40
-                            ProcesarSegundoDatosNumeroNuevo()
+                            ResDevuelto = ProcesarSegundoDatosNumeroNuevo()
                     End Select
                 End If
 
@@ -1333,16 +1343,16 @@ salta:
                     If ResDocIdentidad.ProvinciaNacimiento = "FRANCIA" Then 'si es verde
                         ValorContraste = 0
                         ValorBrillo = 180
-                        ProcesarSegundoSoloDatos_Nuevo()
+                        ResDevuelto = ProcesarSegundoSoloDatos_Nuevo()
 
                     ElseIf ResDocIdentidad.ProvinciaNacimiento = "ITALIA" Then 'si es verde
                         ValorContraste = 80
                         ValorBrillo = 0
 
-                        ProcesarSegundoSoloDatos_Nuevo()
+                        ResDevuelto = ProcesarSegundoSoloDatos_Nuevo()
                     Else
                         ValorContraste = 55
-                        ProcesarSegundoDatosNumeroNuevo()
+                        ResDevuelto = ProcesarSegundoDatosNumeroNuevo()
 
                     End If
 
@@ -1359,15 +1369,15 @@ salta:
                         If ResDocIdentidad.ProvinciaNacimiento = "FRANCIA" Then 'si es verde
                             ValorContraste = 0
                             ValorBrillo = 10
-                            ProcesarSegundoSoloDatos_Nuevo()
+                            ResDevuelto = ProcesarSegundoSoloDatos_Nuevo()
                         ElseIf ResDocIdentidad.ProvinciaNacimiento = "ITALIA" Then 'si es verde
                             ValorContraste = 120 'si es verde
                             ValorBrillo = 0
-                            ProcesarSegundoSoloDatos_Nuevo()
+                            ResDevuelto = ProcesarSegundoSoloDatos_Nuevo()
                         Else
 
                             ValorContraste = -10
-                            ProcesarSegundoDatosNumeroNuevo()
+                            ResDevuelto = ProcesarSegundoDatosNumeroNuevo()
                         End If
 
                         If ResDevuelto.Codigo <> EResultado.Correcto Then
@@ -1382,16 +1392,16 @@ salta:
                             If ResDocIdentidad.ProvinciaNacimiento = "FRANCIA" Then 'si es verde
                                 ValorContraste = 0
                                 ValorBrillo = 55
-                                ProcesarSegundoSoloDatos_Nuevo()
+                                ResDevuelto = ProcesarSegundoSoloDatos_Nuevo()
 
                             ElseIf ResDocIdentidad.ProvinciaNacimiento = "ITALIA" Then 'si es verde
                                 ValorContraste = 0
                                 ValorBrillo = 0
-                                ProcesarSegundoSoloDatos_Nuevo()
+                                ResDevuelto = ProcesarSegundoSoloDatos_Nuevo()
 
                             Else
                                 ValorContraste = -55
-                                ProcesarSegundoDatosNumeroNuevo()
+                                ResDevuelto = ProcesarSegundoDatosNumeroNuevo()
                             End If
 
                             If ResDevuelto.Codigo <> EResultado.Correcto Then
