@@ -56,14 +56,15 @@ Friend Class Obtener_NIEVerde_CaraA
             ' the whole original image is used instead, marked by EsCompleta.
             If res.Codigo Then
                 oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
-                ImageRecortadaAreaICAO_O_Completa = ImageOriginalColor
+                ImageRecortadaAreaICAO_O_Completa = oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
                 EsCompleta = True
 
             End If
 
             '-- Comprobamos si existen los datos como están puestos
-            ProcesarPrimeroSegmentado()
+            res = ProcesarPrimeroSegmentado()
             oGdPictureImaging.ReleaseGdPictureImage(imageid3)
+            imageid3 = 0
 
             If res.Codigo Then
                 '- Si han pasado el lavado de cara, liberamos imagenes y salimos
@@ -101,7 +102,8 @@ Friend Class Obtener_NIEVerde_CaraA
             End Select
 
         Catch ex As Exception
-
+            res.Codigo = EResultado.ErrorOCR
+            res.Texto = ex.Message
         End Try
 
         'Ponemos el ROI como antes para que no afecte a la otra lectura
@@ -110,7 +112,8 @@ Friend Class Obtener_NIEVerde_CaraA
         oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
 
         ' Releases the clone made by the second pass, if there was one.
-        oGdPictureImaging.ReleaseGdPictureImage(imageid3)
+        If imageid3 <> 0 Then oGdPictureImaging.ReleaseGdPictureImage(imageid3)
+        imageid3 = 0
 
         Return res
     End Function
