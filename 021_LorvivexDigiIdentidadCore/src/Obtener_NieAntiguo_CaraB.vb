@@ -58,15 +58,16 @@ Friend Class Obtener_NieAntiguo_CaraB
 				' When the crop fails, the whole side B image is read instead. EsCompleta makes
 				' every later pass use HacerOcrCompleto, whose character set also allows "(" and
 				' ")".
-				ImageRecortadaAreaICAO_O_Completa = ImageOriginalColor
+				ImageRecortadaAreaICAO_O_Completa = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
 				EsCompleta = True
 			End If
 
 			'Haces proceso y validaciones de la primera segmentada
-			ProcesarPrimeroSegmentado()
+			resParcial = ProcesarPrimeroSegmentado()
 
 			'Liberar objetos
 			ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(imageid3)
+			imageid3 = 0
 			'Probar si el proceso de la primera segmentada ha dado resultados válidos
 			If resParcial.Codigo <> EResultado.Correcto Then
 				ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
@@ -107,7 +108,7 @@ Friend Class Obtener_NieAntiguo_CaraB
 					'				Primer		Comprobar si hay más información  
 					'									Grabar la más importante
 					ValorContraste = 10
-					ProcesarSegundoICAO()
+					resParcial = ProcesarSegundoICAO()
 
 				' Setting EsCompleta here is never undone, so the contrast 40 and 150 passes below
 				' also run full OCR.
@@ -115,12 +116,12 @@ Friend Class Obtener_NieAntiguo_CaraB
 					' Segunda pasada primera imagen con OCR completa y la misma información
 					EsCompleta = True
 					ValorContraste = 10
-					ProcesarSegundoICAO()
+					resParcial = ProcesarSegundoICAO()
 
 				Case 6
 					' Tercera pasada primera imagen con OCR completa y la misma información
 					ValorContraste = 180
-					ProcesarSegundoICAO()
+					resParcial = ProcesarSegundoICAO()
 
 			End Select
 
@@ -140,7 +141,7 @@ Friend Class Obtener_NieAntiguo_CaraB
 			If intCorregirDocTipoCorrecion > 0 Then
 				' Segunda pasada segunda imagen
 				ValorContraste = 40
-				ProcesarSegundoICAO()
+				resParcial = ProcesarSegundoICAO()
 				If resParcial.Codigo <> EResultado.Correcto Then
 					ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
 					ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(imageid3)
@@ -157,7 +158,8 @@ Friend Class Obtener_NieAntiguo_CaraB
 			End If
 
 		Catch ex As Exception
-
+			resParcial.Codigo = EResultado.ErrorOCR
+			resParcial.Texto = ex.Message
 		End Try
 		' This cleanup also runs after an exception, because the Catch block swallows it. The ROI
 		' is reset so later GdPicture calls work on the whole image.
@@ -429,6 +431,7 @@ Friend Class Obtener_NieAntiguo_CaraB
 		resBinarizarSegundoICAO.Codigo = EResultado.Correcto
 
 		'Clonar imagen, Contraste y Desjuegar
+		If imageid3 <> 0 Then ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(imageid3)
 		imageid3 = ModComponenteGdPicture.oGdPictureImaging.CreateClonedGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
 		If ModComponenteGdPicture.oGdPictureImaging.GetStat <> GdPictureStatus.OK Then
 			resBinarizarSegundoICAO.Codigo = EResultado.ErrorImagen
