@@ -131,10 +131,12 @@ Friend Class Obtener_eDNI30_CaraB
                     oGdPictureImaging.ReleaseGdPictureImage(imageid3)
                     Return res_func
                 End If
-                ' From here both fields hold the same image id. The segmenter reruns on the
+                ' From here the image id moves from imageid3 to ImageBinarizadaPrimerPuntoCorte. The segmenter reruns on the
                 ' whole-image contrast-20 binarization left in imageid3 by
                 ' ProcesarSegundoDatos_e_ICAO_SinSegmentar instead of on the first cut.
+                oGdPictureImaging.ReleaseGdPictureImage(ImageBinarizadaPrimerPuntoCorte)
                 ImageBinarizadaPrimerPuntoCorte = imageid3
+                imageid3 = 0
                 segmentador.PunteroAImagen = ImageBinarizadaPrimerPuntoCorte
                 res = segmentador.Segmentar
                 ' A zone found above y = 300 is still not trusted and goes to correction 4.
@@ -198,7 +200,7 @@ Friend Class Obtener_eDNI30_CaraB
                 If ResDocIdentidad.DomicilioConfianza < 100 Then
                     UltimaDireccion = True
                     intCorregirDocTipoCorrecion = 2
-                    res_func = ProcesarDireccion(False)
+                    res_func = ProcesarDireccion(True)
                 End If
                 oGdPictureImaging.ReleaseGdPictureImage(imageid3)
                 oGdPictureImaging.ReleaseGdPictureImage(ImageBinarizadaPrimerPuntoCorte)
@@ -373,11 +375,13 @@ Friend Class Obtener_eDNI30_CaraB
             End If
 
         Catch ex As Exception
-
+            res_func = New Resultado
+            res_func.Codigo = EResultado.ErrorOCR
+            res_func.Texto = ex.Message
         End Try
-        ' Reached both after normal completion and after a swallowed exception. In the second case
-        ' res_func holds the last value assigned before the throw. The ROI lives on
-        ' oGdPictureImaging, so it is reset to keep it from restricting the next GdPicture call.
+        ' Reached both after normal completion and after a caught exception, which is reported as
+        ' ErrorOCR with its message. The ROI lives on oGdPictureImaging, so it is reset to keep it
+        ' from restricting the next GdPicture call.
         oGdPictureImaging.ResetROI()
         oGdPictureImaging.ReleaseGdPictureImage(ImageBinarizadaPrimerPuntoCorte)
         oGdPictureImaging.ReleaseGdPictureImage(imageid3)
@@ -1404,6 +1408,7 @@ Friend Class Obtener_eDNI30_CaraB
     Private Function BinarizarTerceroNulos_e_ICAO() As Resultado
         Dim resBin As New Resultado
         resBin.Codigo = EResultado.Correcto
+        oGdPictureImaging.ReleaseGdPictureImage(imageid3)
         imageid3 = oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
         If oGdPictureImaging.GetStat <> GdPicture9.GdPictureStatus.OK Then
             resBin.Codigo = EResultado.ErrorImagen
@@ -1626,7 +1631,7 @@ Friend Class Obtener_eDNI30_CaraB
         oGdPictureImaging.SetROI(0, 0, oGdPictureImaging.GetWidth(imageid3), res(0).Top)
         If glProcesarArchivosdeMovil Then
             oGdPictureImaging.SetContrast(imageid3, 10)
-            oGdPictureImaging.FxBlackNWhite(ImageBinarizadaPrimerPuntoCorte, BitonalReduction.BitonalReductionAutomatic)
+            oGdPictureImaging.FxBlackNWhite(imageid3, BitonalReduction.BitonalReductionAutomatic)
         Else
             oGdPictureImaging.SetContrast(imageid3, 10)
             oGdPictureImaging.FxBlackNWhite(imageid3, BitonalReduction.BitonalReductionAutomatic)
