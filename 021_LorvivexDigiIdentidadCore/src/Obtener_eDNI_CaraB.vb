@@ -41,7 +41,7 @@ Friend Class Obtener_eDNI_CaraB
         ' keep whatever the previous call on this instance left.
         intCorregirDocTipoCorrecion = 0
 
-        ' Any exception is caught and dropped below. Resultado keeps its last value and the final
+        ' Any exception is caught below and reported as ErrorOCR with its message. The final
         ' release still runs.
         Try
             ImageOriginalColor = ImageIDCaraB
@@ -86,10 +86,12 @@ Friend Class Obtener_eDNI_CaraB
                     Return Resultado
                 End If
 
-                ' From here ImageBinarizadaPrimerPuntoCorte and imageid3 hold the same handle.
+                ' From here ImageBinarizadaPrimerPuntoCorte alone holds the handle imageid3 held.
                 ' Segmentation now reruns on the whole-image binarization at contrast 80, not the
                 ' contrast 10 one.
+                oGdPictureImaging.ReleaseGdPictureImage(ImageBinarizadaPrimerPuntoCorte)
                 ImageBinarizadaPrimerPuntoCorte = imageid3
+                imageid3 = 0
                 segmentador.PunteroAImagen = ImageBinarizadaPrimerPuntoCorte
                 res = segmentador.Segmentar()
 
@@ -118,7 +120,8 @@ Friend Class Obtener_eDNI_CaraB
             End If
 
             'Probado
-            oGdPictureImaging.ReleaseGdPictureImage(imageid3)
+            If imageid3 <> 0 Then oGdPictureImaging.ReleaseGdPictureImage(imageid3)
+            imageid3 = 0
 
             If Resultado.Codigo <> EResultado.Correcto Then
                 oGdPictureImaging.ReleaseGdPictureImage(ImageBinarizadaPrimerPuntoCorte)
@@ -134,6 +137,7 @@ Friend Class Obtener_eDNI_CaraB
                 End If
 
                 oGdPictureImaging.ReleaseGdPictureImage(ImageBinarizadaPrimerPuntoCorte)
+                oGdPictureImaging.ReleaseGdPictureImage(imageid3)
                 Return Resultado
             ElseIf intCorregirDocTipoCorrecion = 11 Then
                 'Está todo volteado, devolver
@@ -183,6 +187,7 @@ Friend Class Obtener_eDNI_CaraB
                     ' data pass result reaches the check below.
                     TerceroIcaoOscuro = False
                     'Solo Datos
+                    If imageid3 <> 0 Then oGdPictureImaging.ReleaseGdPictureImage(imageid3)
                     Resultado = ProcesarSegundoDatos()
                 Case 9
                     ' Call discards the returned Resultado, so the check below sees the value
@@ -219,6 +224,7 @@ Friend Class Obtener_eDNI_CaraB
             ' it.
             If ResDocIdentidad.NumeroDocumentoConfianza < 90 Then
                 'Tercera iteracion
+                If imageid3 <> 0 Then oGdPictureImaging.ReleaseGdPictureImage(imageid3)
                 Call ProcesarTerceroNulos_e_ICAO()
                 DebugPrintDatos("eDNI Tercera Lectura")
             End If
@@ -229,6 +235,7 @@ Friend Class Obtener_eDNI_CaraB
                 ResDocIdentidad.LugarNacimientoConfianza = 50 AndAlso
                 ResDocIdentidad.ProvinciaNacimientoEsUnPais Then
                 'El lugar de nacimiento es una provincia o un País
+                If imageid3 <> 0 Then oGdPictureImaging.ReleaseGdPictureImage(imageid3)
                 Resultado = ProcesarLugarNacimiento()
             End If
 
@@ -251,14 +258,18 @@ Friend Class Obtener_eDNI_CaraB
                     AplicarSauviolaCanon = False
                 End If
 
+                If imageid3 <> 0 Then oGdPictureImaging.ReleaseGdPictureImage(imageid3)
                 Resultado = ProcesarSegundoDatos_e_ICAO()
 
             End If
 
         Catch ex As Exception
+            Resultado = New Resultado
+            Resultado.Codigo = EResultado.ErrorOCR
+            Resultado.Texto = ex.Message
         End Try
 
-        ' Reached at the end of normal flow or after a dropped exception. The ROI is state on the
+        ' Reached at the end of normal flow or after a caught exception. The ROI is state on the
         ' shared oGdPictureImaging, so it is cleared before returning.
         oGdPictureImaging.ResetROI()
         oGdPictureImaging.ReleaseGdPictureImage(ImageBinarizadaPrimerPuntoCorte)
@@ -541,6 +552,7 @@ Friend Class Obtener_eDNI_CaraB
             ElseIf String.IsNullOrEmpty(ResDocIdentidad.LugarNacimiento) AndAlso arrOCR.Length = 8 Then
                 'Localidad ya ha pasado de 90 www lekukoa ez da kalea paso a nacimiento
                 intCorregirDocTipoCorrecion = 9
+                Return Resultado
             ElseIf String.IsNullOrEmpty(ResDocIdentidad.LugarNacimiento) Then
                 intCorregirDocTipoCorrecion = 2
             ElseIf ResDocIdentidad.LugarNacimientoConfianza <= 50 AndAlso EsCadenaBasuraConocidaLocalidad(ResDocIdentidad.LugarNacimiento) Then
