@@ -10,7 +10,7 @@ Friend Class Obtener_ePermisoResidencia_CaraA
     'Imagenes que vamos a necesitar
     Dim ImageOriginalColor As Integer
     ''' <summary>
-    ''' Holds either the crop or, after a failed crop, the caller's original image.
+    ''' Holds either the crop or, after a failed crop, a copy of the caller's original image.
     ''' </summary>
     Dim ImageRecortadaAreaICAO_O_Completa As Integer
 
@@ -52,10 +52,11 @@ Friend Class Obtener_ePermisoResidencia_CaraA
 
             ' Data is read before the number. Both reads share the image fields, ValorContraste
             ' and EsCompleta. Neither read sets EsCompleta back to False, so a whole-image
-            ' fallback in the data read also applies to the number read. Only the number read's
-            ' result is returned.
-            Obtener_Datos_ePResidencia_CaraA = Obtener_Datos_ePResidencia_CaraA_Datos(ImageIDCaraA)
+            ' fallback in the data read also applies to the number read. The number read's
+            ' result is returned unless the data read did not end Correcto.
+            Dim ResultadoDatos As Resultado = Obtener_Datos_ePResidencia_CaraA_Datos(ImageIDCaraA)
             Obtener_Datos_ePResidencia_CaraA = Obtener_Datos_ePResidencia_CarA_Numero(ImageIDCaraA)
+            If ResultadoDatos.Codigo <> EResultado.Correcto Then Obtener_Datos_ePResidencia_CaraA = ResultadoDatos
 
         Catch ex As Exception
 
@@ -80,11 +81,12 @@ Friend Class Obtener_ePermisoResidencia_CaraA
             ImageOriginalColor = ImageIDCaraA
             Obtener_Datos_ePResidencia_CarA_Numero = ObtenerImagenAreaNumero()
 
-            ' When the crop fails, the whole original image is read instead, and EsCompleta
+            ' When the crop fails, a copy of the whole original image is read instead, and EsCompleta
             ' selects the full-document OCR.
             If Obtener_Datos_ePResidencia_CarA_Numero.Codigo <> EResultado.Correcto Then
                 oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
-                ImageRecortadaAreaICAO_O_Completa = ImageOriginalColor
+                ImageRecortadaAreaICAO_O_Completa = oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
+                If oGdPictureImaging.GetStat = GdPictureStatus.OK Then Obtener_Datos_ePResidencia_CarA_Numero.Codigo = EResultado.Correcto
                 EsCompleta = True
             End If
 
@@ -93,8 +95,8 @@ Friend Class Obtener_ePermisoResidencia_CaraA
             ' pass.
             oGdPictureImaging.ReleaseGdPictureImage(imageid3)
 
-            ' After that fallback the code is still ErrorImagen, so only the first pass runs on
-            ' the whole image.
+            ' If the fallback copy cannot be made, the code is still ErrorImagen, so the read
+            ' stops after the first pass.
             If Obtener_Datos_ePResidencia_CarA_Numero.Codigo <> EResultado.Correcto Then
                 oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
                 Exit Function
@@ -132,7 +134,8 @@ Friend Class Obtener_ePermisoResidencia_CaraA
                 Exit Function
             End If
         Catch ex As Exception
-
+            Obtener_Datos_ePResidencia_CarA_Numero.Codigo = EResultado.ErrorOCR
+            Obtener_Datos_ePResidencia_CarA_Numero.Texto = ex.Message
         End Try
 
         ' Clears any ROI left by the filters before the images are released.
@@ -468,7 +471,8 @@ Friend Class Obtener_ePermisoResidencia_CaraA
 
             If Obtener_Datos_ePResidencia_CaraA_Datos.Codigo <> EResultado.Correcto Then
                 oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
-                ImageRecortadaAreaICAO_O_Completa = ImageOriginalColor
+                ImageRecortadaAreaICAO_O_Completa = oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
+                If oGdPictureImaging.GetStat = GdPictureStatus.OK Then Obtener_Datos_ePResidencia_CaraA_Datos.Codigo = EResultado.Correcto
                 EsCompleta = True
             End If
 
@@ -538,6 +542,7 @@ Friend Class Obtener_ePermisoResidencia_CaraA
             ' pass with brightness 80 while the expiry date is empty or under 75. Its merge may
             ' replace fields already taken from the earlier retry.
             If String.IsNullOrEmpty(ResDocIdentidad.FechaCaducidad) OrElse ResDocIdentidad.FechaCaducidadConfianza < 75 Then
+                oGdPictureImaging.ReleaseGdPictureImage(imageid3)
                 ValorContraste = 1
                 ProcesarSegundoDatos()
             End If
@@ -549,7 +554,8 @@ Friend Class Obtener_ePermisoResidencia_CaraA
 
 
         Catch ex As Exception
-
+            Obtener_Datos_ePResidencia_CaraA_Datos.Codigo = EResultado.ErrorOCR
+            Obtener_Datos_ePResidencia_CaraA_Datos.Texto = ex.Message
         End Try
 
         oGdPictureImaging.ResetROI()
@@ -675,9 +681,8 @@ Friend Class Obtener_ePermisoResidencia_CaraA
         Validar_Datos.Codigo = EResultado.Correcto
         ' Later checks overwrite earlier ones, so the retry reason ranks birth date (2) over names
         ' (5) over fewer than 4 lines (4) over expiry date (3). Characters 6 and 7 of the expiry
-        ' date must read "20". A non-empty date shorter than 8 characters makes Substring throw,
-        ' which ends the data pass in the outer Catch.
-        If String.IsNullOrEmpty(ResDocIdentidad.FechaCaducidad) OrElse ResDocIdentidad.FechaCaducidadConfianza < 75 OrElse ResDocIdentidad.FechaCaducidad.Substring(6, 2) <> "20" Then
+        ' date must read "20". A non-empty date shorter than 8 characters also sets 3.
+        If String.IsNullOrEmpty(ResDocIdentidad.FechaCaducidad) OrElse ResDocIdentidad.FechaCaducidadConfianza < 75 OrElse ResDocIdentidad.FechaCaducidad.Length < 8 OrElse ResDocIdentidad.FechaCaducidad.Substring(6, 2) <> "20" Then
             intCorregirDocTipoCorrecion = 3
 
         End If
