@@ -95,13 +95,14 @@ Friend Class Obtener_ePermisoResidencia_CaraB
                 ' Cropping failed, so later passes work on the whole input image with the full
                 ' read.
                 oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
-                ImageRecortadaAreaICAO_O_Completa = ImageOriginalColor
+                ImageRecortadaAreaICAO_O_Completa = oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
                 EsCompleta = True
             End If
-            ProcesarPrimeroSegmentado()
+            res = ProcesarPrimeroSegmentado()
             ' The first working image is released here; every retry pass clones a new one from the
             ' crop.
             oGdPictureImaging.ReleaseGdPictureImage(imageid3)
+            imageid3 = 0
             If res.Codigo <> EResultado.Correcto Then
                 oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
                 Return res
@@ -351,6 +352,7 @@ Friend Class Obtener_ePermisoResidencia_CaraB
     Private Function BinarizarSegundoICAO() As Resultado
         Dim res As New Resultado
         res.Codigo = EResultado.Correcto
+        If imageid3 <> 0 Then oGdPictureImaging.ReleaseGdPictureImage(imageid3)
         imageid3 = oGdPictureImaging.CreateClonedGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
         If oGdPictureImaging.GetStat <> GdPictureStatus.OK Then
             res.Codigo = EResultado.ErrorImagen
@@ -562,11 +564,12 @@ Friend Class Obtener_ePermisoResidencia_CaraB
             res = ObtenerImagenAreaDatos()
             If res.Codigo <> EResultado.Correcto Then
                 oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
-                ImageRecortadaAreaICAO_O_Completa = ImageOriginalColor
+                ImageRecortadaAreaICAO_O_Completa = oGdPictureImaging.CreateClonedGdPictureImage(ImageOriginalColor)
                 EsCompleta = True
             End If
-            ProcesarPrimeroDatos()
+            res = ProcesarPrimeroDatos()
             oGdPictureImaging.ReleaseGdPictureImage(imageid3)
+            imageid3 = 0
             If res.Codigo <> EResultado.Correcto Then
                 oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
                 Return res
@@ -661,7 +664,8 @@ Friend Class Obtener_ePermisoResidencia_CaraB
             End If
 
         Catch ex As Exception
-
+            res.Codigo = EResultado.ErrorOCR
+            res.Texto = ex.Message
         End Try
         oGdPictureImaging.ResetROI()
         oGdPictureImaging.ReleaseGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
@@ -847,6 +851,7 @@ Friend Class Obtener_ePermisoResidencia_CaraB
         Dim res As New Resultado
         res.Codigo = EResultado.Correcto
 
+        If imageid3 <> 0 Then oGdPictureImaging.ReleaseGdPictureImage(imageid3)
         imageid3 = oGdPictureImaging.CreateClonedGdPictureImage(ImageRecortadaAreaICAO_O_Completa)
         If oGdPictureImaging.GetStat <> GdPictureStatus.OK Then
             res.Codigo = EResultado.ErrorImagen
@@ -976,9 +981,9 @@ Friend Class Obtener_ePermisoResidencia_CaraB
             ResDocIdentidad.DomicilioConfianza = SegundoDocIdentidad.DomicilioConfianza
         End If
         ' When the current address ends with the side A country code, the second read replaces it
-        ' whatever the confidences. This needs both addresses and the second read's
+        ' whatever the confidences. This needs both addresses and both reads'
         ' CodigoPaisCaraA to be non-empty.
-        If Not String.IsNullOrEmpty(ResDocIdentidad.Domicilio) AndAlso Not String.IsNullOrEmpty(SegundoDocIdentidad.Domicilio) AndAlso Not String.IsNullOrEmpty(SegundoDocIdentidad.CodigoPaisCaraA) AndAlso ResDocIdentidad.Domicilio.EndsWith(ResDocIdentidad.CodigoPaisCaraA) Then
+        If Not String.IsNullOrEmpty(ResDocIdentidad.Domicilio) AndAlso Not String.IsNullOrEmpty(SegundoDocIdentidad.Domicilio) AndAlso Not String.IsNullOrEmpty(SegundoDocIdentidad.CodigoPaisCaraA) AndAlso Not String.IsNullOrEmpty(ResDocIdentidad.CodigoPaisCaraA) AndAlso ResDocIdentidad.Domicilio.EndsWith(ResDocIdentidad.CodigoPaisCaraA) Then
             ResDocIdentidad.Domicilio = SegundoDocIdentidad.Domicilio
             ResDocIdentidad.DomicilioConfianza = SegundoDocIdentidad.DomicilioConfianza
         End If
