@@ -307,6 +307,7 @@ Public Module ModProcesarDocumentos
                             ' ProcesoCompletado and adds its documents straight to
                             ' gDocumentosProcesados. No BackgroundWorker is passed, so it reports
                             ' no progress of its own.
+                            Dim CuentaPrevia As Integer = gDocumentosProcesados.Count
                             resultadoGeneral = ProcesarMemoriaDesdeEscaner(gDocumentosProcesados, objObmezaDividirImagen.ArrayImagenes, RutaImg, Nothing)
                             oGdPictureImaging.ReleaseGdPictureImage(ImagenCaraA)
                             ' The source sheet is deleted once its pieces have been read. The
@@ -323,9 +324,9 @@ Public Module ModProcesarDocumentos
                                 oGdPictureImaging.ReleaseGdPictureImage(ImagenCaraB)
                                 Kill(DocIdentidad.RutaImagenReverso)
                             End If
-                            ' ElementoProcesado below reports the first entry of
+                            ' ElementoProcesado below reports the first entry this split added to
                             ' gDocumentosProcesados, read back through CType.
-                            DocIdentidad = CType(gDocumentosProcesados.Item(0), obmezaDocumentoIdentidad)
+                            If gDocumentosProcesados.Count > CuentaPrevia Then DocIdentidad = CType(gDocumentosProcesados.Item(CuentaPrevia), obmezaDocumentoIdentidad)
                         End If
 
                         If Not sBackWorker Is Nothing AndAlso sBackWorker.WorkerReportsProgress = True Then

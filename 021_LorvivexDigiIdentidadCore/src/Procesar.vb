@@ -320,8 +320,8 @@ Public Class Procesar
 
 
         Catch ex As Exception
-            ' The code keeps whatever value was last assigned: General, or the code from a step
-            ' that finished before the exception.
+            ' An exception always returns General, whatever code an earlier step assigned.
+            Resultado.Codigo = EResultado.General
             Resultado.Texto = ex.Message
             SimpleLog.Log(ex.ToString)
         End Try
@@ -454,6 +454,7 @@ Public Class Procesar
             If oGdPictureImaging.GetStat <> GdPictureStatus.OK Then
                 Resultado.Codigo = EResultado.ErrorImagen
                 Resultado.Texto = oGdPictureImaging.GetStat.ToString
+                oGdPictureImaging.ReleaseGdPictureImage(IDImagenCaraA)
                 Return Resultado
             End If
         End If
@@ -463,6 +464,9 @@ Public Class Procesar
         ' stores.
         AsignarVariablesGlobalesComunesArchivoStream(IDImagenCaraA)
 
+        ' The module field carries this call's front, so a callee that replaces the handle (a
+        ' rotation saved under a new name) leaves the new one there to be released below.
+        ModComponenteGdPicture.ImagenCaraA = IDImagenCaraA
 
         Dim resultProceso As IResultado
 
@@ -475,8 +479,8 @@ Public Class Procesar
         End If
 
         oGdPictureImaging.ReleaseGdPictureImage(ImagenCaraA)
-        If ImagenCaraB <> -1 Then
-            oGdPictureImaging.ReleaseGdPictureImage(ImagenCaraB)
+        If IDImagenCaraB <> -1 Then
+            oGdPictureImaging.ReleaseGdPictureImage(IDImagenCaraB)
         End If
 
 
@@ -529,15 +533,18 @@ Public Class Procesar
         If Not IsNothing(CaraB_Stream) Then
             IDImagenCaraB = oGdPictureImaging.CreateGdPictureImageFromStream(CaraB_Stream)
             If oGdPictureImaging.GetStat <> GdPictureStatus.OK Then
+                Dim estado As GdPictureStatus = oGdPictureImaging.GetStat
+                oGdPictureImaging.ReleaseGdPictureImage(IDImagenCaraA)
                 Return New Resultado() With {
                    .Codigo = EResultado.ErrorImagen,
-                   .Texto = oGdPictureImaging.GetStat.ToString
+                   .Texto = estado.ToString
                }
             End If
         End If
 
 
         AsignarVariablesGlobalesComunesArchivoStream(IDImagenCaraA)
+        ModComponenteGdPicture.ImagenCaraA = IDImagenCaraA
 
         Dim resultadoProceso As IResultado = Nothing
         If EscanerObtenerVariosDocumentos = True Then
@@ -547,8 +554,8 @@ Public Class Procesar
         End If
 
         oGdPictureImaging.ReleaseGdPictureImage(ImagenCaraA)
-        If ImagenCaraB <> -1 Then
-            oGdPictureImaging.ReleaseGdPictureImage(ImagenCaraB)
+        If IDImagenCaraB <> -1 Then
+            oGdPictureImaging.ReleaseGdPictureImage(IDImagenCaraB)
         End If
 
 
@@ -672,11 +679,7 @@ Public Class Procesar
                     Dim nuevoGrado As Integer = (DocumentoProcesado.RotacionCaraA + 90) Mod 360
                     DocumentoProcesado.RotacionCaraA = nuevoGrado
 
-                    ' sumAly is an Integer. If the module fields hold fractions, the new width is
-                    ' rounded to whole centimetres while the new height keeps its decimals, so
-                    ' 12.7 becomes 13 and 12.5 becomes 12 (banker's rounding). The size tests that
-                    ' follow see those rounded values.
-                    Dim sumAly As Integer = dAltoCentimetros
+                    Dim sumAly As Double = dAltoCentimetros
                     dAltoCentimetros = dAnchoCentimetros
                     dAnchoCentimetros = sumAly
                     DocumentoProcesado.TipoDeDocumento = obmezaTipoDocumento.Pasaporte
@@ -738,7 +741,7 @@ tratarNoPasaporte:
                             Dim nuevoGrado As Integer = (DocumentoProcesado.RotacionCaraA + 90) Mod 360
                             DocumentoProcesado.RotacionCaraA = nuevoGrado
 
-                            Dim sumAly As Integer = dAltoCentimetros
+                            Dim sumAly As Double = dAltoCentimetros
                             dAltoCentimetros = dAnchoCentimetros
                             dAnchoCentimetros = sumAly
 
@@ -759,7 +762,7 @@ finProceso:
             'Hasta que no esté codificado esto y demostrado que no funciona, no se podrá pasar el pasaporte por la Vidente.
             If DocumentoProcesado.TipoDeDocumento = obmezaTipoDocumento.Pasaporte AndAlso dAnchoCentimetros < 12.4 AndAlso dAltoCentimetros < 10.3 Then
                 Dim resulDetec As New Resultado
-                resulDetec = DetectarTipoPatron(DocumentoProcesado, ImagenCaraA, ImagenCaraB)
+                resulDetec = DetectarTipoPatron(DocumentoProcesado, ImagenCaraA, If(IDImagenCaraB = -1, 0, IDImagenCaraB))
                 If resulDetec.Codigo > 0 OrElse DocumentoProcesado.TipoDeDocumento = obmezaTipoDocumento.Desconocido OrElse
                                                 (DocumentoProcesado.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDFranciaCaraA AndAlso
                                                  DocumentoProcesado.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDAlemaniaAntiguoCaraA AndAlso
@@ -783,7 +786,7 @@ finProceso:
                     ' forced type, or when two faces were expected but no back exists. Otherwise
                     ' the front is assumed to be DNICaraA.
                     If (ProcesarUnaSolaCara AndAlso ModProcesarDocumentos.glObtenerTipoDocEspecifico = obmezaTipoDocumento.Desconocido) OrElse
-                         (Not ProcesarUnaSolaCara AndAlso ImagenCaraB = -1) Then
+                         (Not ProcesarUnaSolaCara AndAlso IDImagenCaraB = -1) Then
 
                         Dim procesoDetectarAnvRev As New DetectarSiAnversoReversoCara()
                         Dim EsReverso As Boolean = False
@@ -878,7 +881,7 @@ finProceso:
                     Dim nuevoGrado As Integer = (DocumentoProcesado.RotacionCaraB + 270) Mod 360
                     DocumentoProcesado.RotacionCaraB = nuevoGrado
 
-                    Dim sumAly As Integer = dAltoCentimetros
+                    Dim sumAly As Double = dAltoCentimetros
                     dAltoCentimetros = dAnchoCentimetros
                     dAnchoCentimetros = sumAly
 
@@ -1031,6 +1034,7 @@ finProceso:
 
 
                     Dim RutaImagenCaraDocumento As String = DocumentoProcesado.RutaImagenAnverso
+                    Dim CuentaPrevia As Integer = DocumentosProcesados.Count
                     Resultado = ModProcesarDocumentos.ProcesarMemoriaDesdeEscaner(DocumentosProcesados, Proceso.ArrayImagenes, RutaArchivoSalvarArchivos, Nothing)
 
                     ' Source files are deleted only for file input. The back file is kept when the
@@ -1041,8 +1045,8 @@ finProceso:
                         If Not Proceso.RecortadoSoloUnPasaporte AndAlso Not DocumentoProcesado.RutaImagenReverso Is Nothing AndAlso Not String.IsNullOrEmpty(DocumentoProcesado.RutaImagenReverso) Then System.IO.File.Delete(DocumentoProcesado.RutaImagenReverso)
                     End If
 
-                    ' The first processed entry becomes the current document.
-                    DocumentoProcesado = DocumentosProcesados(0)
+                    ' The first entry added by this split becomes the current document.
+                    If DocumentosProcesados.Count > CuentaPrevia Then DocumentoProcesado = DocumentosProcesados(CuentaPrevia)
                 Else
                     ' When the split fails or returns no images, the sheet is returned unread,
                     ' carrying the split's result code.
@@ -1194,6 +1198,7 @@ finProceso:
             ModProcesarDocumentos.glObtenerVariosDocumentos = False
 
             ModComponenteGdPicture.ImagenCaraA = oGdPictureImaging.CreateGdPictureImageFromFile(DocumentoProcesado.RutaImagenAnverso)
+            ModComponenteGdPicture.ImagenCaraB = 0
 
 
             If oGdPictureImaging.GetStat <> GdPictureStatus.OK Then
@@ -1298,7 +1303,7 @@ finProceso:
                 Resultado = ModProcesarDocumentos.ProcesarArchivo(DocumentoProcesado, ModComponenteGdPicture.ImagenCaraA, 0)
 
                 ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(ModComponenteGdPicture.ImagenCaraA)
-                ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(ModComponenteGdPicture.ImagenCaraB)
+                If ModComponenteGdPicture.ImagenCaraB <> 0 Then ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(ModComponenteGdPicture.ImagenCaraB)
 
 
                 Return Resultado
@@ -1368,6 +1373,7 @@ finProceso:
             End If
 
         Catch ex As Exception
+            Resultado.Codigo = EResultado.General
             Resultado.Texto = ex.Message
         End Try
 
@@ -1443,11 +1449,13 @@ finProceso:
             If oGdPictureImaging.GetStat <> GdPictureStatus.OK Then
                 Resultado_.Codigo = EResultado.ErrorImagen
                 Resultado_.Texto = oGdPictureImaging.GetStat.ToString
+                oGdPictureImaging.ReleaseGdPictureImage(IDImagenCaraA)
                 Return Resultado_
             End If
         End If
 
         AsignarVariablesGlobalesComunesArchivoStream(IDImagenCaraA)
+        ModComponenteGdPicture.ImagenCaraA = IDImagenCaraA
         ' This must come after AsignarVariablesGlobalesComunesArchivoStream, because that call
         ' copies AlProcesarDetectarTipoDocumentNoLeerDoc into the same flag and would overwrite
         ' it. The flag stays True in the module after this returns, until another entry point
@@ -1478,8 +1486,8 @@ finProceso:
         End If
 
         oGdPictureImaging.ReleaseGdPictureImage(ImagenCaraA)
-        If ImagenCaraB <> -1 Then
-            oGdPictureImaging.ReleaseGdPictureImage(ImagenCaraB)
+        If IDImagenCaraB <> -1 Then
+            oGdPictureImaging.ReleaseGdPictureImage(IDImagenCaraB)
         End If
 
 
