@@ -2064,7 +2064,7 @@ Friend Class Class_ExtranjerosObtenerDatos
                 End If
 
                 ' Counted from the end, the birth date is the 6 characters ending three before the
-                ' last character. A 37-character line moves it one further left.
+                ' last character, and its check digit follows it. A 37-character line moves both one further left.
                 If STRCAD.Length = 37 Then
                     _DNI.FechaNacimientoOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(STRCAD.Length - 10, 6))
                 Else
@@ -2073,7 +2073,7 @@ Friend Class Class_ExtranjerosObtenerDatos
                 _DNI.FechaNacimientoOCRB = ModFuncionesCadenas.DarFormatoFeccha(_DNI.FechaNacimientoOCRB, True)
 
                 _DNI.SexoOCRB = ModFuncionesCadenas.ArreglarPosibleLetras(STRCAD.Substring(STRCAD.Length - 2, 1))
-                _DNI.digitoControl2FecNacOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(STRCAD.Length - 1, 1))
+                _DNI.digitoControl2FecNacOCRB = ModFuncionesCadenas.ArreglarPosibleNumero(STRCAD.Substring(STRCAD.Length - If(STRCAD.Length = 37, 4, 3), 1))
 
             Case "DEU" 'ALEMANIA
                 'El numero de documento son los 9 primeros y el digito de control es el decimo

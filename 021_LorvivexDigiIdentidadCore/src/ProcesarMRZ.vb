@@ -174,6 +174,8 @@ Public Class ProcesarMRZ
         ' Each call uses a fresh rebuilder, so its Linea1 to Linea3 start as Nothing. Only the
         ' lines a branch builds or loads end up in MRZReco.
         Dim ProcMRZ_Corregido As New ProcesarMRZRecostruir
+        ' Set by the branches that give DocId.MRZ its final value themselves.
+        Dim MRZAsignado As Boolean = False
 
         ' Cargamos los datos comunes
         With ProcMRZ_Corregido
@@ -196,6 +198,7 @@ Public Class ProcesarMRZ
                 Case Core.ntnTipoDocumento.DNIAntiguo
 
                     _DocId.MRZ = "Sin M.R.Z."
+                    MRZAsignado = True
 
                 ' Extranjeros
                 Case Core.ntnTipoDocumento.Extranjero
@@ -223,13 +226,16 @@ Public Class ProcesarMRZ
                 Case Else
 
                      _DocId.MRZ = _OCRLeidoMRZ
+                     MRZAsignado = True
 
             End Select
 
-            ' This runs after every branch, so MRZCorregido and DocId.MRZ always end as the
-            ' rebuilt text, whatever a branch assigned above.
+            ' This runs after every branch, so MRZCorregido always ends as the rebuilt text.
+            ' DocId.MRZ takes it too, except after the two branches above that assign their own.
             _MRZCorregido = .MRZReco
-            _DocId.MRZ = .MRZReco
+            If Not MRZAsignado Then
+                _DocId.MRZ = .MRZReco
+            End If
 
         End With
         
@@ -641,17 +647,16 @@ Public Class ProcesarMRZRecostruir
         ' date of birth(6)
         sCadena &= FormatearFecha(_DocID.FechaNacimiento)
 
+        ' check digit(1)
+        sCadena &= _DocID.digitoControl2FecNacOCRB
+
         ' sex(1)
         If _DocID.Sexo = ntnSexo.Femenino Then
-            ' Here the sex follows the birth date directly, and the birth-date check digit comes
-            ' after it.
+            ' Here the sex follows the birth-date check digit.
             sCadena &= "F"
         Else
             sCadena &= "M"
         End If
-
-        ' check digit(1)
-        sCadena &= _DocID.digitoControl2FecNacOCRB
 
         Linea2 = sCadena
 
