@@ -18,8 +18,8 @@ Friend Class ScanSnapDigitalizar
 
     ''' <summary>
     ''' Registers this application with the scanner service under a per-process profile path.
-    ''' Every exception is swallowed, so the caller gets no sign of whether registration
-    ''' happened.
+    ''' Any exception is logged, not passed on: the caller (the EscanerNombre setter of Config) has
+    ''' no way to report it and the user interface sets that property without a handler.
     ''' </summary>
     Friend Sub RegistrarAplicacionLlamante()
         Try
@@ -44,7 +44,7 @@ Friend Class ScanSnapDigitalizar
             ScanSnap_RegisterService.RegistrarAplicacionEnRegistro()
 
         Catch ex As Exception
-
+            SimpleLog.Log("Error al registrar la aplicación en ScanSnap: " & ex.Message, False)
         End Try
     End Sub
 
