@@ -27,19 +27,19 @@ Public Class ScanSnapSV600_Intercalador
         Select Case comandos.Count
 
             Case 1
-                sNuevaImagen = sRutaImagen & "_001.jpg"
+                sNuevaImagen = sRutaImagen & "001.jpg"
                 FileIO.FileSystem.MoveFile(comandos(0), sNuevaImagen)
             Case 2
-                sNuevaImagen = sRutaImagen & "_001.jpg"
+                sNuevaImagen = sRutaImagen & "001.jpg"
                 FileIO.FileSystem.MoveFile(comandos(0), sNuevaImagen)
-                sNuevaImagen = sRutaImagen & "_002.jpg"
+                sNuevaImagen = sRutaImagen & "002.jpg"
                 FileIO.FileSystem.MoveFile(comandos(1), sNuevaImagen)
             Case 3
-                sNuevaImagen = sRutaImagen & "_001.jpg"
+                sNuevaImagen = sRutaImagen & "001.jpg"
                 FileIO.FileSystem.MoveFile(comandos(0), sNuevaImagen)
-                sNuevaImagen = sRutaImagen & "_002.jpg"
+                sNuevaImagen = sRutaImagen & "002.jpg"
                 FileIO.FileSystem.MoveFile(comandos(1), sNuevaImagen)
-                sNuevaImagen = sRutaImagen & "_003.jpg"
+                sNuevaImagen = sRutaImagen & "003.jpg"
                 FileIO.FileSystem.MoveFile(comandos(2), sNuevaImagen)
             Case Else
                 Dim intCiclos As Double = 0
