@@ -81,7 +81,7 @@ Friend Class Segmentador_DNI_CaraB
         LimiteDerecho -= LimiteIzquierdo
 
         C1.Top = LimiteSuperior - 8
-        C1.Height = LimiteInferior - LimiteSuperior
+        C1.Height = LimiteInferior - C1.Top
         C1.Left = LimiteIzquierdo - 8
         C1.Width = LimiteDerecho
 

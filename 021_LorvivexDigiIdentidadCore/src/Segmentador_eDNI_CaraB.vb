@@ -86,7 +86,7 @@ Friend Class Segmentador_eDNI_CaraB
 
         'Aplicando correción de altura para recuperar las lineas curvilíneas del margen inferior
         LimiteInferior = CorreccionesAlLimiteInferior(LimiteInferior, C1.Left, C1.Width)
-        C1.Height = LimiteInferior - LimiteSuperior
+        C1.Height = LimiteInferior - C1.Top
 
         If C1.Width < 0 Or C1.Height < 0 Then
             C1.Top = 0
