@@ -43,6 +43,9 @@ Friend Class ntnDetectarCarasBlancoNegras
                 End If
                 Dim lWCount As Integer = oGdPictureImaging.CountColor(imageid4, Color.White)
                 Dim lExtract As Integer = oGdPictureImaging.GetHeight(imageid4) * oGdPictureImaging.GetWidth(imageid4)
+                If QuitarBordes Then
+                    lExtract = (oGdPictureImaging.GetHeight(imageid4) - 40) * (oGdPictureImaging.GetWidth(imageid4) - 10)
+                End If
                 ' Requires a strictly greater percentage. With 980,000 white pixels out of
                 ' 1,000,000 (98%) and a limit of 97, the side is blank.
                 If CType(lWCount * 100 / lExtract, Single) > IntPorcentajeVacio Then
