@@ -210,8 +210,8 @@ Friend Class ntnDividirImagen
                     Return resultado
                 End If
 
-                ArrayImagenesSiguienteImagen = oFiltros.ArrayImagenesRes
-                ReDim ArrayImagenes(ArrayImagenesTemporal.GetUpperBound(0) + ArrayImagenesSiguienteImagen.GetUpperBound(0))
+                ArrayImagenesSiguienteImagen = oRC.ArrayImagenes
+                ReDim ArrayImagenes(ArrayImagenesTemporal.GetUpperBound(0) + ArrayImagenesSiguienteImagen.GetUpperBound(0) + 1)
                 For i = 0 To ArrayImagenesTemporal.GetUpperBound(0)
                     ArrayImagenes(i + 1 * i) = ArrayImagenesTemporal(i)
                 Next
@@ -252,6 +252,8 @@ Friend Class ntnDividirImagen
                 If resultado.Codigo <> EResultado.Correcto OrElse oRC.ArrayImagenes Is Nothing Then
                     ReDim ArrayImagenes(0)
                     ArrayImagenes(0) = _ImageId_A
+                Else
+                    ArrayImagenes = oRC.ArrayImagenes
                 End If
                 Return resultado
             Else
@@ -269,10 +271,28 @@ Friend Class ntnDividirImagen
                 Dim bEsUnaImagenMultiDocumento As Boolean = oRC.ValidarZonasExtraidas(imageRestuls)
 
                 If _ImageId_B > 0 AndAlso bEsUnaImagenMultiDocumento Then
+                    ' As in ObtenerArrayImagenes_DividirArchivo, B's zones are validated and must
+                    ' pair one to one with A's before either side is cropped.
+                    oRC._ImageId = _ImageId_B
+                    oRC.ArrayImagenes = Nothing
+                    resultado = oRC.RecortarMultiDocumento_ObtenerInfoImagen(imageRestulsSig)
+                    If resultado.Codigo <> EResultado.Correcto OrElse Not oRC.ValidarZonasExtraidas(imageRestulsSig) OrElse imageRestuls.Count <> imageRestulsSig.Count Then
+                        Return New Resultado With {
+                                .Codigo = EResultado.ErrorImagen,
+                                .Texto = "NO se han podido encontrar las esquinas de las imágenes"
+                        }
+                    End If
+
+                    oRC._ImageId = _ImageId_A
+                    resultado = oRC.RecortarMultiDocumentoConEsquinas(imageRestuls)
                     ArrayImagenesTemporal = oRC.ArrayImagenes
+                    If resultado.Codigo <> EResultado.Correcto OrElse ArrayImagenesTemporal Is Nothing Then
+                        Return resultado
+                    End If
 
                     oRC._ImageId = _ImageId_B
                     oRC.ArrayImagenes = Nothing
+                    resultado = oRC.RecortarMultiDocumentoConEsquinas(imageRestulsSig)
                     If resultado.Codigo <> EResultado.Correcto Then
                         Return resultado
                     End If
@@ -281,8 +301,8 @@ Friend Class ntnDividirImagen
                         Return resultado
                     End If
 
-                    ArrayImagenesSiguienteImagen = oFiltros.ArrayImagenesRes
-                    ReDim ArrayImagenes(ArrayImagenesTemporal.GetUpperBound(0) + ArrayImagenesSiguienteImagen.GetUpperBound(0))
+                    ArrayImagenesSiguienteImagen = oRC.ArrayImagenes
+                    ReDim ArrayImagenes(ArrayImagenesTemporal.GetUpperBound(0) + ArrayImagenesSiguienteImagen.GetUpperBound(0) + 1)
                     For i = 0 To ArrayImagenesTemporal.GetUpperBound(0)
                         ArrayImagenes(i + 1 * i) = ArrayImagenesTemporal(i)
                     Next
@@ -295,7 +315,6 @@ Friend Class ntnDividirImagen
                     ArrayImagenes(0) = _ImageId_A
                 End If
             End If
-            ArrayImagenes = oRC.ArrayImagenes
         Catch ex As Exception
             resultado.Codigo = EResultado.General
             resultado.Texto = ex.Message
@@ -341,12 +360,12 @@ Friend Class ntnRotarImagen
 
         Dim sNombreArchivo As String = System.IO.Path.GetExtension(sRutaCompleta)
         oGdPictureImaging.Rotate(Me._ImageId, System.Drawing.RotateFlipType.Rotate180FlipNone)
-        ' Only the exact lower-case ".jpg" extension is saved as JPEG. Every other extension is
-        ' saved as TIFF.
-        If sNombreArchivo = ".jpg" Then
+        ' The ".jpg" and ".jpeg" extensions, in any letter case, are saved as JPEG. Every other
+        ' extension is saved as TIFF.
+        If String.Equals(sNombreArchivo, ".jpg", System.StringComparison.OrdinalIgnoreCase) OrElse String.Equals(sNombreArchivo, ".jpeg", System.StringComparison.OrdinalIgnoreCase) Then
             oGdPictureImaging.SaveAsJPEG(Me._ImageId, sRutaCompleta, 100)
             If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
-                Dim sNombreArchivoSalida As String = sRutaCompleta.Replace(".jpg", "_rotada.jpg")
+                Dim sNombreArchivoSalida As String = sRutaCompleta.Substring(0, sRutaCompleta.Length - sNombreArchivo.Length) & "_rotada" & sNombreArchivo
                 oGdPictureImaging.SaveAsJPEG(Me._ImageId, sNombreArchivoSalida, 100)
                 If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
                     resultado.Codigo = EResultado.ErrorImagen
