@@ -189,6 +189,7 @@ Friend Class ntnTwainIdentidad
                 MyResultado.Codigo = EResultado.RC_FAILURE
                 MyResultado.Texto = oGdPictureImaging.TwainGetLastResultCode.ToString
                 LiberarRecursosEscaner()
+                Return MyResultado
             End If
             ' The stored name is whatever source the dialog left as default.
             NombreEscaner = oGdPictureImaging.TwainGetDefaultSourceName(hwnd)
@@ -264,6 +265,7 @@ Friend Class ntnTwainIdentidad
             ' means a single pass, simplex or duplex, covers the document; 2 means front and
             ' back are acquired in separate passes.
             Dim lngModoEscaneado_Temp As Integer = 1
+            Dim lngIndiceInicioDocumento As Integer = lngIndice
             oFiltros = New ntnFiltrosImagen()
             Try
                 ' Progress codes: 2 to 4 mark opening and configuring, lngIndice + 5 follows
@@ -320,6 +322,8 @@ Friend Class ntnTwainIdentidad
                                 mFE.PBImage.Image = System.Drawing.Image.FromFile(GetRutaImagenFormularioConImagenEsperaReversoEscanerOrigenCamaPlanaManual())
                                 mFE.BtnAceptar.Focus()
                                 MODMessageBox.FormPrimerPlano(mFE)
+                                mFE.PBImage.Image.Dispose()
+                                mFE.Dispose()
 
                             Else
                                 MODMessageBox.MessageboxPrimerPlano("Pulse Aceptar para digitalizar el reverso del documento", "Pulse Aceptar", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk, System.Windows.Forms.MessageBoxDefaultButton.Button1)
@@ -486,7 +490,7 @@ Friend Class ntnTwainIdentidad
 
 FinEscaneado:
                 If Not ProcesarDocumentos Then
-                    LiberarImagenes(ImageID)
+                    LiberarImagenes(ImageID, lngIndiceInicioDocumento)
                 End If
                 '' Liberamos la imagen
             Catch ex As Exception
@@ -494,9 +498,10 @@ FinEscaneado:
                 If Not (Err.Number = 2 OrElse Err.Number = 0) Then
                     oResultado.Texto = ex.Message.ToString
                 End If
-                ' Any error releases every image acquired so far, in any mode, and closes the
-                ' scanner before returning.
-                LiberarImagenes(ImageID)
+                ' Any error releases every image acquired so far and not yet released (without
+                ' ProcesarDocumentos, earlier documents were released at FinEscaneado), and closes
+                ' the scanner before returning.
+                LiberarImagenes(ImageID, If(ProcesarDocumentos, 0, lngIndiceInicioDocumento))
                 LiberarRecursosEscaner()
                 Return oResultado
             End Try
@@ -527,9 +532,9 @@ FinEscaneado:
                                 ImageIDExpandido(lngIndiceListaOrigen) = oDivirImagen.ArrayImagenes(lngIndexArray)
                                 lngIndiceListaOrigen = lngIndiceListaOrigen + 1
                                 EstablecerProgreso(100 + lngIndiceListaOrigen)
-                                '' liberamos la imagen DOBLE
-                                oGdPictureImaging.ReleaseGdPictureImage(ImageID(lngIndice))
                             Next
+                            '' liberamos la imagen DOBLE
+                            oGdPictureImaging.ReleaseGdPictureImage(ImageID(lngIndice))
                         Else
                             '' En caso de que la imagen no se pueda separar, se mete en la última posición
                             ReDim Preserve ImageIDExpandido(lngIndiceListaOrigen)
@@ -1061,13 +1066,13 @@ FinEscaneado:
     End Function
 
     ''' <summary>
-    ''' LiberarImagenes: Libera el array de Imágenes 
+    ''' LiberarImagenes: Libera el array de Imágenes, desde la posición Desde
     ''' </summary>
     ''' <param name="ImageID"></param>
     ''' <remarks></remarks>
-    Private Sub LiberarImagenes(ByVal ImageID() As Integer)
+    Private Sub LiberarImagenes(ByVal ImageID() As Integer, Optional ByVal Desde As Integer = 0)
         '' Cerramos el ImageID que está copiada
-        For Pos As Integer = 0 To ImageID.GetUpperBound(0)
+        For Pos As Integer = Desde To ImageID.GetUpperBound(0)
             oGdPictureImaging.ReleaseGdPictureImage(ImageID(Pos))
         Next
     End Sub
@@ -1084,7 +1089,7 @@ FinEscaneado:
         ' Returns True only when the state ends at TWAIN_PRESESSION. Any exception gives False
         ' and never propagates, so it can be called before every open, as the scan code does.
         Try
-            If oGdPictureImaging.TwainGetState() <= 3 Then oGdPictureImaging.TwainCloseSource()
+            If oGdPictureImaging.TwainGetState() >= 4 Then oGdPictureImaging.TwainCloseSource()
             oGdPictureImaging.TwainUnloadSourceManager(hwnd)
             ResultadoControl = (oGdPictureImaging.TwainGetState() = TwainStatus.TWAIN_PRESESSION)
         Catch ex As Exception
