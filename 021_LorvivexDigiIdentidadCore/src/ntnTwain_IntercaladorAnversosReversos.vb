@@ -21,6 +21,7 @@ Friend Class ntnTwain_IntercaladorAnversosReversos
                     arr(i * 2) = ArrayImagenes(i)
                     arr(i * 2 + 1) = ArrayImagenes(i + NumeroDeDocumentosAIntercalar)
                 Next
+                If NumeroDeDocumentos Mod 2 = 1 Then arr(NumeroDeDocumentos - 1) = ArrayImagenes(NumeroDeDocumentos - 1)
                 IntercalarArrayImagenes = arr
             End If
 
