@@ -58,9 +58,7 @@ Public Class ntnDocumentoIdentidad
                 Exit Property
             End If
 
-            If IsNothing(ResultadoCodigoBarras) Then
-                ResultadoCodigoBarras = New List(Of Lorvivex.BarcodeReader.Interfaces.IBarcodeResponse)
-            End If
+            ResultadoCodigoBarras = New List(Of Lorvivex.BarcodeReader.Interfaces.IBarcodeResponse)
 
             For Each itm As Lorvivex.BarcodeReader.Interfaces.IBarcodeResponse In value
                 ResultadoCodigoBarras.Add(itm)
@@ -1182,7 +1180,7 @@ Public Class ntnDocumentoIdentidad
             ' <br/>.
             strb.Append(ModHTML.Enclose(ModHTML.TAGS.STRONG, "Código de Barras") & "<br />")
             strb.Append(ModHTML.Enclose(ModHTML.TAGS.STRONG, "Valor:") & Me.NumeroDocumento & "<br/>")
-            strb.Append(ModHTML.Enclose(ModHTML.TAGS.STRONG, ModHTML.Enclose(ModHTML.TAGS.DIV, "Datos extendidos:")) & Me.Observaciones.Replace(Environment.NewLine, "<br/>") & "<br/>" & Environment.NewLine)
+            strb.Append(ModHTML.Enclose(ModHTML.TAGS.STRONG, ModHTML.Enclose(ModHTML.TAGS.DIV, "Datos extendidos:")) & If(Me.Observaciones, String.Empty).Replace(Environment.NewLine, "<br/>") & "<br/>" & Environment.NewLine)
         Else
             ' For identity documents the two surnames are joined with a single space, so a missing
             ' second surname leaves a trailing space.
@@ -1258,8 +1256,9 @@ Public Class ntnDocumentoIdentidad
         Return CStr(ToHTML(Me.RutaImagenAnverso, Me.RutaImagenReverso))
     End Function
     Private Sub CreateTempJpg(ByVal Path As String, ByVal TempPath As String)
-        Dim img As Bitmap = CType(Bitmap.FromFile(Path), Bitmap)
-        img.Save(TempPath, System.Drawing.Imaging.ImageFormat.Jpeg)
+        Using img As Bitmap = CType(Bitmap.FromFile(Path), Bitmap)
+            img.Save(TempPath, System.Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
     End Sub
     ''' <summary>
     ''' Exportar a CSV
@@ -1528,10 +1527,11 @@ Public Class ntnDocumentoIdentidad
                             ' For a 1D barcode document saved as plain PDF, the reverse is merged
                             ' into the front PDF written just before. With base path "C:\o\doc",
                             ' the front "C:\o\doc.anv.PDF" gets a second page of the same size
-                            ' holding this image. It is saved as "C:\o\doc.PDF", and the separate
-                            ' face file is then deleted. This depends on face 1 having been saved
-                            ' earlier with its ".anv" suffix; if that file is not found, the
-                            ' reverse is saved as a PDF of its own.
+                            ' holding this image. It is saved as "C:\o\doc.PDF", the separate face
+                            ' files are deleted, and both face paths then point at the merged PDF.
+                            ' This depends on face 1 having been saved earlier with its ".anv"
+                            ' suffix; if that file is not found, the reverse is saved as a PDF of
+                            ' its own.
                             Dim RutaCaraA As String = NuevaRutaArchivo.Replace(".rev.", ".anv.")
                             ' Leer el documento, añadir pagina vacia y añadir codigo de barras en reverso 
                             If System.IO.File.Exists(RutaCaraA) Then
@@ -1543,11 +1543,14 @@ Public Class ntnDocumentoIdentidad
                                 oGdPicturePDF.InsertPage(oGdPicturePDF.GetPageWidth, oGdPicturePDF.GetPageHeight, 2)
                                 oGdPicturePDF.SelectPage(2)
                                 oGdPicturePDF.AddImageFromGdPictureImage(Id, False, True)
-                                oGdPicturePDF.SaveToFile(NuevaRutaArchivo.Replace(".rev.", "."))
+                                Dim RutaUnida As String = NuevaRutaArchivo.Replace(".rev.", ".")
+                                oGdPicturePDF.SaveToFile(RutaUnida)
                                 oGdPicturePDF.CloseDocument()
                                 oGdPicturePDF.Dispose()
                                 System.IO.File.Delete(RutaCaraA)
                                 System.IO.File.Delete(NuevaRutaArchivo)
+                                NuevaRutaArchivo = RutaUnida
+                                Me.RutaImagenAnverso = RutaUnida
 
                             Else
                                 'Grabar el Anverso del Documento, que es la unica cara que hay, ya que es un PDF de un solo ficheo Codigo de Barra
@@ -1623,8 +1626,11 @@ Public Class ntnDocumentoIdentidad
         End Try
 
         ' Early returns above release the image themselves; this release covers the save path and
-        ' the exception path, and it happens before any original file is deleted.
+        ' the exception path. After an exception the error is returned and the original is kept.
         ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(Id)
+        If retorno.Codigo > EResultado.Correcto Then
+            Return retorno
+        End If
         Try
             ' The source is deleted only after the save step, and the face's path property then
             ' points at the new file. Setting it raises PropertyChanged, so bound views show the
@@ -1737,6 +1743,7 @@ Public Class ntnDocumentoIdentidad
             OrElse nombrepropiedad = "RESULTADOCODIGOBARRAS" _
             OrElse nombrepropiedad = "RESULTADOCODIGOBARRASCOM" _
             OrElse nombrepropiedad = "RESULTADOCHEQUE" _
+            OrElse nombrepropiedad = "RESULTADOACUSERECIBO" _
             OrElse nombrepropiedad = "CARASALTERNADAS" _
             OrElse nombrepropiedad = "ROTACIONCARAB" _
             OrElse nombrepropiedad = "NUMORDEN" _
