@@ -111,6 +111,7 @@ Public Class ntnRecortarImagen
 				'Si no se hay detectado por puntos de interes lo ponemos para que lo haga por pixeles
 				If bHaHabidoProblema Then
 					ObtenerNombreEscnaer()
+					ResultadoRecortar.Codigo = EResultado.ErrorImagen
 
 					' Brother ADS models, but not names containing ADS-1, use the dedicated
 					' cropper. The match is a case-insensitive substring.
@@ -404,7 +405,7 @@ Public Class ntnRecortarImagen
 			dAnchoCentimetros = ModComponenteGdPicture.oGdPictureImaging.GetWidthInches(ImageIDTemp) * 2.54
 			dAltoCentimetros = ModComponenteGdPicture.oGdPictureImaging.GetHeightInches(ImageIDTemp) * 2.54
 			If dAnchoCentimetros < dAltoCentimetros Then
-				Dim dAnchoTmp As Integer = CInt(dAltoCentimetros)
+				Dim dAnchoTmp As Double = dAltoCentimetros
 				dAltoCentimetros = dAnchoCentimetros
 				dAnchoCentimetros = dAnchoTmp
 			End If
@@ -445,7 +446,7 @@ Public Class ntnRecortarImagen
 			dAnchoCentimetros = ModComponenteGdPicture.oGdPictureImaging.GetWidthInches(ImageIDTemp) * 2.54
 			dAltoCentimetros = ModComponenteGdPicture.oGdPictureImaging.GetHeightInches(ImageIDTemp) * 2.54
 			If dAnchoCentimetros < dAltoCentimetros Then
-				Dim dAnchoTmp As Integer = CInt(dAltoCentimetros)
+				Dim dAnchoTmp As Double = dAltoCentimetros
 				dAltoCentimetros = dAnchoCentimetros
 				dAnchoCentimetros = dAnchoTmp
 			End If
@@ -567,6 +568,7 @@ Public Class ntnRecortarImagen
 				intTop = 0
 				ModComponenteGdPicture.oGdPictureImaging.AutoDeskew(_ImageId)
 				ModComponenteGdPicture.oGdPictureImaging.Crop(_ImageId, intLeft, intTop, intWidth, intHeight)
+				bRtn = True
 			Else
 				bRtn = RecortarCropBorderBlanco()
 			End If
@@ -592,7 +594,7 @@ Public Class ntnRecortarImagen
 		If ModComponenteGdPicture.oGdPictureImaging.IsBlank(iImageIDTemp, 95, False) = False Then
 			iPosicion = 0
 		Else
-			Return 4
+			iPosicion = 4
 		End If
 		ModComponenteGdPicture.oGdPictureImaging.ReleaseGdPictureImage(iImageIDTemp)
 		Return iPosicion
