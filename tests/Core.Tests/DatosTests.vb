@@ -130,4 +130,32 @@ Public Class DatosTests
         Assert.Equal(100, documento.NombrePropioConfianza)
     End Sub
 
+    <Fact>
+    Public Sub UnCodigoDeBarrasSinDatosExtendidosSeExportaAHtml()
+        Dim documento As New ntnDocumentoIdentidad With {.TipoDeDocumento = ntnTipoDocumento.CodigoBarras1D, .NumeroDocumento = "8412345678905"}
+
+        Dim html = documento.ToHTML()
+
+        Assert.Contains("<STRONG>Valor:</STRONG>8412345678905<br/>", html)
+        Assert.EndsWith("</BODY></HTML>", html)
+    End Sub
+
+    <Fact>
+    Public Sub UnCodigoDeBarrasDeDosCarasGuardadoEnPdfQuedaEnUnArchivoAlQueApuntanLasDosCaras()
+        Dim documento As New ntnDocumentoIdentidad With {.TipoDeDocumento = ntnTipoDocumento.CodigoBarras1D,
+            .RutaImagenAnverso = Guardar(Pagina(1011, 638, Color.White), "barras-anverso.tif"),
+            .RutaImagenReverso = Guardar(Pagina(1011, 638, Color.LightGray), "barras-reverso.tif")}
+
+        Dim resultado = documento.GuardarImagenesComo(Path.Combine(Raiz, "barras"), Lorvivex.ImageUtilities.Interfaces.EnumFormatosImagen.PDF)
+
+        Assert.Equal(EResultado.Correcto, resultado.Codigo)
+        Dim unido = Path.Combine(Raiz, "barras.PDF")
+        Assert.Equal(unido, documento.RutaImagenAnverso)
+        Assert.Equal(unido, documento.RutaImagenReverso)
+        Using pdf As New GdPicture9.GdPicturePDF
+            Assert.Equal(GdPicture9.GdPictureStatus.OK, pdf.LoadFromFile(unido, True))
+            Assert.Equal(2, pdf.GetPageCount())
+        End Using
+    End Sub
+
 End Class

@@ -69,4 +69,68 @@ Public Class EscanerTests
         Assert.Equal(EResultado.ErrorImagen, pequenas.ObtenerArrayImagenes_DividirArchivo().Codigo)
     End Sub
 
+    <Fact>
+    Public Sub CincoPaginasIntercaladasConservanLaUltima()
+        Dim alimentador = Path.Combine(Raiz, "alimentador-impar")
+        Directory.CreateDirectory(alimentador)
+        For i = 1 To 5
+            File.Move(Guardar(Carta(), "impar-" & i & ".tif"), Path.Combine(alimentador, "0" & i & ".tif"))
+        Next
+        Environment.SetEnvironmentVariable(GdPicture9.GdPictureImaging.TwainFolderVariable, alimentador)
+        Assert.Equal(EResultado.Correcto, New ntnFactoria().CrearIConfig().EscanerSeleccionarPorNombre("Folder Scanner").Codigo)
+        ModProcesarDocumentos.ProcesarUnaSolaCara = False
+        ModProcesarDocumentos.glIntercalarVariosDocumentos = True
+        Try
+            ' The feeder takes the five pages in one pass; fronts come first, so 1 2 | 3 4 pair as
+            ' 1 3 2 4 and the odd page stays last.
+            Dim imagenes() As Integer = Nothing
+            Dim escaner As New ntnTwainIdentidad(IntPtr.Zero) With {.ePaperSuply = eEscanerOrigenPapel.ADF_DUPLEX}
+            Assert.Equal(EResultado.Correcto, escaner.EscanearTwain("", True, imagenes).Codigo)
+            Assert.Equal(5, imagenes.Length)
+            Assert.DoesNotContain(0, imagenes)
+            Assert.Equal(5, imagenes.Distinct().Count())
+            For Each imagen In imagenes
+                Imaging.ReleaseGdPictureImage(imagen)
+            Next
+        Finally
+            ModProcesarDocumentos.glIntercalarVariosDocumentos = False
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A cheque, 7.8 x 17.25 cm, upright on a white page.
+    ''' </summary>
+    Private Shared Function ChequeEnVertical() As Bitmap
+        Dim pagina = Entorno.Pagina(1200, 2400, Color.White)
+        Using g = Graphics.FromImage(pagina), relleno As New SolidBrush(Color.FromArgb(40, 180, 200))
+            g.FillRectangle(relleno, 140, 180, 921, 2037)
+        End Using
+        Escribir(pagina, "BANCO DE PRUEBAS", 300, 400, 40, FontStyle.Bold)
+        Escribir(pagina, "PAGUESE POR ESTE CHEQUE", 250, 1200, 40)
+        Return pagina
+    End Function
+
+    <Fact>
+    Public Sub UnChequeEscaneadoEnVerticalSeRecortaASuTamano()
+        Dim alimentador = Path.Combine(Raiz, "alimentador-cheque")
+        Directory.CreateDirectory(alimentador)
+        File.Move(Guardar(ChequeEnVertical(), "cheque-a.tif"), Path.Combine(alimentador, "01.tif"))
+        File.Move(Guardar(ChequeEnVertical(), "cheque-b.tif"), Path.Combine(alimentador, "02.tif"))
+        Environment.SetEnvironmentVariable(GdPicture9.GdPictureImaging.TwainFolderVariable, alimentador)
+        Assert.Equal(EResultado.Correcto, New ntnFactoria().CrearIConfig().EscanerSeleccionarPorNombre("Folder Scanner").Codigo)
+
+        Dim prefijo = ""
+        Assert.Equal(EResultado.Correcto, New ntnTwainIdentidad(IntPtr.Zero).EscanearTwain(prefijo, False, Nothing).Codigo)
+
+        Dim escaneadas = Directory.GetFiles(Path.GetDirectoryName(prefijo.Replace("\", "/")), Path.GetFileName(prefijo.Replace("\", "/")) & "_*.jpg")
+        For Each escaneada In escaneadas
+            Dim imagen = Imaging.CreateGdPictureImageFromFile(escaneada)
+            Assert.Equal(7.8, Math.Round(Imaging.GetWidthInches(imagen) * 2.54, 1))
+            Assert.Equal(17.2, Math.Round(Imaging.GetHeightInches(imagen) * 2.54, 1))
+            Imaging.ReleaseGdPictureImage(imagen)
+        Next
+        ' Cut to its size, the front is not taken for a passport, so the back is scanned too.
+        Assert.Equal(2, escaneadas.Length)
+    End Sub
+
 End Class

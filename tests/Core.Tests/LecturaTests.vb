@@ -231,4 +231,74 @@ Public Class LecturaTests
         Imaging.ReleaseGdPictureImage(imagen)
     End Sub
 
+    <Fact>
+    Public Sub UnDniAntiguoSeMarcaSinMRZ()
+        ' An old DNI card, 10.5 x 8 cm at 300 dpi: its type comes from its size.
+        Dim documento As New ntnDocumentoIdentidad With {.RutaImagenAnverso = Guardar(Pagina(1240, 945, Color.White), "dni-antiguo.tif")}
+
+        Leer(documento)
+
+        Assert.Equal(ntnTipoDocumento.DNIAntiguo, documento.TipoDeDocumento)
+        Assert.Equal("Sin M.R.Z.", documento.MRZ)
+    End Sub
+
+    <Fact>
+    Public Sub LaMRZRehechaDeUnDniFrancesLlevaElDigitoDeLaFechaAntesDelSexo()
+        ' What the French two-line reader leaves for the rebuild that ProcesarArchivo runs last.
+        Dim documento As New ntnDocumentoIdentidad With {
+            .TipoDeDocumento = ntnTipoDocumento.Extranjero, .CodigoPaisEmisor = "FRA", .NombreApellidoPrimero = "MARTIN",
+            .NumeroDocumento = "880692", .DigitoControl1NumDocOCRB = "3", .NombrePropio = "PAUL",
+            .FechaNacimiento = "12/03/1985", .digitoControl2FecNacOCRB = Digito("850312"), .Sexo = ntnSexo.Femenino}
+        Dim mrz = ModProcesarDocumentos.glProcesarMRZ
+        Try
+            ModProcesarDocumentos.glProcesarMRZ = New ProcesarMRZ With {.MRZDosLineas = True, .DocId = documento}
+            ModProcesarDocumentos.glProcesarMRZ.ReconstruirMRZs()
+        Finally
+            ModProcesarDocumentos.glProcesarMRZ = mrz
+        End Try
+
+        Assert.Equal("8806923PAUL<<<" & "850312" & Digito("850312") & "F", documento.MRZ.Split(ChrW(10))(1))
+    End Sub
+
+    <Fact>
+    Public Sub UnaCaraJPGEnMayusculasGiradaSigueSiendoJpeg()
+        Dim ruta = Path.Combine(Raiz, "girada.JPG")
+        Dim imagen = Imaging.CreateGdPictureImageFromBitmap(Entorno.Pagina(1011, 638, Color.LightBlue))
+        Imaging.SaveAsJPEG(imagen, ruta, 90)
+        Dim documento As New ntnDocumentoIdentidad With {.RutaImagenAnverso = ruta}
+
+        Assert.Equal(EResultado.Correcto, New RotarDocumentoidentidad(documento, True).RotarCara180Grados(imagen).Codigo)
+        Assert.Equal(ruta, documento.RutaImagenAnverso)
+        Assert.Equal(180, documento.RotacionCaraA)
+        ' A JPEG file starts with the SOI marker FF D8.
+        Assert.Equal(New Byte() {&HFF, &HD8}, File.ReadAllBytes(ruta).Take(2).ToArray())
+        Imaging.ReleaseGdPictureImage(imagen)
+    End Sub
+
+    <Fact>
+    Public Sub LaZonaICAODelReversoDelEDniLlegaHastaSuUltimaLinea()
+        ' The binarized back of an eDNI whose last MRZ line sits a few rows above the bottom edge.
+        Dim reverso = Entorno.Pagina(1011, 638, Color.White)
+        Escribir(reverso, "IDESPBAA123456<12345678Z<<<<<<", 30, 448, 44, FontStyle.Bold)
+        Escribir(reverso, "8503125F2906157ESP<<<<<<<<<<<4", 30, 518, 44, FontStyle.Bold)
+        Escribir(reverso, "FERNANDEZ<RODRIGUEZ<<CARMEN<<<", 30, 586, 44, FontStyle.Bold)
+        Dim ultimaFila = 0
+        For fila = 0 To reverso.Height - 1
+            For columna = 0 To reverso.Width - 1 Step 2
+                If reverso.GetPixel(columna, fila).GetBrightness() < 0.5 Then ultimaFila = fila
+            Next
+        Next
+        Dim imagen = Imaging.CreateGdPictureImageFromBitmap(reverso)
+        reverso.Dispose()
+        Assert.InRange(ultimaFila, 620, 632)
+
+        Dim segmentador As ISegmentador = New Segmentador_eDNI_CaraB(Imaging)
+        segmentador.PunteroAImagen = imagen
+        Dim icao = segmentador.Segmentar()(0)
+
+        Assert.InRange(icao.Top, 400, 448)
+        Assert.True(icao.Bottom > ultimaFila, "La zona ICAO acaba en la fila " & icao.Bottom & ", sobre la última línea (fila " & ultimaFila & ")")
+        Imaging.ReleaseGdPictureImage(imagen)
+    End Sub
+
 End Class
