@@ -69,15 +69,22 @@ Public Class EscanerTests
         Assert.Equal(EResultado.ErrorImagen, pequenas.ObtenerArrayImagenes_DividirArchivo().Codigo)
     End Sub
 
-    <Fact>
-    Public Sub CincoPaginasIntercaladasConservanLaUltima()
-        Dim alimentador = Path.Combine(Raiz, "alimentador-impar")
+    ''' <summary>
+    ''' Puts the sheets, in order, in a folder of their own for the folder scanner, and selects it.
+    ''' </summary>
+    Private Shared Sub Alimentar(nombre As String, ParamArray hojas() As Bitmap)
+        Dim alimentador = Path.Combine(Raiz, nombre)
         Directory.CreateDirectory(alimentador)
-        For i = 1 To 5
-            File.Move(Guardar(Carta(), "impar-" & i & ".tif"), Path.Combine(alimentador, "0" & i & ".tif"))
+        For i = 0 To hojas.Length - 1
+            File.Move(Guardar(hojas(i), nombre & "-" & i & ".tif"), Path.Combine(alimentador, (i + 1).ToString("00") & ".tif"))
         Next
         Environment.SetEnvironmentVariable(GdPicture9.GdPictureImaging.TwainFolderVariable, alimentador)
         Assert.Equal(EResultado.Correcto, New ntnFactoria().CrearIConfig().EscanerSeleccionarPorNombre("Folder Scanner").Codigo)
+    End Sub
+
+    <Fact>
+    Public Sub CincoPaginasIntercaladasConservanLaUltima()
+        Alimentar("alimentador-impar", Carta(), Carta(), Carta(), Carta(), Carta())
         ModProcesarDocumentos.ProcesarUnaSolaCara = False
         ModProcesarDocumentos.glIntercalarVariosDocumentos = True
         Try
@@ -112,12 +119,7 @@ Public Class EscanerTests
 
     <Fact>
     Public Sub UnChequeEscaneadoEnVerticalSeRecortaASuTamano()
-        Dim alimentador = Path.Combine(Raiz, "alimentador-cheque")
-        Directory.CreateDirectory(alimentador)
-        File.Move(Guardar(ChequeEnVertical(), "cheque-a.tif"), Path.Combine(alimentador, "01.tif"))
-        File.Move(Guardar(ChequeEnVertical(), "cheque-b.tif"), Path.Combine(alimentador, "02.tif"))
-        Environment.SetEnvironmentVariable(GdPicture9.GdPictureImaging.TwainFolderVariable, alimentador)
-        Assert.Equal(EResultado.Correcto, New ntnFactoria().CrearIConfig().EscanerSeleccionarPorNombre("Folder Scanner").Codigo)
+        Alimentar("alimentador-cheque", ChequeEnVertical(), ChequeEnVertical())
 
         Dim prefijo = ""
         Assert.Equal(EResultado.Correcto, New ntnTwainIdentidad(IntPtr.Zero).EscanearTwain(prefijo, False, Nothing).Codigo)
