@@ -1,6 +1,6 @@
 Imports System.IO
 
-Module Module1
+Module UpdaterFileCleaner
 
     Sub Main()
 
@@ -11,7 +11,7 @@ Module Module1
         Dim locationXP As String = "\Lorvivex\DigiIdentidad"
 
         If Directory.Exists(rootPath) Then
-            operation(rootPath, location)
+            DeleteUpdaterXml(rootPath, location)
         ElseIf Directory.Exists(rootPathXP) Then
             ' Only the last folder name of this user's AppData path is kept, then reused under
             ' every profile.
@@ -20,7 +20,7 @@ Module Module1
             ' would treat it as rooted and drop the profile path.
             locationXP = appDataFolderName & locationXP
             Console.WriteLine("He obtenido --> {0}", appDataFolderName)
-            operation(rootPathXP, locationXP)
+            DeleteUpdaterXml(rootPathXP, locationXP)
         Else
             Console.WriteLine("No se ha podido encontrar el directorio por defecto de usuarios no voy a a hacer nada!")
         End If
@@ -28,7 +28,7 @@ Module Module1
     End Sub
 
 
-    Public Sub operation(rootPath As String, location As String)
+    Public Sub DeleteUpdaterXml(rootPath As String, location As String)
         Dim userFolders = System.IO.Directory.GetDirectories(rootPath)
         Dim fileName As String
         For Each dir In userFolders
