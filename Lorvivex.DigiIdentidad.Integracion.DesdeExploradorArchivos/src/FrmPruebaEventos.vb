@@ -2,7 +2,7 @@
 ''' Test window. Each button fires one signal, and nothing is started when the application is not
 ''' running.
 ''' </summary>
-Public Class Form1
+Public Class FrmPruebaEventos
 
     ' Pisa la accion de comportamiento por defecto
     Private Sub accionArchivo()
@@ -39,18 +39,15 @@ Public Class Form1
             'sigo con el coportamiento por defecto.
         End If
     End Sub
-    ''' <summary>
-    ''' Button1 drives the file action, Button2 the folder action and Button3 the scan action.
-    ''' </summary>
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub btnAccionArchivo_Click(sender As Object, e As EventArgs) Handles btnAccionArchivo.Click
         accionArchivo()
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub btnAccionCarpeta_Click(sender As Object, e As EventArgs) Handles btnAccionCarpeta.Click
         accionCarpeta()
     End Sub
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
+    Private Sub btnAccionEscaner_Click(sender As Object, e As EventArgs) Handles btnAccionEscaner.Click
         accionEscaner()
 
     End Sub
