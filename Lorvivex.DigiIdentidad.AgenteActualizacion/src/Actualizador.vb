@@ -178,7 +178,7 @@ Friend Class Class_Actualizador
                         AddHandler frm.Shown, Sub() cliente.DownloadFileAsync(direccion, destino)
                         AddHandler frm.descargaCancelada, Sub() cliente.CancelAsync()
                         AddHandler cliente.DownloadProgressChanged, Sub(s, e)
-                                                                        frm.ProgressBar1.Value = e.ProgressPercentage
+                                                                        frm.pbDescarga.Value = e.ProgressPercentage
                                                                         frm.lbPorcentaje.Text = e.ProgressPercentage & " %"
                                                                     End Sub
                         AddHandler cliente.DownloadFileCompleted, Sub(s, e)

@@ -24,23 +24,23 @@ Partial Class FrmPrincipal
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmPrincipal))
         Me.gpActualizacionAutmatica = New System.Windows.Forms.GroupBox()
-        Me.Label7 = New System.Windows.Forms.Label()
-        Me.Label5 = New System.Windows.Forms.Label()
-        Me.ndUltimaComprobacion = New System.Windows.Forms.NumericUpDown()
+        Me.lbDias = New System.Windows.Forms.Label()
+        Me.lbComprobarCada = New System.Windows.Forms.Label()
+        Me.ndPeriodoEspera = New System.Windows.Forms.NumericUpDown()
         Me.ChkActualizarAutomaticamente = New System.Windows.Forms.CheckBox()
         Me.btnActualizarVersion = New System.Windows.Forms.Button()
         Me.btncomprobarVersion = New System.Windows.Forms.Button()
         Me.txtActualizaciones = New System.Windows.Forms.TextBox()
         Me.btnAbrirPaginaActualizacion = New System.Windows.Forms.Button()
         Me.gpActualizacionAutmatica.SuspendLayout()
-        CType(Me.ndUltimaComprobacion, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.ndPeriodoEspera, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'gpActualizacionAutmatica
         '
-        Me.gpActualizacionAutmatica.Controls.Add(Me.Label7)
-        Me.gpActualizacionAutmatica.Controls.Add(Me.Label5)
-        Me.gpActualizacionAutmatica.Controls.Add(Me.ndUltimaComprobacion)
+        Me.gpActualizacionAutmatica.Controls.Add(Me.lbDias)
+        Me.gpActualizacionAutmatica.Controls.Add(Me.lbComprobarCada)
+        Me.gpActualizacionAutmatica.Controls.Add(Me.ndPeriodoEspera)
         Me.gpActualizacionAutmatica.Controls.Add(Me.ChkActualizarAutomaticamente)
         Me.gpActualizacionAutmatica.Location = New System.Drawing.Point(13, 14)
         Me.gpActualizacionAutmatica.Name = "gpActualizacionAutmatica"
@@ -49,33 +49,33 @@ Partial Class FrmPrincipal
         Me.gpActualizacionAutmatica.TabStop = False
         Me.gpActualizacionAutmatica.Text = "Actualización Automática"
         '
-        'Label7
+        'lbDias
         '
-        Me.Label7.AutoSize = True
-        Me.Label7.Location = New System.Drawing.Point(156, 43)
-        Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(28, 13)
-        Me.Label7.TabIndex = 3
-        Me.Label7.Text = "días"
+        Me.lbDias.AutoSize = True
+        Me.lbDias.Location = New System.Drawing.Point(156, 43)
+        Me.lbDias.Name = "lbDias"
+        Me.lbDias.Size = New System.Drawing.Size(28, 13)
+        Me.lbDias.TabIndex = 3
+        Me.lbDias.Text = "días"
         '
-        'Label5
+        'lbComprobarCada
         '
-        Me.Label5.AutoSize = True
-        Me.Label5.Location = New System.Drawing.Point(15, 43)
-        Me.Label5.Name = "Label5"
-        Me.Label5.Size = New System.Drawing.Size(85, 13)
-        Me.Label5.TabIndex = 2
-        Me.Label5.Text = "Comprobar cada"
+        Me.lbComprobarCada.AutoSize = True
+        Me.lbComprobarCada.Location = New System.Drawing.Point(15, 43)
+        Me.lbComprobarCada.Name = "lbComprobarCada"
+        Me.lbComprobarCada.Size = New System.Drawing.Size(85, 13)
+        Me.lbComprobarCada.TabIndex = 2
+        Me.lbComprobarCada.Text = "Comprobar cada"
         '
-        'ndUltimaComprobacion
+        'ndPeriodoEspera
         '
-        Me.ndUltimaComprobacion.Location = New System.Drawing.Point(110, 40)
-        Me.ndUltimaComprobacion.Maximum = New Decimal(New Integer() {365, 0, 0, 0})
-        Me.ndUltimaComprobacion.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
-        Me.ndUltimaComprobacion.Name = "ndUltimaComprobacion"
-        Me.ndUltimaComprobacion.Size = New System.Drawing.Size(37, 20)
-        Me.ndUltimaComprobacion.TabIndex = 1
-        Me.ndUltimaComprobacion.Value = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.ndPeriodoEspera.Location = New System.Drawing.Point(110, 40)
+        Me.ndPeriodoEspera.Maximum = New Decimal(New Integer() {365, 0, 0, 0})
+        Me.ndPeriodoEspera.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.ndPeriodoEspera.Name = "ndPeriodoEspera"
+        Me.ndPeriodoEspera.Size = New System.Drawing.Size(37, 20)
+        Me.ndPeriodoEspera.TabIndex = 1
+        Me.ndPeriodoEspera.Value = New Decimal(New Integer() {1, 0, 0, 0})
         '
         'ChkActualizarAutomaticamente
         '
@@ -139,15 +139,15 @@ Partial Class FrmPrincipal
         Me.Text = "DigiIdentidad - Agente de Actualización"
         Me.gpActualizacionAutmatica.ResumeLayout(False)
         Me.gpActualizacionAutmatica.PerformLayout()
-        CType(Me.ndUltimaComprobacion, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.ndPeriodoEspera, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
     Friend WithEvents gpActualizacionAutmatica As System.Windows.Forms.GroupBox
-    Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents Label5 As System.Windows.Forms.Label
-    Friend WithEvents ndUltimaComprobacion As System.Windows.Forms.NumericUpDown
+    Friend WithEvents lbDias As System.Windows.Forms.Label
+    Friend WithEvents lbComprobarCada As System.Windows.Forms.Label
+    Friend WithEvents ndPeriodoEspera As System.Windows.Forms.NumericUpDown
     Friend WithEvents ChkActualizarAutomaticamente As System.Windows.Forms.CheckBox
     Friend WithEvents btnActualizarVersion As System.Windows.Forms.Button
     Friend WithEvents btncomprobarVersion As System.Windows.Forms.Button

@@ -21,7 +21,7 @@ Public Class FrmPrincipal
             ' writes the setting back.
             ChkActualizarAutomaticamente.Checked = False
             ChkActualizarAutomaticamente.Enabled = False
-            ndUltimaComprobacion.Enabled = False
+            ndPeriodoEspera.Enabled = False
             ' The check button stays enabled so the user can still see the licence message.
             btnActualizarVersion.Enabled = False
             btnAbrirPaginaActualizacion.Enabled = False
@@ -30,7 +30,7 @@ Public Class FrmPrincipal
             ChkActualizarAutomaticamente.Checked = Configuracion.Configuracion.GetActualizacionesAutomaticas() = 1
             ' Values below 1 are raised to 1, because the control's Minimum is 1 and a lower Value
             ' throws ArgumentOutOfRangeException.
-            ndUltimaComprobacion.Value = IIf(ActualizadorDigiIdentidad.Actualizador.PeriodoEspera < 1, 1, ActualizadorDigiIdentidad.Actualizador.PeriodoEspera)
+            ndPeriodoEspera.Value = IIf(ActualizadorDigiIdentidad.Actualizador.PeriodoEspera < 1, 1, ActualizadorDigiIdentidad.Actualizador.PeriodoEspera)
         End If
 
     End Sub
@@ -47,9 +47,9 @@ Public Class FrmPrincipal
     ''' The period is saved only when focus leaves the control, not on each arrow click. Values
     ''' 1–365 always fit in UInt16.
     ''' </summary>
-    Private Sub ndUltimaComprobacion_Leave(sender As Object, e As EventArgs) Handles ndUltimaComprobacion.Leave
+    Private Sub ndPeriodoEspera_Leave(sender As Object, e As EventArgs) Handles ndPeriodoEspera.Leave
         'Cambiar el periodo de espera
-        ActualizadorDigiIdentidad.SetPeriodoEspera(Convert.ToUInt16(ndUltimaComprobacion.Value))
+        ActualizadorDigiIdentidad.SetPeriodoEspera(Convert.ToUInt16(ndPeriodoEspera.Value))
 
     End Sub
 

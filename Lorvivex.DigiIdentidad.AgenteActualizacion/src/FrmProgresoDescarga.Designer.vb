@@ -23,18 +23,18 @@ Partial Class FrmProgresoDescarga
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmProgresoDescarga))
-        Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
+        Me.pbDescarga = New System.Windows.Forms.ProgressBar()
         Me.lbPorcentaje = New System.Windows.Forms.Label()
         Me.lbEspere = New System.Windows.Forms.Label()
         Me.btnCancelar = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
-        'ProgressBar1
+        'pbDescarga
         '
-        Me.ProgressBar1.Location = New System.Drawing.Point(39, 41)
-        Me.ProgressBar1.Name = "ProgressBar1"
-        Me.ProgressBar1.Size = New System.Drawing.Size(300, 23)
-        Me.ProgressBar1.TabIndex = 0
+        Me.pbDescarga.Location = New System.Drawing.Point(39, 41)
+        Me.pbDescarga.Name = "pbDescarga"
+        Me.pbDescarga.Size = New System.Drawing.Size(300, 23)
+        Me.pbDescarga.TabIndex = 0
         '
         'lbPorcentaje
         '
@@ -72,7 +72,7 @@ Partial Class FrmProgresoDescarga
         Me.Controls.Add(Me.btnCancelar)
         Me.Controls.Add(Me.lbEspere)
         Me.Controls.Add(Me.lbPorcentaje)
-        Me.Controls.Add(Me.ProgressBar1)
+        Me.Controls.Add(Me.pbDescarga)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.Name = "FrmProgresoDescarga"
@@ -81,7 +81,7 @@ Partial Class FrmProgresoDescarga
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents pbDescarga As System.Windows.Forms.ProgressBar
     Friend WithEvents lbPorcentaje As System.Windows.Forms.Label
     Friend WithEvents lbEspere As System.Windows.Forms.Label
     Friend WithEvents btnCancelar As System.Windows.Forms.Button
