@@ -19,7 +19,7 @@ Public Module MM_DUpdater
 
                 If File.Exists(PathInstaller) Then
                     If SolicitarUpdate Then
-                        Dim Flag As Boolean
+                        Dim LibraryInUse As Boolean
                         Dim MyStream As IO.FileStream
                         Do
                             Try
@@ -28,19 +28,19 @@ Public Module MM_DUpdater
                                 ' with no delay until it is free. A missing library needs no wait.
                                 ' Any other exception ends the program before the installer runs.
                                 MyStream = File.Open(Library, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
-                                Flag = False
+                                LibraryInUse = False
                                 MyStream.Close()
                             Catch ex As IO.FileNotFoundException
-                                Flag = False
+                                LibraryInUse = False
                             Catch ex As IO.DirectoryNotFoundException
-                                Flag = False
+                                LibraryInUse = False
                             Catch ex As IO.IOException
-                                Flag = True
+                                LibraryInUse = True
                             Catch
                                 Return
                             End Try
 
-                        Loop While Flag
+                        Loop While LibraryInUse
                     End If
                 End If
 
