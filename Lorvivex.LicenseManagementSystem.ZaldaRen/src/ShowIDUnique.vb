@@ -6,8 +6,8 @@ Public Class ShowIDUnique
 
         ' Must run before InitializeComponent, whose ApplyResources calls read the current UI
         ' culture when picking localized texts.
-        Dim objPrior As New Misc.CultureDetector
-        objPrior.SetUICulture()
+        Dim objCultureDetector As New Misc.CultureDetector
+        objCultureDetector.SetUICulture()
         urlHelp = url
         ' This call is required by the designer.
         InitializeComponent()
