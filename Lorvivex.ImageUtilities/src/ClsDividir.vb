@@ -19,10 +19,10 @@ Public Class ClsDividir
     ''' None of the collaborators is checked. A Nothing argument surfaces later as a
     ''' NullReferenceException when first used.
     ''' </summary>
-    Public Sub New(objPrepararImagen As IPrepararImagen, objHallarPuntosInteres As Operaciones.IAgruparPixels, objRecortarImagen As ICalcularEsquinas, objExtraerEnderezar As IExtraerEnderezar)
+    Public Sub New(objPrepararImagen As IPrepararImagen, objHallarPuntosInteres As Operaciones.IAgruparPixels, objCalcularEsquinas As ICalcularEsquinas, objExtraerEnderezar As IExtraerEnderezar)
         _objPrepararImagen = objPrepararImagen
         _objHallarPuntosInteres = objHallarPuntosInteres
-        _objCalcularEsquinas = objRecortarImagen
+        _objCalcularEsquinas = objCalcularEsquinas
         _objExtraerEnderezar = objExtraerEnderezar
     End Sub
 
