@@ -161,16 +161,12 @@ Public Class ClsDividir
     ''' bmp is not disposed here; the returned bitmaps belong to the caller.
     ''' </summary>
     Public Function ExtraerImagenes(bmp As System.Drawing.Bitmap) As List(Of System.Drawing.Bitmap) Implements IDividir.ExtraerImagenes
-        Dim listaBitmaps As New List(Of System.Drawing.Bitmap)
-
         Dim listaPartes As List(Of ILayoutItem) = ObtenerInfoImagen(bmp)
 
         Return ExtraerImagenes(bmp, listaPartes)
     End Function
 
     Public Function ExtraerImagenes(bmp As System.Drawing.Bitmap, listaRectangulos As List(Of Rectangle)) As List(Of System.Drawing.Bitmap) Implements IDividir.ExtraerImagenes
-        Dim listaBitmaps As New List(Of System.Drawing.Bitmap)
-
         Dim listaPartes As List(Of ILayoutItem) = ObtenerInfoImagen(bmp, listaRectangulos)
 
         Return ExtraerImagenes(bmp, listaPartes)

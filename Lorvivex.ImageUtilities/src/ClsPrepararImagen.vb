@@ -54,9 +54,6 @@ Public Class ClsPrepararImagen
     Private Function DoWork(ByVal bmp As System.Drawing.Bitmap, ByVal factorEscala As Single, ByVal doNotApplyFilters As Boolean) As PreparedImageInfo
         Dim piis As New PreparedImageInfo
 
-        Dim partialWidth As Integer = bmp.Width
-        Dim partialHeight As Integer = bmp.Height
-
         piis.FactorEscala = factorEscala
 
         'Proceso...
