@@ -53,14 +53,14 @@ Public Class ClsAgruparPixels
         RaiseEvent Paso2Terminado_DescarteContenidosEnOtros(bmpPreparadoInfo.FactorEscala, result)
 
         If _conf.HallarPuntosInteres.AgruparPequeños Then
-            Dim c As Integer
+            Dim numGrupos As Integer
             ' Each call starts with fresh marks, so groups settled in one call get another try
             ' once their neighbors have grown. The loop stops when a whole call removes
             ' nothing.
             Do
-                c = result.Count
+                numGrupos = result.Count
                 AgruparPequeños(result, dpi, utlTamConocidos)
-            Loop While c <> result.Count
+            Loop While numGrupos <> result.Count
             ' Grown groups may now enclose others, so containment is checked again.
             CombinarGruposContenidosEnOtros(result)
             RaiseEvent Paso2Terminado_DescarteContenidosEnOtros(bmpPreparadoInfo.FactorEscala, result)
@@ -97,16 +97,16 @@ Public Class ClsAgruparPixels
                 Continue For
             End If
 
-            Dim s = (From a In (From p In grupo.Pixels Group By y = p.Y Into Group) Select y = a.y, minX = a.Group.Min(Function(f) f.X), maxX = a.Group.Max(Function(f) f.X)
+            Dim filas = (From a In (From p In grupo.Pixels Group By y = p.Y Into Group) Select y = a.y, minX = a.Group.Min(Function(f) f.X), maxX = a.Group.Max(Function(f) f.X)
                         Order By y).ToList()
 
-            Dim st = (From a In (From p In grupo.Pixels Group By x = p.X Into Group) Select x = a.x, minY = a.Group.Min(Function(f) f.Y), maxY = a.Group.Max(Function(f) f.Y)
+            Dim columnas = (From a In (From p In grupo.Pixels Group By x = p.X Into Group) Select x = a.x, minY = a.Group.Min(Function(f) f.Y), maxY = a.Group.Max(Function(f) f.Y)
                         Order By x).ToList()
 
             ' Width is the widest span inside a single row, not the bounding box. Height is
             ' the same for columns.
-            Dim anchura As Integer = s.Max(Function(g) g.maxX - g.minX + 1)
-            Dim altura As Integer = st.Max(Function(g) g.maxY - g.minY + 1)
+            Dim anchura As Integer = filas.Max(Function(g) g.maxX - g.minX + 1)
+            Dim altura As Integer = columnas.Max(Function(g) g.maxY - g.minY + 1)
 
             If (anchura >= longitudMinima1) AndAlso (altura >= longitudMinima1) AndAlso (Not (anchura < longitudMinima2 And altura < longitudMinima2)) Then
                 result.Add(grupo)
@@ -178,34 +178,34 @@ Public Class ClsAgruparPixels
                     If (grupo.AnchuraEstimadaMm Is Nothing OrElse grupoMasCercano.AnchuraEstimadaMm Is Nothing) Then
                         tieneQueSerAcumulado = True
                     Else
-                        Dim match = utlTamConocidos.BestMatchMm(grupo.AnchuraEstimadaMm, grupo.AlturaEstimadaMm)
-                        Dim match2 = utlTamConocidos.BestMatchMm(grupoMasCercano.AnchuraEstimadaMm, grupoMasCercano.AlturaEstimadaMm)
+                        Dim matchGrupo = utlTamConocidos.BestMatchMm(grupo.AnchuraEstimadaMm, grupo.AlturaEstimadaMm)
+                        Dim matchMasCercano = utlTamConocidos.BestMatchMm(grupoMasCercano.AnchuraEstimadaMm, grupoMasCercano.AlturaEstimadaMm)
 
                         ' A group under 10% of its best known size always merges. For example,
                         ' with a best match of 6000 mm², anything below 600 mm² is absorbed.
-                        If (grupo.AreaEstimadaMm < 0.1 * match.tamaño.AreaMm) OrElse (grupoMasCercano.AreaEstimadaMm < 0.1 * match2.tamaño.AreaMm) Then
+                        If (grupo.AreaEstimadaMm < 0.1 * matchGrupo.tamaño.AreaMm) OrElse (grupoMasCercano.AreaEstimadaMm < 0.1 * matchMasCercano.tamaño.AreaMm) Then
                             tieneQueSerAcumulado = True
                             GoTo lblSalirYAgruparlo
                         End If
 
-                        ' aux gets its own pixel list, so this trial merge leaves both groups
+                        ' grupoCombinado gets its own pixel list, so this trial merge leaves both groups
                         ' unchanged.
-                        Dim aux As New GrupoPixels(utlTamConocidos)
-                        aux.Pixels = grupo.Pixels.ToList()
-                        aux.Pixels.AddRange(grupoMasCercano.Pixels)
-                        aux.UpdateAllfromPixels()
+                        Dim grupoCombinado As New GrupoPixels(utlTamConocidos)
+                        grupoCombinado.Pixels = grupo.Pixels.ToList()
+                        grupoCombinado.Pixels.AddRange(grupoMasCercano.Pixels)
+                        grupoCombinado.UpdateAllfromPixels()
 
                         ' If the combined group has no corners or size estimate, the pair is
                         ' not merged.
-                        If (aux.EsquinasReferencia Is Nothing) OrElse (aux.AnchuraEstimadaMm Is Nothing OrElse aux.AlturaEstimadaMm Is Nothing) Then
+                        If (grupoCombinado.EsquinasReferencia Is Nothing) OrElse (grupoCombinado.AnchuraEstimadaMm Is Nothing OrElse grupoCombinado.AlturaEstimadaMm Is Nothing) Then
                             tieneQueSerAcumulado = False
                             GoTo lblSalirYAgruparlo
                         End If
 
-                        Dim match3 = utlTamConocidos.BestMatchMm(aux.AnchuraEstimadaMm, aux.AlturaEstimadaMm)
+                        Dim matchCombinado = utlTamConocidos.BestMatchMm(grupoCombinado.AnchuraEstimadaMm, grupoCombinado.AlturaEstimadaMm)
                         ' The pair is merged only if the combined shape matches a known size
                         ' at least as well as each part does alone.
-                        If match3.Similitud >= match.Similitud And match3.Similitud >= match2.Similitud Then
+                        If matchCombinado.Similitud >= matchGrupo.Similitud And matchCombinado.Similitud >= matchMasCercano.Similitud Then
                             tieneQueSerAcumulado = True
 
                         End If

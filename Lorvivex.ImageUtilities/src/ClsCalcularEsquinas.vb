@@ -223,14 +223,14 @@ Public Class ClsCalcularEsquinas
 
         Dim situacionCentroRecta As Boolean
 
-        Dim ntos() As Single
+        Dim distancias() As Single
         Dim dDistancias As Dictionary(Of IntPoint, Single)
 
         Dim mediaCjto As Single
         Dim stDevCjto As Single
 
         Dim result As LineSegment = Nothing
-        Dim cjto2 As List(Of IntPoint)
+        Dim cjtoFiltradoStdDev As List(Of IntPoint)
 
         Dim iterar As Boolean = True
 
@@ -284,13 +284,13 @@ Public Class ClsCalcularEsquinas
 
             'Calcular las distancias de cada punto a la recta
             dDistancias = Nothing
-            ntos = Nothing
-            CalcularDistancias(cjto, rectaEstandar, dDistancias, ntos)
+            distancias = Nothing
+            CalcularDistancias(cjto, rectaEstandar, dDistancias, distancias)
 
             Dim Estadist As IUtlEstadist = New ClsUtlEstadist()
 
-            mediaCjto = Estadist.Media(ntos)
-            stDevCjto = Estadist.StdDev(ntos, mediaCjto)
+            mediaCjto = Estadist.Media(distancias)
+            stDevCjto = Estadist.StdDev(distancias, mediaCjto)
 
             ' result is assigned before the threshold test, so a later exit through the point
             ' count still returns the most recent fit.
@@ -299,22 +299,22 @@ Public Class ClsCalcularEsquinas
                 Exit While
             End If
 
-            cjto2 = DescartarPuntosPorStdDev(dDistancias, mediaCjto, stDevCjto)
+            cjtoFiltradoStdDev = DescartarPuntosPorStdDev(dDistancias, mediaCjto, stDevCjto)
 
             ' If the deviation filter removed nothing, points whose situation holds every bit of
             ' criterioRechazoPuntos are dropped instead, so the set can still shrink.
-            If cjto.Count <> cjto2.Count Then
-                cjto = cjto2
+            If cjto.Count <> cjtoFiltradoStdDev.Count Then
+                cjto = cjtoFiltradoStdDev
                 iterar = False
             Else
-                Dim cjto3 = New List(Of IntPoint)()
+                Dim cjtoFiltradoSituacion = New List(Of IntPoint)()
                 For Each pto As IntPoint In cjto
                     If (UtlGeometria.SituacionPuntoRecta(rectaEstandar, pto) And criterioRechazoPuntos) <> criterioRechazoPuntos Then
-                        cjto3.Add(pto)
+                        cjtoFiltradoSituacion.Add(pto)
                     End If
                 Next
-                If cjto3.Count = cjto.Count Then Exit While
-                cjto = cjto3
+                If cjtoFiltradoSituacion.Count = cjto.Count Then Exit While
+                cjto = cjtoFiltradoSituacion
             End If
 
         End While

@@ -58,37 +58,37 @@ Public Class ClsPrepararImagen
 
         'Proceso...
         Using bmpTemp As Bitmap = _utlBitmap.ClonarConvertirPixelFormat(bmp)
-            Dim bmpTemp2 As Bitmap = Nothing
-            Dim bmpTemp3 As Bitmap = Nothing
-            ' bmpTemp2 only aliases bmpTemp or bmpTemp3 and is never disposed itself; the
-            ' Using disposes bmpTemp and bmpTemp3 is disposed below.
-            bmpTemp2 = bmpTemp
+            Dim bmpBase As Bitmap = Nothing
+            Dim bmpSinBordes As Bitmap = Nothing
+            ' bmpBase only aliases bmpTemp or bmpSinBordes and is never disposed itself; the
+            ' Using disposes bmpTemp and bmpSinBordes is disposed below.
+            bmpBase = bmpTemp
 
             'Limpiar bordes
             If _conf.LimpiarBordes Then
                 ' Factor 1.0 because cleaning runs before rescaling, on pixels at the input
                 ' resolution.
-                bmpTemp3 = _objLimpiarBordes.LimpiarBordes(bmpTemp, 1.0!)
-                bmpTemp2 = bmpTemp3
+                bmpSinBordes = _objLimpiarBordes.LimpiarBordes(bmpTemp, 1.0!)
+                bmpBase = bmpSinBordes
             End If
 
 
-            ' Preparar writes into the bitmap it receives; bmpTemp2 comes from
+            ' Preparar writes into the bitmap it receives; bmpBase comes from
             ' ClonarConvertirPixelFormat or LimpiarBordes, never directly from the caller's
             ' argument.
             If doNotApplyFilters Then
-                piis.Bitmap = Escalar(bmpTemp2, factorEscala)
+                piis.Bitmap = Escalar(bmpBase, factorEscala)
             Else
                 'Aplica los filtros
-                Dim bmpTemp4 As Bitmap = Preparar(bmpTemp2)
+                Dim bmpFiltrado As Bitmap = Preparar(bmpBase)
 
                 'Redimensiona
-                piis.Bitmap = Escalar(bmpTemp4, factorEscala)
-                bmpTemp4.Dispose()
+                piis.Bitmap = Escalar(bmpFiltrado, factorEscala)
+                bmpFiltrado.Dispose()
             End If
 
-            If (bmpTemp3 IsNot Nothing) Then
-                bmpTemp3.Dispose()
+            If (bmpSinBordes IsNot Nothing) Then
+                bmpSinBordes.Dispose()
             End If
         End Using
 
