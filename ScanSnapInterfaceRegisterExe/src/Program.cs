@@ -22,7 +22,7 @@ namespace ScanSnapInterfaceRegisterExe
             string pathappname = args[1];
             string iniPath = args[2];
             string parentRegKeyPath = string.Empty;
-            string parentRegKeyPath2 = string.Empty;
+            string vendorRegKeyPath = string.Empty;
 
             //注册表的项位置需要根据系统进行判断，不同操作系统注册表项不一致。
             if (Environment.Is64BitOperatingSystem == true)
@@ -30,12 +30,12 @@ namespace ScanSnapInterfaceRegisterExe
                 // On 64-bit Windows the vendor's key sits under Wow6432Node, the 32-bit registry
                 // view.
                 parentRegKeyPath = "SOFTWARE\\Wow6432Node\\PFU\\ScanSnap Extension\\";
-                parentRegKeyPath2 = "SOFTWARE\\Wow6432Node\\PFU\\";
+                vendorRegKeyPath = "SOFTWARE\\Wow6432Node\\PFU\\";
             }
             else
             {
                 parentRegKeyPath = "SOFTWARE\\PFU\\ScanSnap Extension\\";
-                parentRegKeyPath2 = "SOFTWARE\\PFU\\";
+                vendorRegKeyPath = "SOFTWARE\\PFU\\";
             }
          
             RegistryKey pfuKey = Registry.LocalMachine.OpenSubKey(parentRegKeyPath, true);
@@ -43,17 +43,17 @@ namespace ScanSnapInterfaceRegisterExe
             //判断ScanSnap Extension注册表项是否存在，null表示注册表项不存在。
             if (pfuKey == null)
             {
-                RegistryKey pfuKey2 = Registry.LocalMachine.OpenSubKey(parentRegKeyPath2, true);
+                RegistryKey vendorKey = Registry.LocalMachine.OpenSubKey(vendorRegKeyPath, true);
                 //判断PFU注册表项是否存在，null表示注册表项不存在。
-                if (pfuKey2 == null)
+                if (vendorKey == null)
                 {
                     // Without the vendor's PFU key nothing is created and the tool exits silently.
                     return;
                 }
                 else
                 {
-                    pfuKey2.CreateSubKey("ScanSnap Extension");
-                    pfuKey2.Close();
+                    vendorKey.CreateSubKey("ScanSnap Extension");
+                    vendorKey.Close();
                     // CreateSubKey's result is discarded, so the new key is reopened here for
                     // writing.
                     pfuKey = Registry.LocalMachine.OpenSubKey(parentRegKeyPath, true);
