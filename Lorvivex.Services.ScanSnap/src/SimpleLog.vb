@@ -59,12 +59,12 @@ Friend Class SimpleLog
     End Sub
     Public Shared Sub Log(ByVal strMensaje As String)
         Try
-            Dim methodName As String
+            Dim cabecera As String
             ' Frame 0 is Log itself, so frame 1 is the method that called it. Its name goes into
             ' every line.
             Dim callingFunction As System.Reflection.MethodBase = (New System.Diagnostics.StackTrace()).GetFrames()(1).GetMethod()
-            methodName = String.Format("[{0}]", DateTime.Now)
-            methodName += "[" + callingFunction.DeclaringType.Name + "." + callingFunction.Name + "]"
+            cabecera = String.Format("[{0}]", DateTime.Now)
+            cabecera += "[" + callingFunction.DeclaringType.Name + "." + callingFunction.Name + "]"
             Dim logDir As String = System.IO.Path.GetDirectoryName(LogPath)
             If Not Directory.Exists(logDir) Then
                 CreateDirectoryBubble(logDir)
@@ -76,7 +76,7 @@ Friend Class SimpleLog
             Else
                 salidaTexto = File.AppendText(LogPath)
             End If
-            Dim linea = String.Format("{0} {1}", methodName, strMensaje)
+            Dim linea = String.Format("{0} {1}", cabecera, strMensaje)
             salidaTexto.WriteLine(linea)
             salidaTexto.Close()
         Catch ex As Exception
