@@ -14,7 +14,6 @@ Friend Class SimpleLog
         If File.Exists(LogPath) Then
             Try
                 Dim fi As New FileInfo(LogPath)
-                Dim sizeFile = fi.Length
                 Dim sizeMB = fi.Length / 1048576
                 If (CLng(sizeMB) > 2) Then
                     File.Delete(LogPath)
@@ -76,8 +75,7 @@ Friend Class SimpleLog
             Else
                 salidaTexto = File.AppendText(LogPath)
             End If
-            Dim linea = String.Format("{0} {1}", cabecera, strMensaje)
-            salidaTexto.WriteLine(linea)
+            salidaTexto.WriteLine(String.Format("{0} {1}", cabecera, strMensaje))
             salidaTexto.Close()
         Catch ex As Exception
         End Try

@@ -205,8 +205,7 @@ Public Class StartScanningService
         If scanninngClass.FileNameFormat = EnumFileNameFormat.Normal Then
             scanninngClass.FileNameFormat = EnumFileNameFormat.Compact
             scanninngClass.FileCounterDigits = EnumFileCounterDigits.FourDigits
-            Dim nameFile = scanninngClass.FileName
-            scanninngClass.FileName = nameFile.Replace(".tif", "")
+            scanninngClass.FileName = scanninngClass.FileName.Replace(".tif", "")
 
         Else
             scanninngClass.FileName = DateTime.Now.ToString.Replace(" ", String.Empty)

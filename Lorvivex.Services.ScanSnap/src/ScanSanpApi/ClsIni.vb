@@ -70,7 +70,6 @@ Partial Public Class ClsIni
     End Sub
 
     Public Function ReadSection_Base(ByVal strSeccion As String, Optional ByVal Archivo As String = "") As String()
-        Dim entradas As String = String.Empty
         Dim caracteres(buffer.Capacity - 1) As Char
         Dim copiados As Integer
         If Not String.IsNullOrEmpty(Archivo) Then
