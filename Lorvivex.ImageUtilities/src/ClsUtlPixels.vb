@@ -228,33 +228,33 @@ Public Class ClsUtlPixels
                     ' column 5 gives 6000 + 15 = 6015.
                     Dim index As Integer = Stride * i + BytesPerPixel * j
 
-                    Dim Var As System.Drawing.Color = Nothing
+                    Dim colorPixel As System.Drawing.Color = Nothing
                     Select Case bitmapData.PixelFormat
 
                         Case System.Drawing.Imaging.PixelFormat.Format8bppIndexed
                             ' The byte is taken directly as a grey level; the palette is not
                             ' consulted.
                             Dim Grey = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index))
-                            Var = Drawing.Color.FromArgb(Grey, Grey, Grey)
+                            colorPixel = Drawing.Color.FromArgb(Grey, Grey, Grey)
                         Case System.Drawing.Imaging.PixelFormat.Format24bppRgb, System.Drawing.Imaging.PixelFormat.Format32bppRgb
                             ' GDI+ keeps these formats in memory as blue, green, red, so blue
                             ' is the first byte.
                             Dim Blue = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 0))
                             Dim Green = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 1))
                             Dim Red = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 2))
-                            Var = Drawing.Color.FromArgb(Red, Green, Blue)
+                            colorPixel = Drawing.Color.FromArgb(Red, Green, Blue)
                         Case System.Drawing.Imaging.PixelFormat.Format32bppArgb
                             Dim Blue = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 0))
                             Dim Green = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 1))
                             Dim Red = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 2))
                             Dim AlphaChannel = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 3))
-                            Var = Drawing.Color.FromArgb(Red, Green, Blue)
+                            colorPixel = Drawing.Color.FromArgb(Red, Green, Blue)
                         Case Else
                             Throw New Exception("Formato de imagen no soportado")
 
                     End Select
 
-                    MatrizColores(j, i) = Var
+                    MatrizColores(j, i) = colorPixel
                     Counter += 1
                 Next j
             Next i
@@ -284,29 +284,29 @@ Public Class ClsUtlPixels
 
                 Dim index As Integer = Stride * i + BytesPerPixel * j
 
-                Dim Var As System.Drawing.Color = Nothing
+                Dim colorPixel As System.Drawing.Color = Nothing
                 Select Case img.PixelFormat
 
                     Case System.Drawing.Imaging.PixelFormat.Format8bppIndexed
                         Dim Grey = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index))
-                        Var = Drawing.Color.FromArgb(Grey, Grey, Grey)
+                        colorPixel = Drawing.Color.FromArgb(Grey, Grey, Grey)
                     Case System.Drawing.Imaging.PixelFormat.Format24bppRgb, System.Drawing.Imaging.PixelFormat.Format32bppRgb
                         Dim Blue = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 0))
                         Dim Green = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 1))
                         Dim Red = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 2))
-                        Var = Drawing.Color.FromArgb(Red, Green, Blue)
+                        colorPixel = Drawing.Color.FromArgb(Red, Green, Blue)
                     Case System.Drawing.Imaging.PixelFormat.Format32bppArgb
                         Dim Blue = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 0))
                         Dim Green = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 1))
                         Dim Red = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 2))
                         Dim AlphaChannel = (System.Runtime.InteropServices.Marshal.ReadByte(Pointer, index + 3))
-                        Var = Drawing.Color.FromArgb(Red, Green, Blue)
+                        colorPixel = Drawing.Color.FromArgb(Red, Green, Blue)
                     Case Else
                         Throw New Exception("Formato de imagen no soportado")
 
                 End Select
 
-                MatrizColores(j, i) = Var
+                MatrizColores(j, i) = colorPixel
                 Counter += 1
             Next j
         Next i

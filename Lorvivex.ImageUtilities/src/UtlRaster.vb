@@ -192,22 +192,22 @@ Public Class UtlRaster
             ' Grouping leaves one entry per y, so SingleOrDefault cannot see duplicates.
             ' Because the query is deferred, the inner outline is grouped again on every outer
             ' row. Nothing means the row lies above or below the inner circle.
-            Dim group1 = query.Where(Function(g) g.y = fila).SingleOrDefault()
+            Dim filaInterior = query.Where(Function(g) g.y = fila).SingleOrDefault()
 
             ' Both loops are inclusive, so the inner outline pixels are part of the ring and
             ' only the space strictly inside them is left empty.
-            If group1 Is Nothing Then
+            If filaInterior Is Nothing Then
                 'Si no encuentra un grupo, entonces hay un solo segmento
                 For x = item.minX To item.maxX
                     puntos.Add(New IntPoint(x, fila))
                 Next
             Else
                 'Si hay segmento interior, solo pintar las laterales
-                For x = item.minX To group1.minX
+                For x = item.minX To filaInterior.minX
                     puntos.Add(New IntPoint(x, fila))
                 Next
 
-                For x = group1.maxX To item.maxX
+                For x = filaInterior.maxX To item.maxX
                     puntos.Add(New IntPoint(x, fila))
                 Next
             End If
