@@ -207,7 +207,6 @@ Public Class ClsUtlPixels
     End Function
     Public Function GetColorMatrix(bmp As System.Drawing.Bitmap) As System.Drawing.Color(,) Implements IUtlPixels.GetColorMatrix
 
-        Dim Size = bmp.Size.Height * bmp.Size.Width
         ' Whole bytes per pixel: 8bpp gives 1, 24bpp gives 3, 32bpp gives 4.
         Dim BytesPerPixel As Byte = System.Drawing.Image.GetPixelFormatSize(bmp.PixelFormat) / 8
         ' The grid is indexed (x, y), column first, matching the assignment inside the loop.
@@ -217,7 +216,6 @@ Public Class ClsUtlPixels
         Try
             Dim Stride As Integer = bitmapData.Stride
             Dim Pointer As IntPtr = bitmapData.Scan0
-            Dim Counter As Integer = 0
 
             For i As Integer = 0 To bitmapData.Height - 1
 
@@ -255,7 +253,6 @@ Public Class ClsUtlPixels
                     End Select
 
                     MatrizColores(j, i) = colorPixel
-                    Counter += 1
                 Next j
             Next i
         Catch ex As Exception
@@ -269,14 +266,12 @@ Public Class ClsUtlPixels
         Return MatrizColores
     End Function
     Public Function GetColorMatrix(img As AForge.Imaging.UnmanagedImage) As Drawing.Color(,) Implements IUtlPixels.GetColorMatrix
-        Dim Size = img.Height * img.Width
         Dim BytesPerPixel As Byte = System.Drawing.Image.GetPixelFormatSize(img.PixelFormat) / 8
         Dim MatrizColores(img.Width - 1, img.Height - 1) As System.Drawing.Color
 
         Dim Stride As Integer = img.Stride
         ' ImageData already points to unmanaged memory, so no locking is needed here.
         Dim Pointer As IntPtr = img.ImageData
-        Dim Counter As Integer = 0
 
         For i As Integer = 0 To img.Height - 1
 
@@ -307,7 +302,6 @@ Public Class ClsUtlPixels
                 End Select
 
                 MatrizColores(j, i) = colorPixel
-                Counter += 1
             Next j
         Next i
 
