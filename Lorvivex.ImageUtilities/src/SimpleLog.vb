@@ -75,9 +75,7 @@ Friend Class SimpleLog
             End If
 
             ' The timestamp uses the current culture's date format.
-            Dim strtext As String = Date.Now & " " & strMensaje
-
-            objwriter.WriteLine(strtext)
+            objwriter.WriteLine(Date.Now & " " & strMensaje)
             objwriter.Close()
         Catch ex As Exception
             ' Do nothing....
