@@ -19,15 +19,15 @@ Public Class AcuseReciboExtractorFechaArchivo
                 If nombreArchivo.Length < 10 Then
                     Return Nothing
                 Else
-                    Dim fecstr As Date = Date.MinValue
+                    Dim fecha As Date = Date.MinValue
                     Dim cultura As Globalization.CultureInfo = Globalization.CultureInfo.CreateSpecificCulture("es-ES")
                     Dim formato As String = "yyyyMMdd"
 
                     ' Exact parsing with no styles rejects spaces, letters and impossible values
                     ' such as month 13. It returns Nothing rather than throwing.
-                    If Date.TryParseExact(nombreArchivo.Substring(0, 8), formato, cultura, Globalization.DateTimeStyles.None, fecstr) Then
+                    If Date.TryParseExact(nombreArchivo.Substring(0, 8), formato, cultura, Globalization.DateTimeStyles.None, fecha) Then
 
-                        Return fecstr
+                        Return fecha
 
                     Else
                         Return Nothing

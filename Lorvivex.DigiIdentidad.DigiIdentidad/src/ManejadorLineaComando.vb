@@ -18,19 +18,19 @@ Public Class ManejadorLineaComando
 			Dim cmdOpen As New OpenDocumentCommand
 			cmdOpen.Execute(ventanaPrincipal)
 		ElseIf args.Length = 3 Then
-			Dim str2 = args(1)
-			Dim str3 = args(2)
+			Dim palabraComando = args(1)
+			Dim origen = args(2)
 			' Only the exact strings "Comando" followed by "Carpeta", "Archivo" or "Escaner" are
 			' recognised; anything else is ignored.
-			If str2 = "Comando" Then
+			If palabraComando = "Comando" Then
 
-				If str3 = "Carpeta" Then
+				If origen = "Carpeta" Then
 					' The handlers are attached to ContentRendered, so processing starts only
 					' after the main window has first been drawn.
 					AddHandler ventanaPrincipal.ContentRendered, AddressOf ProcesarDesdeCarpeta
-				ElseIf str3 = "Archivo" Then
+				ElseIf origen = "Archivo" Then
 					AddHandler ventanaPrincipal.ContentRendered, AddressOf ProcesarDesdeArchivo
-				ElseIf str3 = "Escaner" Then
+				ElseIf origen = "Escaner" Then
 					MessageBox.Show("Comando Escaner addhnadler")
 					AddHandler ventanaPrincipal.ContentRendered, AddressOf ProcesarDesdeEscaner
 				End If
@@ -43,19 +43,19 @@ Public Class ManejadorLineaComando
 	Private Sub ProcesarDesdeArchivo(ByVal sender As Object, ByVal e As EventArgs)
 		' This reads Application.Current.MainWindow, not the window given to Ejecutar; the cast
 		' throws if that window is not Main.
-		Dim igHSuscripcion As Main = CType(Application.Current.MainWindow, Main)
-		MainCommands.ProcesarArchivoCommand.Execute(igHSuscripcion)
+		Dim ventanaPrincipal As Main = CType(Application.Current.MainWindow, Main)
+		MainCommands.ProcesarArchivoCommand.Execute(ventanaPrincipal)
 	End Sub
 	Private Sub ProcesarDesdeEscaner(ByVal sender As Object, ByVal e As EventArgs)
-		Dim igHSuscripcion As Main = CType(Application.Current.MainWindow, Main)
-		MainCommands.ProcesarEscanerCommand.Execute(igHSuscripcion)
+		Dim ventanaPrincipal As Main = CType(Application.Current.MainWindow, Main)
+		MainCommands.ProcesarEscanerCommand.Execute(ventanaPrincipal)
 	End Sub
 	Private Sub ProcesarDesdeCarpeta(ByVal sender As Object, ByVal e As EventArgs)
-		Dim igHSuscripcion As Main = CType(Application.Current.MainWindow, Main)
+		Dim ventanaPrincipal As Main = CType(Application.Current.MainWindow, Main)
 		' The confirmation is skipped for folder processing started from the command line, and the
 		' flag is not reset here.
 		MainCommands.ProcesarCarpetaCommand.AnularConfirmacion = True
-		MainCommands.ProcesarCarpetaCommand.Execute(igHSuscripcion)
+		MainCommands.ProcesarCarpetaCommand.Execute(ventanaPrincipal)
 	End Sub
 
 End Class

@@ -37,11 +37,11 @@ Public Class SaveCommand
             Try
                 ' The XML path is derived from the document number, so the number must be set
                 ' before saving.
-                Dim objeto_dni As String = ventanaPrincipal.EditorDocIdentidad.ObtenerDocumento().NumeroDocumento
+                Dim numeroDocumento As String = ventanaPrincipal.EditorDocIdentidad.ObtenerDocumento().NumeroDocumento
 
                 Dim XmlRepository As Repositorio.Repositorio = FactoriaRepositorio.InstanciarRepositorioSegunOpciones()
                 Dim xmlFileName As String
-                xmlFileName = XmlRepository.GetXmlFilePath(objeto_dni)
+                xmlFileName = XmlRepository.GetXmlFilePath(numeroDocumento)
 
                 Dim identidad = ventanaPrincipal.EditorDocIdentidad.ObtenerDocumento()
 

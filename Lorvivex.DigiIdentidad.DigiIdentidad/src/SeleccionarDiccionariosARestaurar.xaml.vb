@@ -122,13 +122,13 @@ Public Class SeleccionarDiccionariosARestaurar
         ' Parallel to ListaDiccionarios by position, so a copy that succeeded is not repeated on a
         ' later pass.
         Dim seHanCopiado(ListaDiccionarios.Count - 1) As Boolean
-        Dim contador2 As Integer
+        Dim indice As Integer
 
         Do
             fallidos = False
-            contador2 = 0
+            indice = 0
             For Each DiccSeleccionado As CheckedListItemDiccionario In ListaDiccionarios
-                If (Not seHanCopiado(contador2)) Then
+                If (Not seHanCopiado(indice)) Then
 
                     If (DiccSeleccionado.IsChecked) Then
                         ' ArchivoXML is only a file name. The factory copy is looked up under the
@@ -136,13 +136,13 @@ Public Class SeleccionarDiccionariosARestaurar
                         archOrigen = IO.Path.Combine(My.Application.Info.DirectoryPath, "Configuracion\DigiIdentidad\" & DiccSeleccionado.ArchivoXML)
                         archDestino = DiccSeleccionado.RutaDelDiccionario
                         If (copiarArchivo(archOrigen, archDestino) = True) Then
-                            seHanCopiado(contador2) = True
+                            seHanCopiado(indice) = True
                         Else
                             fallidos = True
                         End If
                     End If
                 End If
-                contador2 = contador2 + 1
+                indice = indice + 1
             Next
 
             ' Each failing pass while numIntentos is 0 to 5 waits 500 ms, for six waits or about 3

@@ -28,10 +28,10 @@ Public Class ntnOpcionesDiccionarios
 		vbprincipal.Width = Maximo
 	End Sub
 	Private Sub CancelarCambios_Click(sender As Object, e As RoutedEventArgs)
-		Dim point1 As String = LocalizeResources.GetString(ResourceKeys.ntnOpcionesDiccionariosCodeBehind_CancelarCambios_Click_MsgBoxEstaUsted) & vbCr & LocalizeResources.GetString(ResourceKeys.ntnOpcionesDiccionariosCodeBehind_CancelarCambios_Click_MsgBoxSeRestableceran)
-		Dim point2 As String = LocalizeResources.GetString(ResourceKeys.ntnOpcionesDiccionariosCodeBehind_CancelarCambios_Click_MsgBoxDeseaContinuar)
+		Dim textoMensaje As String = LocalizeResources.GetString(ResourceKeys.ntnOpcionesDiccionariosCodeBehind_CancelarCambios_Click_MsgBoxEstaUsted) & vbCr & LocalizeResources.GetString(ResourceKeys.ntnOpcionesDiccionariosCodeBehind_CancelarCambios_Click_MsgBoxSeRestableceran)
+		Dim tituloMensaje As String = LocalizeResources.GetString(ResourceKeys.ntnOpcionesDiccionariosCodeBehind_CancelarCambios_Click_MsgBoxDeseaContinuar)
 
-		If MsgBox(point1, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, point2) = MsgBoxResult.No Then
+		If MsgBox(textoMensaje, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, tituloMensaje) = MsgBoxResult.No Then
 			Exit Sub
 		End If
 		' Discards unsaved changes by re-reading the last saved settings.
@@ -41,12 +41,12 @@ Public Class ntnOpcionesDiccionarios
 	Private Sub btnAbrirDiccionarios_Click(sender As Object, e As RoutedEventArgs)
 		Dim culture As String = LocalizeDictionary.CurrentCulture.ToString()
 		' Passes the current UI culture name as the editor's only argument.
-		Dim cc As Process = Process.Start(RutaDiccionario, culture)
+		Dim procesoEditor As Process = Process.Start(RutaDiccionario, culture)
 		' Waits until the editor exits, so the reload below sees what it saved; the panel does not
 		' respond meanwhile.
-		cc.WaitForExit()
-		cc.Dispose()
-		'Cuando cc termina es porque cerramos los diccionarios hay que recargarlos
+		procesoEditor.WaitForExit()
+		procesoEditor.Dispose()
+		'Cuando procesoEditor termina es porque cerramos los diccionarios hay que recargarlos
 
 		Main.RecargarDiccionarios()
 	End Sub
@@ -118,9 +118,9 @@ Public Class ntnOpcionesDiccionarios
 	End Sub
 
 	Private Sub pnlTitulo_MouseLeftButtonDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
-		Dim window1 As Window = Window.GetWindow(Me)
+		Dim ventana As Window = Window.GetWindow(Me)
 		' DragMove needs the left button held down, which this handler guarantees.
-		window1.DragMove()
+		ventana.DragMove()
 	End Sub
 
 	Private Sub pnlTitulo_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs)
