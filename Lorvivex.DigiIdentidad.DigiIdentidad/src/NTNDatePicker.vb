@@ -139,7 +139,7 @@ Friend Class NtnDatePicker
         For i As Integer = 0 To VisualTreeHelper.GetChildrenCount(depObj) - 1
             Dim child As DependencyObject = VisualTreeHelper.GetChild(depObj, i)
             Dim result As T = TryCast(child, T)
-            Dim tmp As Object = If(result IsNot Nothing, DirectCast(result, Object), GetChildOfType(Of T)(child))
+            Dim tmp As Object = If(result IsNot Nothing, result, GetChildOfType(Of T)(child))
             If Not IsNothing(tmp) Then Return tmp
         Next
         Return Nothing

@@ -133,7 +133,7 @@ Partial Public Class ntnOpcionesColorterapiaPaneles
             ' The picker is chosen by the button's x:Name, so renaming a Copy button in the
             ' XAML needs the matching Case changed here. An unmatched name keeps the previous
             ' copied colour but still repaints the Paste buttons.
-            Dim picker As String = CType(sender, Object).Name.ToString
+            Dim picker As String = sender.Name.ToString
             Select Case picker
                 Case "btFondoDocCopy"
                     myColorCopiado = Me.cpFullAlphaFondoDoc.SelectedColor
@@ -165,7 +165,7 @@ Partial Public Class ntnOpcionesColorterapiaPaneles
     Private Sub cmdPegarColorExecuted(ByVal sender As Object, ByVal e As System.Windows.Input.ExecutedRoutedEventArgs)
         ' OriginalSource is the Paste button that raised the command. The Case strings must
         ' match the x:Name values in the XAML.
-        Dim picker As String = CType(e.OriginalSource, Object).Name.ToString
+        Dim picker As String = e.OriginalSource.Name.ToString
         Select Case picker
             Case "btFondoDocPaste"
                 ' Pasting only changes the picker's selection. The ColorDisplay keeps its

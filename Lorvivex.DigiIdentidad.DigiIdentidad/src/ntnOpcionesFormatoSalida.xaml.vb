@@ -88,7 +88,7 @@ Partial Public Class ntnOpcionesFormatoSalida : Inherits UserControl
         ' Text is empty while nothing is selected, and the compression state is then left as it
         ' is.
         If ComboFormatoImagen.Text <> "" Then
-            If CObj(ComboFormatoImagen.SelectedItem) = 0 OrElse CObj(ComboFormatoImagen.SelectedItem) = 1 Then
+            If ComboFormatoImagen.SelectedItem = 0 OrElse ComboFormatoImagen.SelectedItem = 1 Then
                 ComboCompresionImagen.IsEnabled = True
             Else
                 ComboCompresionImagen.IsEnabled = False

@@ -240,7 +240,7 @@ Public Class ntnOpcionesMain
             Me.btnHoteles_Click(Nothing, Nothing)
             _PaginaConErrorMostrada = True
             Exit Sub
-        ElseIf Not CType(FactoriaUserControls.GetntnOpcionesAcuseRecibo, obmezaOpcionesAcuseRecibo).Save Then
+        ElseIf Not FactoriaUserControls.GetntnOpcionesAcuseRecibo.Save Then
             Me.btnAcuseDeRecibos_Click(Nothing, Nothing)
             _PaginaConErrorMostrada = True
             Exit Sub
