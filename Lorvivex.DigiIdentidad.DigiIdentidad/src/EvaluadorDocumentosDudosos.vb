@@ -71,7 +71,7 @@ Public Class EvaluadorDocumentosDudosos
             '    el proceso interactivo, o en el interactivo si contiene un error.
             documento.ResultadoAcuseRecibo.ValidarAcuseRecibo()
             'Si el acuse es inválido, obtenemos la información del error
-            'Es posible que el límite del OMR haya sido inferior al rasgo del ruido (#28718)
+            'Es posible que el límite del OMR haya sido inferior al rasgo del ruido
             If documento.ResultadoAcuseRecibo.Casillas.Resultado = CasillaTypeEnum.No_definida Then
                 documento.ResultadoAcuseRecibo.LastErrorMessage = documento.ResultadoAcuseRecibo.LastErrorMessage
             End If
@@ -176,7 +176,7 @@ Public Class EvaluadorDocumentosDudosos
                                         ' rejected for age, so requests from earlier years are
                                         ' accepted.
                                         If diferencia.TotalDays > Integer.MaxValue Then
-                                            'Se ha cambiado la validación de fechas, ya que no es problema tener requerimientos de años anteriores #36367
+                                            'Se ha cambiado la validación de fechas, ya que no es problema tener requerimientos de años anteriores
                                             SimpleLog.Log(String.Format(
                                                 "{0} La fecha es demasiado antigua. Han pasado {1} días y el límite son {2}",
                                                 f.RutaImagenAnverso, diferencia.TotalDays, Integer.MaxValue), False)
