@@ -189,7 +189,7 @@ Partial Public Class Main
         If msg = _idMessage Then
             Application.Current.Shutdown()
         ElseIf msg = 74 Then
-            Return CType(0, IntPtr)
+            Return IntPtr.Zero
         End If
 
         Return IntPtr.Zero
