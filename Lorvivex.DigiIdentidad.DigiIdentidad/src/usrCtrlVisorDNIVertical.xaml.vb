@@ -804,8 +804,7 @@ Public Class UsrCtrlVisorDNIVertical
                         ' Stored rotation stays within 0..359: 270 + 180 = 450, Mod 360 gives 90.
                         ' It only advances when the incremental save succeeded, so it matches what
                         ' is on disk.
-                        Dim intRotacion1 As Integer = (_DocumentoActual.RotacionCaraA + intAngulo) Mod 360
-                        _DocumentoActual.RotacionCaraA = intRotacion1
+                        _DocumentoActual.RotacionCaraA = (_DocumentoActual.RotacionCaraA + intAngulo) Mod 360
                     End If
                 End If
 
@@ -814,8 +813,7 @@ Public Class UsrCtrlVisorDNIVertical
                     _PictureImagingPdf2.RotatePage(intAngulo)
                     Me.VisorGDPicture2.Redraw()
                     _PictureImagingPdf2.SaveToFileInc(_DocumentoActual.RutaImagenReverso)
-                    Dim intRotacion2 As Integer = (_DocumentoActual.RotacionCaraB + intAngulo) Mod 360
-                    _DocumentoActual.RotacionCaraB = intRotacion2
+                    _DocumentoActual.RotacionCaraB = (_DocumentoActual.RotacionCaraB + intAngulo) Mod 360
                 End If
             Else
                 Dim blnReloadDoument As Boolean = False
@@ -834,8 +832,7 @@ Public Class UsrCtrlVisorDNIVertical
                     ' the reload below.
                     Me.VisorGDPicture.RemoveAllRegions()
                     Me.VisorGDPicture.Rotate(intRotacion)
-                    Dim intRotacion1 As Integer = (_DocumentoActual.RotacionCaraA + intAngulo) Mod 360
-                    _DocumentoActual.RotacionCaraA = intRotacion1
+                    _DocumentoActual.RotacionCaraA = (_DocumentoActual.RotacionCaraA + intAngulo) Mod 360
                 End If
 
                 If Not String.IsNullOrEmpty(_DocumentoActual.RutaImagenReverso) Then
@@ -847,8 +844,7 @@ Public Class UsrCtrlVisorDNIVertical
                         End If
                         Me.VisorGDPicture2.RemoveAllRegions()
                         Me.VisorGDPicture2.Rotate(intRotacion)
-                        Dim intRotacion2 As Integer = (_DocumentoActual.RotacionCaraB + intAngulo) Mod 360
-                        _DocumentoActual.RotacionCaraB = intRotacion2
+                        _DocumentoActual.RotacionCaraB = (_DocumentoActual.RotacionCaraB + intAngulo) Mod 360
                     End If
                 End If
 
@@ -1043,8 +1039,7 @@ Public Class UsrCtrlVisorDNIVertical
             If anverso Then
                 _PictureImagingPdf.RotatePage(aangulo)
                 If _PictureImagingPdf.SaveToFileInc(ruta) = GdPictureStatus.OK Then
-                    Dim aRotacion1 = (_DocumentoActual.RotacionCaraA + aangulo) Mod 360
-                    _DocumentoActual.RotacionCaraA = aRotacion1
+                    _DocumentoActual.RotacionCaraA = (_DocumentoActual.RotacionCaraA + aangulo) Mod 360
 
                 Else
                     MessageBox.Show(Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_GuardarCambiosImgPDFRotar_StringNoSeHa) & _PictureImagingPdf.GetStat().ToString(),
@@ -1056,8 +1051,7 @@ Public Class UsrCtrlVisorDNIVertical
             Else
                 _PictureImagingPdf2.RotatePage(aangulo)
                 If _PictureImagingPdf2.SaveToFileInc(ruta) = GdPictureStatus.OK Then
-                    Dim aRotacion2 = (_DocumentoActual.RotacionCaraB + aangulo) Mod 360
-                    _DocumentoActual.RotacionCaraB = aRotacion2
+                    _DocumentoActual.RotacionCaraB = (_DocumentoActual.RotacionCaraB + aangulo) Mod 360
                 Else
                     MessageBox.Show(Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_GuardarCambiosImgPDFRotar_StringNoSeHa) & _PictureImagingPdf2.GetStat().ToString(),
                                     Lorvivex.DigiIdentidad.Localization.LocalizeResources.GetString(ResourceKeys.UsrCtrlVisorDNIVertical_GuardarCambiosImgPDFRotar_StringOperacionNoCompletada),
