@@ -181,8 +181,8 @@ Public Class UsrCtrlVisorDNIVertical
         VisorGDPictureFoto.ZoomMode = ViewerZoomMode.ZoomModeFitToViewer
         ' Rotations done from each viewer's own controls are written straight back to that face's
         ' file.
-        AddHandler VisorGDPicture.Rotation, AddressOf quehagoenelevento
-        AddHandler VisorGDPicture2.Rotation, AddressOf quehagoenelevento2
+        AddHandler VisorGDPicture.Rotation, AddressOf GuardarRotacionAnverso
+        AddHandler VisorGDPicture2.Rotation, AddressOf GuardarRotacionReverso
 
     End Sub
 
@@ -985,7 +985,7 @@ Public Class UsrCtrlVisorDNIVertical
     ''' Handles the viewer's Rotation event by writing the anverso back to its own file in the same
     ''' format. A PDF is saved incrementally instead.
     ''' </summary>
-    Private Sub quehagoenelevento(ByVal Rotation As RotateFlipType)
+    Private Sub GuardarRotacionAnverso(ByVal Rotation As RotateFlipType)
 
         If Not String.IsNullOrEmpty(_DocumentoActual.RutaImagenAnverso) Then
             Dim ExtAnverso As String = System.IO.Path.GetExtension(_DocumentoActual.RutaImagenAnverso).ToUpper
@@ -996,14 +996,14 @@ Public Class UsrCtrlVisorDNIVertical
             End If
         End If
     End Sub
-    Private Sub quehagoenelevento2(ByVal Rotation As RotateFlipType)
+    Private Sub GuardarRotacionReverso(ByVal Rotation As RotateFlipType)
 
         If Not String.IsNullOrEmpty(_DocumentoActual.RutaImagenReverso) Then
-            Dim ExtAnverso As String = System.IO.Path.GetExtension(_DocumentoActual.RutaImagenReverso).ToUpper
+            Dim ExtReverso As String = System.IO.Path.GetExtension(_DocumentoActual.RutaImagenReverso).ToUpper
             If m_DocumentFormat = DocumentFormat.DocumentFormatPDF Then
                 GuardarCambiosImgPDFRotar(_DocumentoActual.RutaImagenReverso, False, Rotation)
             Else
-                GuardarCambiosImg(_DocumentoActual.RutaImagenReverso, _PtrReverso, ExtAnverso)
+                GuardarCambiosImg(_DocumentoActual.RutaImagenReverso, _PtrReverso, ExtReverso)
             End If
         End If
     End Sub
