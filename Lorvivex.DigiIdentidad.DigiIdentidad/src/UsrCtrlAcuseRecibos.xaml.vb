@@ -297,9 +297,9 @@ Public Class UsrCtrlAcuseRecibos
                         Dim casillaTag As Object = panelFila.Tag
 
                         ' Single-box rows are built with the CheckBox as their first child.
-                        Dim chEuro As CheckBox = panelFila.Children(0)
-                        chEuro.Tag = casillaTag
-                        dicCkChBoxCasilla.Add(New KeyValuePair(Of CheckBox, Casilla)(chEuro, casillaTag))
+                        Dim chbAislada As CheckBox = panelFila.Children(0)
+                        chbAislada.Tag = casillaTag
+                        dicCkChBoxCasilla.Add(New KeyValuePair(Of CheckBox, Casilla)(chbAislada, casillaTag))
 
                     End If
 
