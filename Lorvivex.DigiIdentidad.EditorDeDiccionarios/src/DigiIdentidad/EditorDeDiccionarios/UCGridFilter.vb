@@ -21,7 +21,7 @@ Public Class UCGridFilter
 
     Private WithEvents txtFilter As TextBox
     Private _Label As Label
-    Private Label3 As Label
+    Private lblFilter As Label
     Private picFind As PictureBox
 
     ''' <summary>
@@ -35,15 +35,15 @@ Public Class UCGridFilter
 
     Public Sub New()
         picFind = New PictureBox With {.Image = Global.Lorvivex.My.Resources.Find, .SizeMode = PictureBoxSizeMode.Zoom, .Location = New Point(4, 6), .Size = New Size(24, 24)}
-        Label3 = New Label With {.AutoSize = True, .Location = New Point(30, 11), .BackColor = Color.Transparent, .ForeColor = Color.White}
+        lblFilter = New Label With {.AutoSize = True, .Location = New Point(30, 11), .BackColor = Color.Transparent, .ForeColor = Color.White}
         _Label = New Label With {.AutoSize = True, .Location = New Point(80, 11), .BackColor = Color.Transparent, .ForeColor = Color.White}
         txtFilter = New TextBox With {.Location = New Point(190, 7), .Width = 200, .Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right, .CharacterCasing = CharacterCasing.Upper}
-        Me.Controls.AddRange(New Control() {picFind, Label3, _Label, txtFilter})
+        Me.Controls.AddRange(New Control() {picFind, lblFilter, _Label, txtFilter})
         Me.BackgroundImage = Global.Lorvivex.My.Resources.BlueFilterBGAlter
         Me.BackColor = Color.FromArgb(50, 152, 220)
         Me.Size = New Size(400, 35)
 
-        Label3.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.UCGridFilter_New_Label3Text)
+        lblFilter.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.UCGridFilter_New_Label3Text)
         _Label.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.UCGridFilter_New_LabelText)
     End Sub
 
