@@ -34,7 +34,7 @@ Partial Class MainForm
         Me.PnlLorvivexactions = New System.Windows.Forms.Panel()
         Me.Button2 = New System.Windows.Forms.Button()
         Me.CmdCombineDicc = New System.Windows.Forms.Button()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.CmdRemoveSpaces = New System.Windows.Forms.Button()
         Me.txtChar2 = New System.Windows.Forms.TextBox()
         Me.txtChar1 = New System.Windows.Forms.TextBox()
         Me.CmdMassiveCorrection = New System.Windows.Forms.Button()
@@ -147,7 +147,7 @@ Partial Class MainForm
         Me.PnlLorvivexactions.BackColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(126, Byte), Integer), CType(CType(194, Byte), Integer))
         Me.PnlLorvivexactions.Controls.Add(Me.Button2)
         Me.PnlLorvivexactions.Controls.Add(Me.CmdCombineDicc)
-        Me.PnlLorvivexactions.Controls.Add(Me.Button1)
+        Me.PnlLorvivexactions.Controls.Add(Me.CmdRemoveSpaces)
         Me.PnlLorvivexactions.Controls.Add(Me.txtChar2)
         Me.PnlLorvivexactions.Controls.Add(Me.txtChar1)
         Me.PnlLorvivexactions.Controls.Add(Me.CmdMassiveCorrection)
@@ -199,25 +199,25 @@ Partial Class MainForm
         Me.CmdCombineDicc.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.CmdCombineDicc.UseVisualStyleBackColor = True
         '
-        'Button1
+        'CmdRemoveSpaces
         '
-        Me.Button1.BackColor = System.Drawing.SystemColors.Control
-        Me.Button1.BackgroundImage = CType(resources.GetObject("Button1.BackgroundImage"), System.Drawing.Image)
-        Me.Button1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
-        Me.Button1.FlatAppearance.BorderColor = System.Drawing.Color.Black
-        Me.Button1.FlatAppearance.BorderSize = 0
-        Me.Button1.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Red
-        Me.Button1.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
-        Me.Button1.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.Button1.ForeColor = System.Drawing.Color.White
-        Me.Button1.Image = Global.Lorvivex.My.Resources.Resources.text
-        Me.Button1.ImageAlign = System.Drawing.ContentAlignment.TopCenter
-        Me.Button1.Location = New System.Drawing.Point(37, 158)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(132, 52)
-        Me.Button1.TabIndex = 33
-        Me.Button1.TextAlign = System.Drawing.ContentAlignment.BottomCenter
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.CmdRemoveSpaces.BackColor = System.Drawing.SystemColors.Control
+        Me.CmdRemoveSpaces.BackgroundImage = CType(resources.GetObject("CmdRemoveSpaces.BackgroundImage"), System.Drawing.Image)
+        Me.CmdRemoveSpaces.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CmdRemoveSpaces.FlatAppearance.BorderColor = System.Drawing.Color.Black
+        Me.CmdRemoveSpaces.FlatAppearance.BorderSize = 0
+        Me.CmdRemoveSpaces.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Red
+        Me.CmdRemoveSpaces.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.CmdRemoveSpaces.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CmdRemoveSpaces.ForeColor = System.Drawing.Color.White
+        Me.CmdRemoveSpaces.Image = Global.Lorvivex.My.Resources.Resources.text
+        Me.CmdRemoveSpaces.ImageAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.CmdRemoveSpaces.Location = New System.Drawing.Point(37, 158)
+        Me.CmdRemoveSpaces.Name = "CmdRemoveSpaces"
+        Me.CmdRemoveSpaces.Size = New System.Drawing.Size(132, 52)
+        Me.CmdRemoveSpaces.TabIndex = 33
+        Me.CmdRemoveSpaces.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.CmdRemoveSpaces.UseVisualStyleBackColor = True
         '
         'txtChar2
         '
@@ -612,7 +612,7 @@ Partial Class MainForm
     Friend WithEvents CmdMassiveCorrection As System.Windows.Forms.Button
     Public WithEvents txtChar2 As System.Windows.Forms.TextBox
     Public WithEvents txtChar1 As System.Windows.Forms.TextBox
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents CmdRemoveSpaces As System.Windows.Forms.Button
     Friend WithEvents CmdCombineDicc As System.Windows.Forms.Button
     Friend WithEvents Button2 As System.Windows.Forms.Button
     Friend WithEvents MainCitiesCountryEditor As Lorvivex.DigiIdentidad.EditorDeDiccionarios.UCCitiesCountries

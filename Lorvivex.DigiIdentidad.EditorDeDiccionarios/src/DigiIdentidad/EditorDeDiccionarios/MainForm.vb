@@ -40,7 +40,7 @@ Public Class MainForm
         'cargamos textos con la clave del diccionario de traducciones
         Me.Label1.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.MainForm_New_Label1)
         Me.CmdMassiveCorrection.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.MainForm_New_CmdMassiveCorrectionText)
-        Me.Button1.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.MainForm_New_Button1Text)
+        Me.CmdRemoveSpaces.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.MainForm_New_Button1Text)
         Me.CmdCombineDicc.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.MainForm_New_CmdCombineDiccText)
         Me.CmdAcercaDe.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.MainForm_New_CmdAcercaDeText)
         Me.CmdDeleteCorrection.Text = LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.MainForm_New_CmdDeleteCorrectionText)
@@ -554,7 +554,7 @@ Public Class MainForm
     ''' Removes spaces across the generic dictionary. It is limited to generic editors like the bulk
     ''' replacement above, and has no confirmation step.
     ''' </summary>
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub CmdRemoveSpaces_Click(sender As Object, e As EventArgs) Handles CmdRemoveSpaces.Click
         'suprimir espacios
         If TypeOf ActiveEditor Is UCGenericDictionary Then
 
