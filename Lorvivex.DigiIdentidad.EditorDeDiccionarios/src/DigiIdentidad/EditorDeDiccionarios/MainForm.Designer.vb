@@ -32,7 +32,7 @@ Partial Class MainForm
         Me.MainGenericDictionaryEditor = New Lorvivex.DigiIdentidad.EditorDeDiccionarios.UCGenericDictionary()
         Me.Panel5 = New System.Windows.Forms.Panel()
         Me.PnlLorvivexactions = New System.Windows.Forms.Panel()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.CmdListUnpairedCountries = New System.Windows.Forms.Button()
         Me.CmdCombineDicc = New System.Windows.Forms.Button()
         Me.CmdRemoveSpaces = New System.Windows.Forms.Button()
         Me.txtChar2 = New System.Windows.Forms.TextBox()
@@ -145,7 +145,7 @@ Partial Class MainForm
         'PnlLorvivexactions
         '
         Me.PnlLorvivexactions.BackColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(126, Byte), Integer), CType(CType(194, Byte), Integer))
-        Me.PnlLorvivexactions.Controls.Add(Me.Button2)
+        Me.PnlLorvivexactions.Controls.Add(Me.CmdListUnpairedCountries)
         Me.PnlLorvivexactions.Controls.Add(Me.CmdCombineDicc)
         Me.PnlLorvivexactions.Controls.Add(Me.CmdRemoveSpaces)
         Me.PnlLorvivexactions.Controls.Add(Me.txtChar2)
@@ -158,26 +158,26 @@ Partial Class MainForm
         Me.PnlLorvivexactions.Size = New System.Drawing.Size(200, 762)
         Me.PnlLorvivexactions.TabIndex = 5
         '
-        'Button2
+        'CmdListUnpairedCountries
         '
-        Me.Button2.BackColor = System.Drawing.SystemColors.Control
-        Me.Button2.BackgroundImage = CType(resources.GetObject("Button2.BackgroundImage"), System.Drawing.Image)
-        Me.Button2.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
-        Me.Button2.FlatAppearance.BorderColor = System.Drawing.Color.Black
-        Me.Button2.FlatAppearance.BorderSize = 0
-        Me.Button2.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Red
-        Me.Button2.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
-        Me.Button2.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.Button2.ForeColor = System.Drawing.Color.White
-        Me.Button2.Image = Global.Lorvivex.My.Resources.Resources.text
-        Me.Button2.ImageAlign = System.Drawing.ContentAlignment.TopCenter
-        Me.Button2.Location = New System.Drawing.Point(37, 698)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(132, 52)
-        Me.Button2.TabIndex = 35
-        Me.Button2.Text = "Script"
-        Me.Button2.TextAlign = System.Drawing.ContentAlignment.BottomCenter
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.CmdListUnpairedCountries.BackColor = System.Drawing.SystemColors.Control
+        Me.CmdListUnpairedCountries.BackgroundImage = CType(resources.GetObject("CmdListUnpairedCountries.BackgroundImage"), System.Drawing.Image)
+        Me.CmdListUnpairedCountries.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CmdListUnpairedCountries.FlatAppearance.BorderColor = System.Drawing.Color.Black
+        Me.CmdListUnpairedCountries.FlatAppearance.BorderSize = 0
+        Me.CmdListUnpairedCountries.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Red
+        Me.CmdListUnpairedCountries.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.CmdListUnpairedCountries.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CmdListUnpairedCountries.ForeColor = System.Drawing.Color.White
+        Me.CmdListUnpairedCountries.Image = Global.Lorvivex.My.Resources.Resources.text
+        Me.CmdListUnpairedCountries.ImageAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.CmdListUnpairedCountries.Location = New System.Drawing.Point(37, 698)
+        Me.CmdListUnpairedCountries.Name = "CmdListUnpairedCountries"
+        Me.CmdListUnpairedCountries.Size = New System.Drawing.Size(132, 52)
+        Me.CmdListUnpairedCountries.TabIndex = 35
+        Me.CmdListUnpairedCountries.Text = "Script"
+        Me.CmdListUnpairedCountries.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.CmdListUnpairedCountries.UseVisualStyleBackColor = True
         '
         'CmdCombineDicc
         '
@@ -614,7 +614,7 @@ Partial Class MainForm
     Public WithEvents txtChar1 As System.Windows.Forms.TextBox
     Friend WithEvents CmdRemoveSpaces As System.Windows.Forms.Button
     Friend WithEvents CmdCombineDicc As System.Windows.Forms.Button
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents CmdListUnpairedCountries As System.Windows.Forms.Button
     Friend WithEvents MainCitiesCountryEditor As Lorvivex.DigiIdentidad.EditorDeDiccionarios.UCCitiesCountries
 End Class
 End Namespace

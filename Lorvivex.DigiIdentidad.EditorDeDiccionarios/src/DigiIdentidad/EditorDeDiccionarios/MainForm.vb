@@ -659,7 +659,7 @@ Public Class MainForm
     ''' same trimmed name in the information dictionary. The StreamWriter overwrites any existing
     ''' output file.
     ''' </summary>
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub CmdListUnpairedCountries_Click(sender As Object, e As EventArgs) Handles CmdListUnpairedCountries.Click
 
         Dim missing As List(Of String) = New List(Of String)
         Dim dic As DiccionarioGenerico = New DiccionarioGenerico(("C:\Users\usuario.EQUIPO\AppData\Roaming\Lorvivex\DigiIdentidad\Paises.xml"))
