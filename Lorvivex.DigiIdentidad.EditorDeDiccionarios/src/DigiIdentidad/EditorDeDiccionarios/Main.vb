@@ -14,8 +14,7 @@ Module Main
         If commandLineArgs.Length > 1 Then
             Dim newLenguaje As String = commandLineArgs(1)
             If cultures.Contains(newLenguaje) Then
-                Dim c = New CultureInfo(newLenguaje)
-                LocalizeDictionary.Instance.Culture = c
+                LocalizeDictionary.Instance.Culture = New CultureInfo(newLenguaje)
             End If
         End If
         Dim f As New MainForm
