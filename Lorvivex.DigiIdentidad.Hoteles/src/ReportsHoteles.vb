@@ -107,16 +107,13 @@ Public Class ReportsHoteles
     End Sub
 
     Private Function GetNumberAndLine() As String
-        Dim num As String
-
         Dim rutaArchivo = ControlHoteles.ObtenerArchivo(ControlHoteles.LeerConfiguracion)
 
         Dim result As Integer = File.ReadAllLines(rutaArchivo).Count
 
         ' A file with no lines still yields 1. A file ending in ".007" with 3 lines gives "007-3".
         If result < 1 Then result = 1
-        num = System.IO.Path.GetExtension(rutaArchivo).Replace(".", String.Empty) & "-" & result.ToString
-        Return num
+        Return System.IO.Path.GetExtension(rutaArchivo).Replace(".", String.Empty) & "-" & result.ToString
     End Function
 
 End Class
