@@ -163,8 +163,7 @@ Public Class Repositorio
             ' points to the stored images.
             pInfo.SetValue(myDoc, _PathDestino, Nothing)
 
-            Dim _ItemCopia As New ItemCopia(_NewPathOrigen, _PathDestino)
-            listaFiles.Add(_ItemCopia)
+            listaFiles.Add(New ItemCopia(_NewPathOrigen, _PathDestino))
 
         End If
     End Sub
