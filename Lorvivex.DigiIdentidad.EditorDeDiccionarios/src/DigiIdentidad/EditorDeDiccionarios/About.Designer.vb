@@ -27,7 +27,7 @@ Partial Class About
         Me.cmdAccept = New System.Windows.Forms.Button()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
-        Me.LinkLabel1 = New System.Windows.Forms.LinkLabel()
+        Me.lnkWeb = New System.Windows.Forms.LinkLabel()
         CType(Me.AcceptIcon, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -75,18 +75,18 @@ Partial Class About
         Me.Label2.TabIndex = 41
         Me.Label2.Text = "©Lorvivex - 2011"
         '
-        'LinkLabel1
+        'lnkWeb
         '
-        Me.LinkLabel1.AutoSize = True
-        Me.LinkLabel1.BackColor = System.Drawing.Color.Transparent
-        Me.LinkLabel1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.LinkLabel1.LinkColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer))
-        Me.LinkLabel1.Location = New System.Drawing.Point(174, 144)
-        Me.LinkLabel1.Name = "LinkLabel1"
-        Me.LinkLabel1.Size = New System.Drawing.Size(73, 13)
-        Me.LinkLabel1.TabIndex = 42
-        Me.LinkLabel1.TabStop = True
-        Me.LinkLabel1.Text = "Lorvivex.es"
+        Me.lnkWeb.AutoSize = True
+        Me.lnkWeb.BackColor = System.Drawing.Color.Transparent
+        Me.lnkWeb.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lnkWeb.LinkColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer))
+        Me.lnkWeb.Location = New System.Drawing.Point(174, 144)
+        Me.lnkWeb.Name = "lnkWeb"
+        Me.lnkWeb.Size = New System.Drawing.Size(73, 13)
+        Me.lnkWeb.TabIndex = 42
+        Me.lnkWeb.TabStop = True
+        Me.lnkWeb.Text = "Lorvivex.es"
         '
         'About
         '
@@ -96,7 +96,7 @@ Partial Class About
         Me.BackgroundImage = Global.Lorvivex.My.Resources.Resources.About
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
         Me.ClientSize = New System.Drawing.Size(397, 238)
-        Me.Controls.Add(Me.LinkLabel1)
+        Me.Controls.Add(Me.lnkWeb)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.AcceptIcon)
@@ -115,6 +115,6 @@ Partial Class About
     Friend WithEvents cmdAccept As System.Windows.Forms.Button
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents LinkLabel1 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnkWeb As System.Windows.Forms.LinkLabel
 End Class
 End Namespace

@@ -29,7 +29,7 @@ Public Class About
         Me.AcceptIcon_Click(Nothing, Nothing)
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
+    Private Sub lnkWeb_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkWeb.LinkClicked
         ' Process.Start with a URL on .NET Framework goes through the shell, so the site opens in
         ' the default browser.
         Process.Start("http://www.lorvivex.es")
