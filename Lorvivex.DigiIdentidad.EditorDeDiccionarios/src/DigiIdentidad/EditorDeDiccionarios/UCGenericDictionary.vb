@@ -444,7 +444,7 @@ Public Class UCGenericDictionary
 
     Private Function GetGridLookAndFeel() As GridConfig
 
-        Dim cbsMainTopicSR_Row1 As System.Drawing.Color = System.Drawing.Color.FromArgb(50, 152, 220)
+        Dim selectedRowColor As System.Drawing.Color = System.Drawing.Color.FromArgb(50, 152, 220)
 
 
         ' Both selected-row colours are the same and so are both unselected ones, so those rows
@@ -452,8 +452,8 @@ Public Class UCGenericDictionary
         Return New GridConfig With {.HeaderRowsBrushColor1 = Color.DarkGray,
                                          .HeaderRowsBrushColor2 = Color.Gainsboro,
                                          .HeaderRowsBrushGradientMode = Drawing2D.LinearGradientMode.Vertical,
-                                         .SelectedRowsBrushColor1 = cbsMainTopicSR_Row1,
-                                         .SelectedRowsBrushColor2 = cbsMainTopicSR_Row1,
+                                         .SelectedRowsBrushColor1 = selectedRowColor,
+                                         .SelectedRowsBrushColor2 = selectedRowColor,
                                          .SelectedRowsBrushGradientMode = Drawing2D.LinearGradientMode.Vertical,
                                          .UnSelectedRowsBrushColor1 = System.Drawing.Color.White,
                                          .UnSelectedRowsBrushColor2 = Color.White,
