@@ -131,8 +131,8 @@ Public Class UCCountriesDictionary
         End If
         ' The grid is bound to CountriesList, so the list index of the new item is also its row
         ' index.
-        Dim row1 As Integer = CountriesList.IndexOf(pais)
-        grdTerms.Rows(row1).Selected = True
+        Dim newPaisRowIndex As Integer = CountriesList.IndexOf(pais)
+        grdTerms.Rows(newPaisRowIndex).Selected = True
         ConfigureGrids()
         _GridHelper.ScrollToSelectedRow(grdTerms)
         frmAddCountry.Dispose()
