@@ -52,7 +52,7 @@ Public Class DiffCalculator
 
         For Each clave As String In clavesDcombine
 
-            Dim newCorrection As Boolean = False
+            Dim isNewKey As Boolean = False
 
             Dim newKeyAction As ActionOverDictionary = Nothing
 
@@ -61,7 +61,7 @@ Public Class DiffCalculator
 
                 ' Corrections for a new key skip the Dbase lookup, because the key has no
                 ' corrections there yet.
-                newCorrection = True
+                isNewKey = True
 
                 myDictActions.Add(newKeyAction)
             End If
@@ -79,7 +79,7 @@ Public Class DiffCalculator
                     Dim xAction As ActionOverDictionary
 
 
-                    If newCorrection Then
+                    If isNewKey Then
 
                         ' Duplicate corrections under a new key each produce an action.
                         xAction = New ActionOverDictionary() With {.ActionType = EnumDictionaryActionType.addCorrectionToKey, .Correction = correccion, .Dictionary = Me.Dbase, .Key = clave, .PrerequisiteAction = newKeyAction}
