@@ -71,13 +71,13 @@ Public Class UCCitiesCountries
     End Sub
     Public Sub DelTerm() Implements IDictionary.DelTerm
         If _GridHelper.ThereIsARowSelected(grdTerms) Then
-            Dim en = New ConfirmationForm
+            Dim frmConfirmacion = New ConfirmationForm
             ' The first cell of the selected row is shown upper-cased in the confirmation.
-            en.SetElement(grdTerms.SelectedRows(0).Cells(0).Value.ToString.ToUpper)
-            If en.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            frmConfirmacion.SetElement(grdTerms.SelectedRows(0).Cells(0).Value.ToString.ToUpper)
+            If frmConfirmacion.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 CiudadPaisLists.Remove(grdTerms.SelectedRows(0).DataBoundItem)
             End If
-            en.Dispose()
+            frmConfirmacion.Dispose()
         End If
     End Sub
     Public Sub EditCurrentTerm() Implements IDictionary.EditCurrentTerm
