@@ -17,8 +17,8 @@ Module Main
                 LocalizeDictionary.Instance.Culture = New CultureInfo(newLenguaje)
             End If
         End If
-        Dim f As New MainForm
-        f.ShowDialog()
+        Dim frmMain As New MainForm
+        frmMain.ShowDialog()
 
     End Sub
 
