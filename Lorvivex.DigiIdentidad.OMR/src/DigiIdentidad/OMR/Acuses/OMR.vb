@@ -2187,78 +2187,78 @@ Public Class OMR
     Private Function VerificarBordesCasilla(ByVal preparedImage As UnmanagedImage, ByVal blob As MyBlob, ByVal grosorMaximoLineasDivisorias As Single) As Boolean
 
         'left
-        Dim r As Integer = 1
-        Dim myBoolTop As Boolean = False
-        Do
-            If r > 2 * grosorMaximoLineasDivisorias Then
-                Exit Do
-            End If
-            Dim c As Single = blob.Rectangle.Left + grosorMaximoLineasDivisorias - r
-            Dim Colores As List(Of Color) = Me.GetPixels(preparedImage, c, blob.Rectangle.Top, c, blob.Rectangle.Bottom - 1)
-            myBoolTop = Colores.All(Function(c2 As Color) c2.R = 0 And c2.G = 0 And c2.B = 0)
-
-            If myBoolTop Then
-                Exit Do
-            End If
-
-            r += 1
-        Loop
-
-        'right
-        Dim left As Integer = 1
-        Dim myBoolRight As Boolean = False
-        Do
-            If left > 2 * grosorMaximoLineasDivisorias Then
-                Exit Do
-            End If
-            Dim a As Single = blob.Rectangle.Right - 1 - grosorMaximoLineasDivisorias + left
-            Dim Colores As List(Of Color) = Me.GetPixels(preparedImage, a, blob.Rectangle.Top, a, blob.Rectangle.Bottom - 1)
-            myBoolRight = Colores.All(Function(c2 As Color) c2.R = 0 And c2.G = 0 And c2.B = 0)
-
-            If myBoolRight Then
-                Exit Do
-            End If
-
-            left += 1
-        Loop
-
-        'top
-        Dim t As Integer = 1
-        Dim myBoolBottom As Boolean = False
-        Do
-            If t > 2 * grosorMaximoLineasDivisorias Then
-                Exit Do
-            End If
-            Dim b As Single = blob.Rectangle.Top + grosorMaximoLineasDivisorias - t
-            Dim Colores As List(Of Color) = Me.GetPixels(preparedImage, blob.Rectangle.Left, b, blob.Rectangle.Right - 1, b)
-            myBoolBottom = Colores.All(Function(c2 As Color) c2.R = 0 And c2.G = 0 And c2.B = 0)
-
-            If myBoolBottom Then
-                Exit Do
-            End If
-
-            t += 1
-        Loop
-
-        'bottom
-        Dim bottom As Integer = 1
+        Dim offsetLeft As Integer = 1
         Dim myBoolLeft As Boolean = False
         Do
-            If bottom > 2 * grosorMaximoLineasDivisorias Then
+            If offsetLeft > 2 * grosorMaximoLineasDivisorias Then
                 Exit Do
             End If
-            Dim d As Single = blob.Rectangle.Bottom - 1 - grosorMaximoLineasDivisorias + bottom
-            Dim Colores As List(Of Color) = Me.GetPixels(preparedImage, blob.Rectangle.Left, d, blob.Rectangle.Right - 1, d)
+            Dim leftX As Single = blob.Rectangle.Left + grosorMaximoLineasDivisorias - offsetLeft
+            Dim Colores As List(Of Color) = Me.GetPixels(preparedImage, leftX, blob.Rectangle.Top, leftX, blob.Rectangle.Bottom - 1)
             myBoolLeft = Colores.All(Function(c2 As Color) c2.R = 0 And c2.G = 0 And c2.B = 0)
 
             If myBoolLeft Then
                 Exit Do
             End If
 
-            bottom += 1
+            offsetLeft += 1
         Loop
 
-        Return myBoolTop And myBoolRight And myBoolBottom And myBoolLeft
+        'right
+        Dim offsetRight As Integer = 1
+        Dim myBoolRight As Boolean = False
+        Do
+            If offsetRight > 2 * grosorMaximoLineasDivisorias Then
+                Exit Do
+            End If
+            Dim rightX As Single = blob.Rectangle.Right - 1 - grosorMaximoLineasDivisorias + offsetRight
+            Dim Colores As List(Of Color) = Me.GetPixels(preparedImage, rightX, blob.Rectangle.Top, rightX, blob.Rectangle.Bottom - 1)
+            myBoolRight = Colores.All(Function(c2 As Color) c2.R = 0 And c2.G = 0 And c2.B = 0)
+
+            If myBoolRight Then
+                Exit Do
+            End If
+
+            offsetRight += 1
+        Loop
+
+        'top
+        Dim offsetTop As Integer = 1
+        Dim myBoolTop As Boolean = False
+        Do
+            If offsetTop > 2 * grosorMaximoLineasDivisorias Then
+                Exit Do
+            End If
+            Dim topY As Single = blob.Rectangle.Top + grosorMaximoLineasDivisorias - offsetTop
+            Dim Colores As List(Of Color) = Me.GetPixels(preparedImage, blob.Rectangle.Left, topY, blob.Rectangle.Right - 1, topY)
+            myBoolTop = Colores.All(Function(c2 As Color) c2.R = 0 And c2.G = 0 And c2.B = 0)
+
+            If myBoolTop Then
+                Exit Do
+            End If
+
+            offsetTop += 1
+        Loop
+
+        'bottom
+        Dim offsetBottom As Integer = 1
+        Dim myBoolBottom As Boolean = False
+        Do
+            If offsetBottom > 2 * grosorMaximoLineasDivisorias Then
+                Exit Do
+            End If
+            Dim bottomY As Single = blob.Rectangle.Bottom - 1 - grosorMaximoLineasDivisorias + offsetBottom
+            Dim Colores As List(Of Color) = Me.GetPixels(preparedImage, blob.Rectangle.Left, bottomY, blob.Rectangle.Right - 1, bottomY)
+            myBoolBottom = Colores.All(Function(c2 As Color) c2.R = 0 And c2.G = 0 And c2.B = 0)
+
+            If myBoolBottom Then
+                Exit Do
+            End If
+
+            offsetBottom += 1
+        Loop
+
+        Return myBoolLeft And myBoolRight And myBoolTop And myBoolBottom
 
     End Function
 
