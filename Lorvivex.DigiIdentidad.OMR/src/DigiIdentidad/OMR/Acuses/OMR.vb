@@ -1446,10 +1446,10 @@ Public Class OMR
                 Else
 
                     Dim center As New IntPoint(candidateRectangle.Left + candidateRectangle.Width \ 2, candidateRectangle.Top + candidateRectangle.Height \ 2)
-                    Dim foundRectangle As Rectangle? = Me.FindRectangle1(preparedImage, center, Columna, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
+                    Dim foundRectangle As Rectangle? = Me.FindRectangleInEdgeRanges(preparedImage, center, Columna, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
 
                     If foundRectangle.HasValue Then
-                        ' FindRectangle1 returns the outline; shrinking it by one pixel per side
+                        ' FindRectangleInEdgeRanges returns the outline; shrinking it by one pixel per side
                         ' gives an interior rectangle like those from BlobCounter.
                         candidateRectangle = New Rectangle(foundRectangle.Value.Left + 1, foundRectangle.Value.Top + 1, foundRectangle.Value.Width - 2, foundRectangle.Value.Height - 2)
                         found = True
@@ -1470,7 +1470,7 @@ Public Class OMR
 
     ''' <summary>
     ''' A blob counts as delimited when the outline one pixel outside its interior rectangle passes
-    ''' CheckRectanguloNegro. Otherwise FindRectangle1 searches around its centre, and if that also
+    ''' CheckRectanguloNegro. Otherwise FindRectangleInEdgeRanges searches around its centre, and if that also
     ''' fails the box leaves the column.
     ''' </summary>
     Private Sub EliminarBlobsNoDelimitados(ByVal preparedImage As UnmanagedImage, ByVal grosorMedioLineasDivisorias As Single, ByVal grosorMaximoLineasDivisorias As Single, ByVal columnas As List(Of MyBlobs))
@@ -1483,7 +1483,7 @@ Public Class OMR
                                        New Size(blob.Rectangle.Width + 2, blob.Rectangle.Height + 2)) Then
                     blob.BordesDetectados = True
                 Else
-                    Dim candidateRectangle As Rectangle? = Me.FindRectangle1(preparedImage, blob.CentroRectangulo, Columna, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
+                    Dim candidateRectangle As Rectangle? = Me.FindRectangleInEdgeRanges(preparedImage, blob.CentroRectangulo, Columna, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
                     If candidateRectangle.HasValue Then
                         If Not blob.Rectangle.Equals(candidateRectangle) Then
                             blob.Rectangle = candidateRectangle.Value
@@ -1528,12 +1528,12 @@ Public Class OMR
             Dim centroCasilla As New AForge.Point(CasillaDeRef.Rectangulo.Left + CasillaWidth / 2 + DeltaX, CasillaDeRef.Rectangulo.Top + CasillaHeigh / 2 + DeltaY)
 
             Dim candidateRectangle As Rectangle? = Nothing
-            ' FindRectangle1 lets each edge move only two line thicknesses; the wider and slower
-            ' FindRectangle2 is the fallback. The thickness parameters are Integer here, so the
+            ' FindRectangleInEdgeRanges lets each edge move only two line thicknesses; the wider and slower
+            ' FindRectangleFromCenter is the fallback. The thickness parameters are Integer here, so the
             ' measured Single values arrive rounded.
-            candidateRectangle = Me.FindRectangle1(preparedImage, centroCasilla, New Size(CasillaWidth, CasillaHeigh), grosorMedioLineasDivisorias, grosorMaximoLineaDivisoria)
+            candidateRectangle = Me.FindRectangleInEdgeRanges(preparedImage, centroCasilla, New Size(CasillaWidth, CasillaHeigh), grosorMedioLineasDivisorias, grosorMaximoLineaDivisoria)
             If Not candidateRectangle.HasValue Then
-                candidateRectangle = Me.FindRectangle2(preparedImage, centroCasilla, New Size(CasillaWidth, CasillaHeigh), grosorMedioLineasDivisorias, grosorMaximoLineaDivisoria)
+                candidateRectangle = Me.FindRectangleFromCenter(preparedImage, centroCasilla, New Size(CasillaWidth, CasillaHeigh), grosorMedioLineasDivisorias, grosorMaximoLineaDivisoria)
             End If
 
             If candidateRectangle.HasValue Then
@@ -1559,7 +1559,7 @@ Public Class OMR
     ''' smallest and largest box heights around center.Y. The more the boxes of a column differ in
     ''' size, the larger and slower the search gets.
     ''' </summary>
-    Private Function FindRectangle1(ByVal preparedImage As UnmanagedImage, ByVal center As AForge.IntPoint, ByVal columna As MyBlobs, ByVal grosorMedioLineasDivisorias As Single, ByVal grosorMaximoLineasDivisorias As Single) As Rectangle?
+    Private Function FindRectangleInEdgeRanges(ByVal preparedImage As UnmanagedImage, ByVal center As AForge.IntPoint, ByVal columna As MyBlobs, ByVal grosorMedioLineasDivisorias As Single, ByVal grosorMaximoLineasDivisorias As Single) As Rectangle?
 
         Dim grosorLineaDivisoria As Single = grosorMedioLineasDivisorias / 2
         Dim startLeft As Single = columna.Min(Function(f) f.Rectangle.Left) - grosorMaximoLineasDivisorias - grosorLineaDivisoria
@@ -1571,7 +1571,7 @@ Public Class OMR
         Dim startBottom As Double = center.Y + columna.Min(Function(f) f.Rectangle.Height) / 2 - 1 - grosorMaximoLineasDivisorias - grosorLineaDivisoria
         Dim stopBottom As Double = center.Y + columna.Max(Function(f) f.Rectangle.Height) / 2 - 1 + grosorMaximoLineasDivisorias + grosorLineaDivisoria
 
-        Return Me.FindRectangle1(preparedImage, startLeft, stopLeft, _
+        Return Me.FindRectangleInEdgeRanges(preparedImage, startLeft, stopLeft, _
                               startTop, stopTop, _
                               startRight, stopRight, _
                               startBottom, stopBottom, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
@@ -1583,7 +1583,7 @@ Public Class OMR
     ''' it. For example, centre X 600, expected width 55 and maximum thickness 3 give a left-edge
     ''' range of 573 ± 6, i.e. 567 to 579.
     ''' </summary>
-    Private Function FindRectangle1(ByVal preparedImage As UnmanagedImage, ByVal centroCasilla As AForge.IntPoint, ByVal expectedSize As System.Drawing.Size, ByVal grosorMedioLineasDivisorias As Single, ByVal grosorMaximoLineaDivisoria As Single) As Rectangle?
+    Private Function FindRectangleInEdgeRanges(ByVal preparedImage As UnmanagedImage, ByVal centroCasilla As AForge.IntPoint, ByVal expectedSize As System.Drawing.Size, ByVal grosorMedioLineasDivisorias As Single, ByVal grosorMaximoLineaDivisoria As Single) As Rectangle?
 
         Dim startLeft As Single = centroCasilla.X - expectedSize.Width \ 2 - 2 * grosorMaximoLineaDivisoria
         Dim stopLeft As Single = centroCasilla.X - expectedSize.Width \ 2 + 2 * grosorMaximoLineaDivisoria
@@ -1594,7 +1594,7 @@ Public Class OMR
         Dim startBottom As Integer = centroCasilla.Y + expectedSize.Height \ 2 - 2 * grosorMaximoLineaDivisoria
         Dim stopBottom As Integer = centroCasilla.Y + expectedSize.Height \ 2 + 2 * grosorMaximoLineaDivisoria
 
-        Return Me.FindRectangle1(preparedImage, CInt(startLeft), CInt(stopLeft), _
+        Return Me.FindRectangleInEdgeRanges(preparedImage, CInt(startLeft), CInt(stopLeft), _
                               CInt(startTop), CInt(stopTop), _
                               startRight, stopRight, _
                               startBottom, stopBottom, grosorMedioLineasDivisorias, grosorMaximoLineaDivisoria)
@@ -1606,7 +1606,7 @@ Public Class OMR
     ''' product of the four range lengths. Ranges of 13 values each already mean 13^4 = 28,561 calls
     ''' to CheckRectanguloNegro, so keep the ranges narrow.
     ''' </summary>
-    Protected Function FindRectangle1(ByVal preparedImage As UnmanagedImage, ByVal startLeft As Integer, ByVal stopLeft As Integer, ByVal startTop As Integer, ByVal stopTop As Integer, ByVal startRight As Integer, ByVal stopRight As Integer, ByVal startBottom As Integer, ByVal stopBottom As Integer, ByVal grosorMedioLineasDivisorias As Single, ByVal grosorMaximoLineasDivisorias As Single) As Rectangle?
+    Protected Function FindRectangleInEdgeRanges(ByVal preparedImage As UnmanagedImage, ByVal startLeft As Integer, ByVal stopLeft As Integer, ByVal startTop As Integer, ByVal stopTop As Integer, ByVal startRight As Integer, ByVal stopRight As Integer, ByVal startBottom As Integer, ByVal stopBottom As Integer, ByVal grosorMedioLineasDivisorias As Single, ByVal grosorMaximoLineasDivisorias As Single) As Rectangle?
 
         Dim detectedRectangle As Rectangle? = Nothing
         Dim detectedBiggestRectangle As Rectangle? = Nothing
@@ -1666,23 +1666,23 @@ Public Class OMR
     ' --------------------------------------------------------------------------------------------------
 
 
-    Private Function FindRectangle2(ByVal preparedImage As UnmanagedImage, ByVal center As AForge.IntPoint, ByVal columna As MyBlobs, ByVal grosorMedioLineasDivisorias As Single, ByVal grosorMaximoLineasDivisorias As Single) As Rectangle?
+    Private Function FindRectangleFromCenter(ByVal preparedImage As UnmanagedImage, ByVal center As AForge.IntPoint, ByVal columna As MyBlobs, ByVal grosorMedioLineasDivisorias As Single, ByVal grosorMaximoLineasDivisorias As Single) As Rectangle?
 
         Dim grosorLineaDivisoria As Single = grosorMedioLineasDivisorias / 2
         Dim expectedWidth As Single = columna.Max(Function(f) f.Rectangle.Width) + grosorMaximoLineasDivisorias + grosorLineaDivisoria
         Dim expectedHeigth As Single = columna.Max(Function(f) f.Rectangle.Height) + grosorMaximoLineasDivisorias + grosorLineaDivisoria
 
-        Return Me.FindRectangle2(preparedImage, center, New System.Drawing.Size(expectedWidth, expectedHeigth), grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
+        Return Me.FindRectangleFromCenter(preparedImage, center, New System.Drawing.Size(expectedWidth, expectedHeigth), grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
 
     End Function
 
     ''' <summary>
     ''' Fallback search that grows outwards from the centre. Each edge may move up to expectedSize
     ''' plus the maximum line thickness away from the centre, clamped to the image. Every
-    ''' combination is tried, so this is far heavier than FindRectangle1: a 55 px wide box explores
+    ''' combination is tried, so this is far heavier than FindRectangleInEdgeRanges: a 55 px wide box explores
     ''' nearly 60 positions per horizontal edge.
     ''' </summary>
-    Protected Function FindRectangle2(ByVal preparedImage As UnmanagedImage, ByVal center As AForge.IntPoint, ByVal expectedSize As System.Drawing.Size, ByVal grosorMedioLineaDivisoria As Single, ByVal grosorMaximoLineaDivisoria As Single) As Rectangle?
+    Protected Function FindRectangleFromCenter(ByVal preparedImage As UnmanagedImage, ByVal center As AForge.IntPoint, ByVal expectedSize As System.Drawing.Size, ByVal grosorMedioLineaDivisoria As Single, ByVal grosorMaximoLineaDivisoria As Single) As Rectangle?
 
         Dim startLeft As Single = System.Math.Max(0, center.X - expectedSize.Width - grosorMaximoLineaDivisoria)
         Dim stopRight As Single = System.Math.Min(preparedImage.Width - 1, center.X + expectedSize.Width + grosorMaximoLineaDivisoria)
@@ -2023,19 +2023,19 @@ Public Class OMR
                     newRectangle = New Rectangle(newBlob.Rectangle.Left - 1, contrapuesto.Rectangle.Top - 1, newBlob.Rectangle.Width + 2, contrapuesto.Rectangle.Height + 2)
                     ' The rectangle is one pixel larger than an interior on every side. If that
                     ' outline passes CheckRectanguloNegro the interior is used; otherwise
-                    ' FindRectangle1 searches around its centre.
+                    ' FindRectangleInEdgeRanges searches around its centre.
                     If Me._shapesHelper.CheckRectanguloNegro(preparedImage, newRectangle) Then
                         newRectangle = New Rectangle(newRectangle.Left + 1, newRectangle.Top + 1, newRectangle.Width - 2, newRectangle.Height - 2)
                     Else
                         ' Tratar de localizar el rectangulo desde el centro de la casilla
                         Dim center As New IntPoint(newRectangle.Left + newRectangle.Width \ 2, newRectangle.Top + newRectangle.Height \ 2)
-                        Dim foundRectangle As Rectangle? = Me.FindRectangle1(preparedImage, center, col, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
+                        Dim foundRectangle As Rectangle? = Me.FindRectangleInEdgeRanges(preparedImage, center, col, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
                         If foundRectangle.HasValue Then newRectangle = New Rectangle(foundRectangle.Value.Left + 1, foundRectangle.Value.Top + 1, foundRectangle.Value.Width - 2, foundRectangle.Value.Height - 2)
                     End If
                 Else
                     ' Tratar de localizar el rectangulo desde el centro de la casilla
                     Dim center As New IntPoint(newRectangle.Left + newRectangle.Width \ 2, newRectangle.Top + newRectangle.Height \ 2)
-                    Dim foundRectangle As Rectangle? = Me.FindRectangle1(preparedImage, center, col, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
+                    Dim foundRectangle As Rectangle? = Me.FindRectangleInEdgeRanges(preparedImage, center, col, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
                     If foundRectangle.HasValue Then newRectangle = New Rectangle(foundRectangle.Value.Left + 1, foundRectangle.Value.Top + 1, foundRectangle.Value.Width - 2, foundRectangle.Value.Height - 2)
                 End If
 
@@ -2328,7 +2328,7 @@ Public Class OMR
                 If Not RectanguloCandidato.HasValue Then
                     Dim center As New IntPoint(blobsColumnaDcha.X + CInt(blobsColumnaDcha.AnchuraMedia) \ 2, _
                                                blobSuperiorIzqda.Rectangle.Y + CInt(blobsColumnaDcha.AlturaMedia) \ 2)
-                    RectanguloCandidato = Me.FindRectangle1(preparedImage, center, blobsColumnaDcha, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
+                    RectanguloCandidato = Me.FindRectangleInEdgeRanges(preparedImage, center, blobsColumnaDcha, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
                 End If
 
                 If RectanguloCandidato.HasValue Then
@@ -2351,7 +2351,7 @@ Public Class OMR
                 If Not RectanguloCandidato.HasValue Then
                     Dim center As New IntPoint(blobsColumnaIzqda.X + CInt(blobsColumnaIzqda.AnchuraMedia) \ 2, _
                                                blobSuperiorDcha.Rectangle.Y + CInt(blobsColumnaIzqda.AlturaMedia) \ 2)
-                    RectanguloCandidato = Me.FindRectangle1(preparedImage, center, blobsColumnaIzqda, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
+                    RectanguloCandidato = Me.FindRectangleInEdgeRanges(preparedImage, center, blobsColumnaIzqda, grosorMedioLineasDivisorias, grosorMaximoLineasDivisorias)
 
                 End If
 
