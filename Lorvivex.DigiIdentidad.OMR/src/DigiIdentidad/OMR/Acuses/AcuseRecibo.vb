@@ -616,7 +616,7 @@ Namespace DigiIdentidad.OMR.Acuses
             Dim listaDerecha = Me.ColumnaDerecha
 
             ' Primera visita
-            Dim casillaAusenteDomicilio1 = CasillaTypeEnum.No_definida
+            Dim casilla1 = CasillaTypeEnum.No_definida
             ' seguna visita
             Dim casilla2 = CasillaTypeEnum.No_definida
 
@@ -626,7 +626,7 @@ Namespace DigiIdentidad.OMR.Acuses
             ' SingleOrDefault above would throw with two marked boxes; ValidarCasillasExcluyentes
             ' rejects that case before this rule runs.
             If casilla1Marcada IsNot Nothing Then
-                casillaAusenteDomicilio1 = casilla1Marcada.TipoCasilla
+                casilla1 = casilla1Marcada.TipoCasilla
             End If
 
             ' Comprueba que solo ha y marcado un estado final de 2ª visita
@@ -640,22 +640,22 @@ Namespace DigiIdentidad.OMR.Acuses
 
             'Establecemos el resultado por las marcas encontradas
 
-            If casillaAusenteDomicilio1 = CasillaTypeEnum.No_definida And casilla2 = CasillaTypeEnum.No_definida Then
+            If casilla1 = CasillaTypeEnum.No_definida And casilla2 = CasillaTypeEnum.No_definida Then
                 ' No se han detectado casillas
                 Me.LastErrorMessage = "No se han detectado casillas marcadas"
                 Me.LogData()
                 Return False
 
-            ElseIf casillaAusenteDomicilio1 <> CasillaTypeEnum.No_definida And casilla2 = CasillaTypeEnum.No_definida Then
+            ElseIf casilla1 <> CasillaTypeEnum.No_definida And casilla2 = CasillaTypeEnum.No_definida Then
                 ' Hay estado en primera visita y no hay en segunda
                 Me.LastErrorMessage = String.Empty
-                Me.Casillas.Resultado = casillaAusenteDomicilio1
+                Me.Casillas.Resultado = casilla1
                 ' A lone first-visit mark becomes the result, whether final or not. Example:
                 ' AusenteReparto1 alone gives AusenteReparto1.
                 Me.LogData()
                 Return True
 
-            ElseIf casillaAusenteDomicilio1 = CasillaTypeEnum.No_definida And casilla2 <> CasillaTypeEnum.No_definida Then
+            ElseIf casilla1 = CasillaTypeEnum.No_definida And casilla2 <> CasillaTypeEnum.No_definida Then
                 ' IF Si no hay estado en primera visita y hay en segunda visita
                 If Me.EsEstadoNoFinalSegundaVisita(casilla2) Then
 
@@ -683,20 +683,20 @@ Namespace DigiIdentidad.OMR.Acuses
 
                 End If
 
-            ElseIf casillaAusenteDomicilio1 <> CasillaTypeEnum.No_definida And casilla2 <> CasillaTypeEnum.No_definida Then
+            ElseIf casilla1 <> CasillaTypeEnum.No_definida And casilla2 <> CasillaTypeEnum.No_definida Then
                 ' Hay estado en primera visita y hay en segunda visita
 
-                Dim esEstadoFinal = Me.EsEstadoFinal(casillaAusenteDomicilio1)
+                Dim esEstadoFinal = Me.EsEstadoFinal(casilla1)
                 ' A final first-visit state, such as EntregadoDomicilio, allows no second-visit
                 ' mark at all.
                 If esEstadoFinal Then
                     ' Si el estado es final en primera visita; no se permite marcar casilla en segunda visita
-                    Me.LastErrorMessage = String.Format("Si se marca un estado final en 1ª visita ({0}), no se permite marcar una casilla en segunda visita ({1}) ", Me.GetCasillaTypeDescription(casillaAusenteDomicilio1), Me.GetCasillaTypeDescription(casilla2))
+                    Me.LastErrorMessage = String.Format("Si se marca un estado final en 1ª visita ({0}), no se permite marcar una casilla en segunda visita ({1}) ", Me.GetCasillaTypeDescription(casilla1), Me.GetCasillaTypeDescription(casilla2))
                     Me.LogData()
                     Return False
                 Else
                     ' El estado de primera visita es un estado no final, cualquiera
-                    If Not Me.EsEstadoNoFinalPrimeraVisita(casillaAusenteDomicilio1) Then
+                    If Not Me.EsEstadoNoFinalPrimeraVisita(casilla1) Then
                         ' No es segunda visita
                         Dim cadenaInadecuada = CType([Enum].GetValues(GetType(CasillaTypeEnum)), CasillaTypeEnum()) _
                                    .Where(Function(f) Me.EsEstadoNoFinalPrimeraVisita(f)) _
