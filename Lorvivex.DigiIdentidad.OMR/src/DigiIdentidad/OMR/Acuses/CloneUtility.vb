@@ -161,8 +161,6 @@ Public Class CloneUtility(Of T)
 
                     If sourceFieldValueAsIEnumerable Is Nothing Then
 
-                        Dim tmp = field.GetCustomAttributes(True)
-
                         If field.GetCustomAttributes(GetType(NotClonable), True).FirstOrDefault Is Nothing Then
                             Dim clonedValue As Object = CloneUtility(Of T)._CloneUsingReflection(sourceFieldValue)
 
