@@ -37,7 +37,6 @@ Public Class DictionaryCaptitalStates
 
         Dim stateList As Global.System.Collections.Generic.List(Of CapitalState)
         Dim array As Global.System.Collections.Generic.IEnumerable(Of Global.Lorvivex.DigiIdentidad.Core.ICiudadProvincia)
-        Dim ret() As ICapitalState
         Dim ciudadesProvincias As ICiudadProvincia()
 
         ciudadesProvincias = Me.innerDic.ObtenerArrayCiudadesProvincias()
@@ -49,10 +48,7 @@ Public Class DictionaryCaptitalStates
         list.ForEach(Sub(X) stateList.Add(New CapitalState() With {.Name = X.Nombre, .State = X.Provincia}))
         ' The CapitalState() goes out as ICapitalState() through array covariance, so storing a
         ' different ICapitalState type into it throws ArrayTypeMismatchException.
-        ret = stateList.ToArray
-
-
-        Return ret
+        Return stateList.ToArray
     End Function
 
     ''' <summary>

@@ -37,7 +37,6 @@ Public Class DictionaryNationsInfo
     Public Function GetNationsArray() As Eng.INation() Implements IDictionaryNationsInfo.GetNationsArray
         Dim NationList As List(Of Nation)
         Dim Array As Global.Lorvivex.DigiIdentidad.Core.IPais()
-        Dim ret() As INation
 
         Array = Me.InnerDic.ObtenerArrayPaises()
 
@@ -45,9 +44,7 @@ Public Class DictionaryNationsInfo
         Dim list = Array.ToList
         list.ForEach(Sub(X) NationList.Add(New Nation() With {.Name = X.Nombre, .Nationality = X.Nacionalidad, .Trigram = X.Trigrama}))
 
-        ret = NationList.ToArray()
-
-        Return ret
+        Return NationList.ToArray()
     End Function
 
     ''' <summary>
