@@ -52,8 +52,7 @@ Public Class ntnProcess
     Public Sub New()
         ' The engine comes from the factory. It must be assigned before the AddHandler calls
         ' below, because they subscribe on Me.innerProcess.
-        Dim factoria As New ntnFactoria
-        Me.innerProcess = factoria.CrearIProcesar
+        Me.innerProcess = New ntnFactoria().CrearIProcesar
 
         ' Subscribing here means every engine event reaches this wrapper's own events for as long
         ' as the engine lives. Both constructors must keep the same three subscriptions so either
@@ -482,8 +481,7 @@ Public Class ntnProcess
     ''' event is raised, so handlers never see engine types.
     ''' </summary>
     Private Sub ProcessedElement(ByVal value As IntnDocumentoIdentidad)
-        Dim oDocument As New ntnIdentityDocument(value)
-        RaiseEvent ElementProcessed(oDocument)
+        RaiseEvent ElementProcessed(New ntnIdentityDocument(value))
     End Sub
 
     ''' <summary>
@@ -491,8 +489,7 @@ Public Class ntnProcess
     ''' text.
     ''' </summary>
     Private Sub ProcessCompleted(ByVal value As IResultado)
-        Dim oRes As New Result(value)
-        RaiseEvent ProcessFinished(oRes)
+        RaiseEvent ProcessFinished(New Result(value))
     End Sub
 
     Private Sub ProcessStart(ByVal value As Integer)

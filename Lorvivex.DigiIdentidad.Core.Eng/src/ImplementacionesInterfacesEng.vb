@@ -29,8 +29,7 @@ Public Class ntnIdentityDocument
     ''' the wrapper a fresh inner document from ntnFactoria.
     ''' </summary>
     Public Sub New()
-        Dim f As New ntnFactoria()
-        InnerDocument = f.CrearIntnDocumentoIdentidad()
+        InnerDocument = New ntnFactoria().CrearIntnDocumentoIdentidad()
     End Sub
 
     ''' <summary>

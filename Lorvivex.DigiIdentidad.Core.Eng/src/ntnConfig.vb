@@ -12,8 +12,7 @@ Public Class ntnConfig
     ''' existing one instead.
     ''' </summary>
     Sub New()
-        Dim ntnFactoria As New ntnFactoria
-        Me.InnerConfig = ntnFactoria.CrearIConfig()
+        Me.InnerConfig = New ntnFactoria().CrearIConfig()
     End Sub
     Friend Sub New(Config As Global.Lorvivex.DigiIdentidad.Core.IConfig)
         InnerConfig = Config
