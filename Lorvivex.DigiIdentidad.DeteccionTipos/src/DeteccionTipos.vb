@@ -65,7 +65,6 @@ Public Class DeteccionTipos
 
         Dim listaConfidence As List(Of ClusterConfidence) = Nothing
         Dim huesNormalizados() As Integer
-        Dim detenerBusqueda As Boolean = True
 
         Dim imageHelper As New ImagesHelper()
         huesNormalizados = imageHelper.CalculateNormalizedHues(IdImage)
@@ -167,7 +166,6 @@ Public Class DeteccionTipos
         'Si no es nada, probamos revisar la imagen rotada 180
 
         Dim listaConfidenceInvertida As List(Of ClusterConfidence)
-        Dim detenerBusqueda As Boolean = True
 
         Dim imageInvertedIndex = oGdPictureImaging.CreateClonedGdPictureImage(IdImage)
         oGdPictureImaging.Rotate(imageInvertedIndex, Drawing.RotateFlipType.Rotate180FlipNone)
