@@ -38,7 +38,6 @@ Friend Class DelimitadorDeCaracteres
         Dim Top As Integer = Busqueda.LineaBase
         Dim TopLineaAlta As Integer = Busqueda.LineaBaseAlta
         Dim TopLineaBaja As Integer = Busqueda.LineaBaseBaja
-        Dim TopActual As Integer
         _PunteroABinImage = _PicImaging.CreateClonedGdPictureImage(_PunteroAImagen)
         _PicImaging.SetContrast(_PunteroABinImage, 30)
         ' Contrast is raised on the clone before the adaptive 1 bpp conversion, leaving the
