@@ -90,8 +90,8 @@ Public Class DocumentoIdentidadPDFHelper
         oGdPictureImaging.DrawGdPictureImage(_ImageID, NUevaImagenID, 0, 0, oGdPictureImaging.GetWidth(_ImageID), oGdPictureImaging.GetHeight(_ImageID), Drawing2D.InterpolationMode.HighQualityBicubic)
         oGdPictureImaging.DrawGdPictureImage(ImagenReverso, NUevaImagenID, oGdPictureImaging.GetWidth(_ImageID) + 50, 0, oGdPictureImaging.GetWidth(ImagenReverso), oGdPictureImaging.GetHeight(ImagenReverso), Drawing2D.InterpolationMode.HighQualityBicubic)
 
-        AnchoInches = CSng((oGdPictureImaging.GetWidthInches(_ImageID) * 2))
-        AltoInches = CSng(oGdPictureImaging.GetHeightInches(_ImageID))
+        AnchoInches = oGdPictureImaging.GetWidthInches(_ImageID) * 2
+        AltoInches = oGdPictureImaging.GetHeightInches(_ImageID)
         oGdPictureImaging.ReleaseGdPictureImage(ImagenReverso)
         Return NUevaImagenID
     End Function

@@ -1024,7 +1024,7 @@ Module ModDetectarTipoDocumento
             If EstaRotadaA Then
                 ' Rotation happens before mapping because the patterns are stored upright. A
                 ' failed rotation code stays in oResultado unless something later overwrites it.
-                oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(True)).RotarCara180Grados(ImageIDCaraA)
+                oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, True).RotarCara180Grados(ImageIDCaraA)
             End If
 
             ' Passing the property ByRef copies it in and writes it back after the call, so
@@ -1051,7 +1051,7 @@ Module ModDetectarTipoDocumento
 
                 'Si ha detectado un tipo rotamos la cara 180 grados, ya que los patrones estan siempre corregisdos 
                 If EstaRotadaB Then
-                    oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(False)).RotarCara180Grados(ImageIDCaraB)
+                    oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, False).RotarCara180Grados(ImageIDCaraB)
                 End If
 
                 ' Reconciliation runs only when the two faces are not an adjacent A/B pair. Each
@@ -1068,7 +1068,7 @@ Module ModDetectarTipoDocumento
                         ' scratch variable whose value is ignored.
                         VoltearyDetectarTipoPatron(TipodocumentoAux, TipodocumentoAux1, ImageIDCaraA)
                         If TipodocumentoAux1 = ntnTipoCarasDocumento.eDNICaraA Then
-                            oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(True)).RotarCara180Grados(ImageIDCaraA)
+                            oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, True).RotarCara180Grados(ImageIDCaraA)
                             ResDocIdentidad.TipoDeDocumento = ntnTipoDocumento.eDNI
                             ResDocIdentidad.TipoDeDocumentoAnverso = ntnTipoCarasDocumento.eDNICaraA
                             ' The back is checked again only when it read as eDNICaraA or unknown.
@@ -1077,7 +1077,7 @@ Module ModDetectarTipoDocumento
                                 'Se le pasa la imagen original ya que la rotada vs el revesarla tienen patrones iguales
                                 VoltearyDetectarTipoPatron(TipodocumentoAux, TipodocumentoAux2, ImageIDCaraB)
                                 If TipodocumentoAux2 = ntnTipoCarasDocumento.eDNICaraB Then
-                                    oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(False)).RotarCara180Grados(ImageIDCaraB)
+                                    oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, False).RotarCara180Grados(ImageIDCaraB)
                                 End If
                             End If
                             ResDocIdentidad.TipoDeDocumentoReverso = ntnTipoCarasDocumento.eDNICaraB
@@ -1089,7 +1089,7 @@ Module ModDetectarTipoDocumento
                         ' as DNICaraB only if its upside-down copy matches that face, and then the
                         ' real back is rotated.
                         If TipodocumentoAux2 = ntnTipoCarasDocumento.DNICaraB Then
-                            oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(False)).RotarCara180Grados(ImageIDCaraB)
+                            oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, False).RotarCara180Grados(ImageIDCaraB)
                             ResDocIdentidad.TipoDeDocumento = ntnTipoDocumento.DNI
                             ResDocIdentidad.TipoDeDocumentoAnverso = ntnTipoCarasDocumento.DNICaraA
                             ResDocIdentidad.TipoDeDocumentoReverso = ntnTipoCarasDocumento.DNICaraB
@@ -1101,7 +1101,7 @@ Module ModDetectarTipoDocumento
                         ' front, the pair is kept in this reversed order, with Anverso holding
                         ' DNICaraB.
                         If TipodocumentoAux2 = ntnTipoCarasDocumento.DNICaraA Then
-                            oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(False)).RotarCara180Grados(ImageIDCaraB)
+                            oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, False).RotarCara180Grados(ImageIDCaraB)
                             ResDocIdentidad.TipoDeDocumento = ntnTipoDocumento.DNI
                             ResDocIdentidad.TipoDeDocumentoAnverso = ntnTipoCarasDocumento.DNICaraB
                             ResDocIdentidad.TipoDeDocumentoReverso = ntnTipoCarasDocumento.DNICaraA
@@ -1115,13 +1115,13 @@ Module ModDetectarTipoDocumento
                         If ResDocIdentidad.TipoDeDocumentoReverso = ntnTipoCarasDocumento.eDNICaraA Then
                             VoltearyDetectarTipoPatron(TipodocumentoAux, TipodocumentoAux1, ImageIDCaraA)
                             If TipodocumentoAux1 = ntnTipoCarasDocumento.PermisoResidenciaCaraA Then
-                                oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(True)).RotarCara180Grados(ImageIDCaraA)
+                                oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, True).RotarCara180Grados(ImageIDCaraA)
                                 ResDocIdentidad.TipoDeDocumento = ntnTipoDocumento.PermisoResidencia
                                 ResDocIdentidad.TipoDeDocumentoAnverso = ntnTipoCarasDocumento.PermisoResidenciaCaraA
                                 ResDocIdentidad.TipoDeDocumentoReverso = ntnTipoCarasDocumento.PermisoResidenciaCaraB
                                 VoltearyDetectarTipoPatron(TipodocumentoAux, TipodocumentoAux2, ImageIDCaraB)
                                 If TipodocumentoAux2 = ntnTipoCarasDocumento.PermisoResidenciaCaraB Then
-                                    oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(False)).RotarCara180Grados(ImageIDCaraB)
+                                    oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, False).RotarCara180Grados(ImageIDCaraB)
                                 End If
                             Else
                                 ' With no match, the front becomes the partner face of whatever
@@ -1138,12 +1138,12 @@ Module ModDetectarTipoDocumento
                             'Deteccion de permisos de residencia
                             VoltearyDetectarTipoPatron(TipodocumentoAux, TipodocumentoAux1, ImageIDCaraA)
                             If TipodocumentoAux1 = ntnTipoCarasDocumento.eDNICaraB Then 'Era un DNI no un permiso de residencia
-                                oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(True)).RotarCara180Grados(ImageIDCaraA)
+                                oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, True).RotarCara180Grados(ImageIDCaraA)
                                 ResDocIdentidad.TipoDeDocumento = ntnTipoDocumento.eDNI
                                 ResDocIdentidad.TipoDeDocumentoAnverso = ntnTipoCarasDocumento.eDNICaraB
                                 VoltearyDetectarTipoPatron(TipodocumentoAux, TipodocumentoAux2, ImageIDCaraB)
                                 If TipodocumentoAux2 = ntnTipoCarasDocumento.eDNICaraA Then
-                                    oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(False)).RotarCara180Grados(ImageIDCaraB)
+                                    oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, False).RotarCara180Grados(ImageIDCaraB)
                                     ResDocIdentidad.TipoDeDocumentoReverso = ntnTipoCarasDocumento.eDNICaraA
                                 Else
                                     ResDocIdentidad.TipoDeDocumentoAnverso = GetCaraContrariaMismoDoc(ResDocIdentidad.TipoDeDocumentoReverso)
@@ -1163,7 +1163,7 @@ Module ModDetectarTipoDocumento
                             ' The front is rotated only if its flipped copy matches DNICaraB. The
                             ' type and face below are set whether or not that match happened.
                             If TipodocumentoAux1 = ntnTipoCarasDocumento.DNICaraB Then
-                                oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(True)).RotarCara180Grados(ImageIDCaraA)
+                                oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, True).RotarCara180Grados(ImageIDCaraA)
                             End If
 
                             ResDocIdentidad.TipoDeDocumento = ntnTipoDocumento.DNI
@@ -1190,7 +1190,7 @@ Module ModDetectarTipoDocumento
 
                                 VoltearyDetectarTipoPatron(TipodocumentoAux, TipodocumentoAux1, ImageIDCaraA)
                                 If TipodocumentoAux1 = GetCaraContrariaMismoDoc(ResDocIdentidad.TipoDeDocumentoReverso) Then
-                                    oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, CBool(True)).RotarCara180Grados(ImageIDCaraA)
+                                    oResultado = New Lorvivex.DigiIdentidad.Core.RotarDocumentoidentidad(ResDocIdentidad, True).RotarCara180Grados(ImageIDCaraA)
                                 End If
                                 ResDocIdentidad.TipoDeDocumentoAnverso = GetCaraContrariaMismoDoc(ResDocIdentidad.TipoDeDocumentoReverso)
                                 ResDocIdentidad.TipoDeDocumento = ntnTipoDocumento.Extranjero

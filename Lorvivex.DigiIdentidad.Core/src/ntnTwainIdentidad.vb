@@ -1105,7 +1105,7 @@ FinEscaneado:
         lngnrovalores = oGdPictureImaging.TwainGetAvailableCapValuesCount(TwainCapabilities.CAP_PAPERDETECTABLE)
         For lngindice As Integer = 1 To lngnrovalores
             '' Return a Supported resolution of the twain source, e.g. '200' for a Scan at 200 Dpis.
-            dbvalores = CDbl(oGdPictureImaging.TwainGetAvailableCapValueNoNumeric(TwainCapabilities.CAP_PAPERDETECTABLE, lngindice))
+            dbvalores = oGdPictureImaging.TwainGetAvailableCapValueNoNumeric(TwainCapabilities.CAP_PAPERDETECTABLE, lngindice)
             MsgBox("Supported value no: " & Str(lngindice) & " is: " & Str(dbvalores))
         Next
 

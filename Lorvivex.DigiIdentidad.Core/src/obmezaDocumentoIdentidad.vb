@@ -1766,7 +1766,7 @@ Public Class ntnDocumentoIdentidad
     Public Function GetCaraAbase64Image() As String Implements IntnDocumentoIdentidad.GetCaraAbase64Image
         ' The stored front path is passed as it is; after a save this is the new file written by
         ' the image export.
-        Return CStr(ImageToBase64.ConvertImage(Me.RutaImagenAnverso))
+        Return ImageToBase64.ConvertImage(Me.RutaImagenAnverso)
     End Function
     ''' <summary>
     ''' Obtiene el texto Base64 de la cara B de la entidad lorvivex DocumentoIdentidad actual
@@ -1774,7 +1774,7 @@ Public Class ntnDocumentoIdentidad
     ''' <returns>texto Base64 que representa la cara B del documento</returns>
 
     Public Function GetCaraBbase64Image() As String Implements IntnDocumentoIdentidad.GetCaraBbase64Image
-        Return CStr(ImageToBase64.ConvertImage(Me.RutaImagenReverso))
+        Return ImageToBase64.ConvertImage(Me.RutaImagenReverso)
     End Function
 
     Public Function GetDocumentInfoInDictionaryObject() As System.Collections.Generic.Dictionary(Of String, String) Implements IntnDocumentoIdentidad.GetDocumentInfoInDictionaryObject
