@@ -22,9 +22,9 @@ Public Class HashtableXMLSerializable : Inherits Hashtable : Implements IXmlSeri
         ' The fallback only works if the first format fails at the first item, before the reader
         ' has moved or any entry was added.
         Try
-            DeserializeMethod1(reader)
+            DeserializeItemKeyFormat(reader)
         Catch ex As Exception
-            DeserializeMethod2(reader)
+            DeserializeGDVFormat(reader)
         End Try
 
         ' Consumes the closing tag of the element that holds this object, if still pending.
@@ -38,7 +38,7 @@ Public Class HashtableXMLSerializable : Inherits Hashtable : Implements IXmlSeri
     ''' <summary>
     ''' Reads the item/key format with List(Of String) values; an empty dictionary adds nothing.
     ''' </summary>
-    Private Sub DeserializeMethod1(ByVal reader As XmlReader)
+    Private Sub DeserializeItemKeyFormat(ByVal reader As XmlReader)
         Dim tLista As Type = New List(Of String)().GetType()
         Dim elDeserializador As XmlSerializer = New XmlSerializer(tLista)
 
@@ -65,7 +65,7 @@ Public Class HashtableXMLSerializable : Inherits Hashtable : Implements IXmlSeri
         reader.ReadEndElement()
     End Sub
 
-    Private Sub DeserializeMethod2(ByVal reader As XmlReader)
+    Private Sub DeserializeGDVFormat(ByVal reader As XmlReader)
         Dim tLista As Type = New GDV().GetType()
         Dim elDeserializador As XmlSerializer = New XmlSerializer(tLista)
 
