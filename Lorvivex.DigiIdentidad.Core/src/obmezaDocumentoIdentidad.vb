@@ -1202,18 +1202,18 @@ Public Class ntnDocumentoIdentidad
         strb.Append("<br />")
     End Sub
 
-    Private Sub HTMLExtractImages(ByVal PathAnverso As String, ByVal PathReverso As String, temp1 As String, temp2 As String, strb As StringBuilder)
-        Dim hasimages As Boolean
-        Dim hasimages2 As Boolean
+    Private Sub HTMLExtractImages(ByVal PathAnverso As String, ByVal PathReverso As String, tempImageA As String, tempImageB As String, strb As StringBuilder)
+        Dim hasImageA As Boolean
+        Dim hasImageB As Boolean
         ' An image tag is written only for a non-empty path. The source is first re-encoded as
         ' JPEG in the temp folder, so the HTML refers to the temp copy and not to the original.
         If Not String.IsNullOrEmpty(PathAnverso) Then
-            hasimages = True
-            CreateTempJpg(PathAnverso, temp1)
+            hasImageA = True
+            CreateTempJpg(PathAnverso, tempImageA)
         End If
         If Not String.IsNullOrEmpty(PathReverso) Then
-            hasimages2 = True
-            CreateTempJpg(PathReverso, temp2)
+            hasImageB = True
+            CreateTempJpg(PathReverso, tempImageB)
         End If
 
         ' Identity documents show both faces at width 300 inside one block, side by side. Cheques
@@ -1225,25 +1225,25 @@ Public Class ntnDocumentoIdentidad
             Me.TipoDeDocumento <> obmezaTipoDocumento.CodigoBarrasQR Then
             Dim extra As String = "Width=300 Margin=5 style=""margin: 5px;"""
             strb.Append(ModHTML.TAG(ModHTML.TAGS.DIV, ModHTML.TagState.Open))
-            If hasimages Then
-                strb.Append(ModHTML.ImageTAG(temp1, extra))
+            If hasImageA Then
+                strb.Append(ModHTML.ImageTAG(tempImageA, extra))
 
             End If
-            If hasimages2 Then
-                strb.Append(ModHTML.ImageTAG(temp2, extra))
+            If hasImageB Then
+                strb.Append(ModHTML.ImageTAG(tempImageB, extra))
             End If
             strb.Append("<br />")
             strb.Append(ModHTML.TAG(ModHTML.TAGS.DIV, ModHTML.TagState.Closed))
         Else
             Dim extra As String = "Width=600 Margin=5 style=""margin: 5px;"""
             strb.Append(ModHTML.TAG(ModHTML.TAGS.DIV, ModHTML.TagState.Open))
-            If hasimages Then
-                strb.Append(ModHTML.ImageTAG(temp1, extra))
+            If hasImageA Then
+                strb.Append(ModHTML.ImageTAG(tempImageA, extra))
             End If
             strb.Append(ModHTML.TAG(ModHTML.TAGS.DIV, ModHTML.TagState.Closed))
             strb.Append(ModHTML.TAG(ModHTML.TAGS.DIV, ModHTML.TagState.Open))
-            If hasimages2 Then
-                strb.Append(ModHTML.ImageTAG(temp2, extra))
+            If hasImageB Then
+                strb.Append(ModHTML.ImageTAG(tempImageB, extra))
             End If
             strb.Append(ModHTML.TAG(ModHTML.TAGS.DIV, ModHTML.TagState.Closed))
             strb.Append("<br />")
