@@ -33,7 +33,7 @@ Friend Class ClassDNIObtenerDatos
         Dim nNumerodeNombresApellidos As Integer = 0
         Dim bLineaTratada As Boolean = False
         Dim bNumeroFechasCaducidadExpedicion As Boolean = False
-        Dim c1 As New Collection
+        Dim colLineasPendientes As New Collection
         ' An exception ends the parse. Fields already set on the document stay set, and the
         ' returned code is still Correcto.
         Try
@@ -267,14 +267,14 @@ Friend Class ClassDNIObtenerDatos
                         If bLineaTratada = False AndAlso strLinea.Replace(" ", "").Length > 2 AndAlso
                                    EsCadenaSoloLetrasConsonantes(strLinea) = False _
                                    AndAlso strLinea.IndexOf("IDESP") < 0 Then  'sino es ninguna de las anteriores la metemos en el Colection para despues comprobar si es nombre o apellidos
-                            c1.Add(strLinea)
+                            colLineasPendientes.Add(strLinea)
                         End If
                     End If
                 End If
                 bLineaTratada = False
             Next
 
-            For Each strLinea In c1
+            For Each strLinea In colLineasPendientes
 
                 ' Same rotation as in the first pass. While the given name has fewer than 4
                 ' characters, each leftover letters-only line of more than 3 characters drops it,
@@ -611,7 +611,7 @@ Friend Class ClassDNIObtenerDatos
         Dim nCamposNoLeidos As Integer = 0
         Dim bLineaTratada As Boolean = False
         Dim N As Integer = 0
-        Dim c1 As New Collection
+        Dim colLineasPendientes As New Collection
         Dim nLineaICAO As Integer = 0
         Try
             Try
@@ -906,7 +906,7 @@ Friend Class ClassDNIObtenerDatos
                     End If
 
                     If bLineaTratada = False Then 'la guardamos para comprobarla despues
-                        c1.Add(strLinea)
+                        colLineasPendientes.Add(strLinea)
                     End If
                     bLineaTratada = False
                 Next
@@ -915,7 +915,7 @@ Friend Class ClassDNIObtenerDatos
                 ' characters with non-letters exists. If the address read earlier is letters only
                 ' once trailing numbers are removed, it was the parents' line: it moves to the
                 ' parents and the leftover becomes the address.
-                For Each strLinea In c1
+                For Each strLinea In colLineasPendientes
                     bLineaTratada = False
                     'si el domicilio tiene solo letras seguramente sean los padres
                     If String.IsNullOrEmpty(_DNI.NombrePadres) AndAlso EsCadenaSoloLetras(strLinea) = False AndAlso strLinea.Length > 4 AndAlso Not String.IsNullOrEmpty(_DNI.Domicilio) Then
