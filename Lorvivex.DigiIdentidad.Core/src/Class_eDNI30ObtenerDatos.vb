@@ -1325,17 +1325,17 @@ SeguirAunqueExistaNombre:
 
 
                     ''Aquí si habria que asignar la localidad
-                    Dim aux2 As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
-                    If Not String.IsNullOrEmpty(aux2) Then
-                        AsignarLocalidad(QuitarAcentosLeidosOCR(aux2))
+                    Dim strLineaLocalidad As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
+                    If Not String.IsNullOrEmpty(strLineaLocalidad) Then
+                        AsignarLocalidad(QuitarAcentosLeidosOCR(strLineaLocalidad))
                     End If
 
                 End If
 
             ElseIf (UltimalineaArray = 10 OrElse (Not Provincias.ExisteClave(arrOCRLimp(linea_domicilio + 2)) AndAlso UltimalineaArray = 9)) Then
-                Dim aux2 As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
-                If Not String.IsNullOrEmpty(aux2) Then
-                    _DNI.Localidad = _DNI.Localidad & vbCr & QuitarAcentosLeidosOCR(aux2)
+                Dim strLineaLocalidad As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
+                If Not String.IsNullOrEmpty(strLineaLocalidad) Then
+                    _DNI.Localidad = _DNI.Localidad & vbCr & QuitarAcentosLeidosOCR(strLineaLocalidad)
                     linea_domicilio = linea_domicilio + 1
                 End If
 
@@ -1464,17 +1464,17 @@ SeguirAunqueExistaNombre:
 
 
                                 ''Aquí si habria que asignar la localidad
-                                Dim aux2 As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
-                                If Not String.IsNullOrEmpty(aux2) Then
-                                    AsignarLocalidad(aux2)
+                                Dim strLineaLocalidad As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
+                                If Not String.IsNullOrEmpty(strLineaLocalidad) Then
+                                    AsignarLocalidad(strLineaLocalidad)
                                 End If
 
                             End If
 
                         ElseIf (UltimalineaArray = 10 OrElse (Not Provincias.ExisteClave(arrOCRLimp(linea_domicilio + 2)) AndAlso UltimalineaArray = 9)) Then
-                            Dim aux2 As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
-                            If Not String.IsNullOrEmpty(aux2) Then
-                                _DNI.Localidad = _DNI.Localidad & vbCr & QuitarAcentosLeidosOCR(aux2)
+                            Dim strLineaLocalidad As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
+                            If Not String.IsNullOrEmpty(strLineaLocalidad) Then
+                                _DNI.Localidad = _DNI.Localidad & vbCr & QuitarAcentosLeidosOCR(strLineaLocalidad)
                                 linea_domicilio = linea_domicilio + 1
                             End If
 
@@ -1857,17 +1857,17 @@ SeguirAunqueExistaNombre:
 
 
                     ''Aquí si habria que asignar la localidad
-                    Dim aux2 As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
-                    If Not String.IsNullOrEmpty(aux2) Then
-                        AsignarLocalidad(aux2)
+                    Dim strLineaLocalidad As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
+                    If Not String.IsNullOrEmpty(strLineaLocalidad) Then
+                        AsignarLocalidad(strLineaLocalidad)
                     End If
 
                 End If
 
             ElseIf Ultimalinea = 5 AndAlso Not Provincias.ExisteClave(arrOCRLimp(linea_domicilio + 2)) Then
-                Dim aux2 As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
-                If Not String.IsNullOrEmpty(aux2) Then
-                    _DNI.Localidad = _DNI.Localidad & vbCr & QuitarAcentosLeidosOCR(aux2)
+                Dim strLineaLocalidad As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
+                If Not String.IsNullOrEmpty(strLineaLocalidad) Then
+                    _DNI.Localidad = _DNI.Localidad & vbCr & QuitarAcentosLeidosOCR(strLineaLocalidad)
                     linea_domicilio = linea_domicilio + 1
                 End If
 
@@ -1875,9 +1875,9 @@ SeguirAunqueExistaNombre:
             ElseIf Ultimalinea = 6 AndAlso Not Provincias.ExisteClave(arrOCRLimp(linea_domicilio + 2)) AndAlso Provincias.ExisteClave(arrOCRLimp(linea_domicilio + 3)) Then
 
 
-                Dim aux2 As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
-                If Not String.IsNullOrEmpty(aux2) Then
-                    _DNI.Localidad = _DNI.Localidad & vbCr & QuitarAcentosLeidosOCR(aux2)
+                Dim strLineaLocalidad As String = ArreglarPosibleLetras(ArreglarInicioNombres(ArreglarLetraSolaFinalApellidosPConducirExtranjeros(arrOCRLimp(linea_domicilio + 2))))
+                If Not String.IsNullOrEmpty(strLineaLocalidad) Then
+                    _DNI.Localidad = _DNI.Localidad & vbCr & QuitarAcentosLeidosOCR(strLineaLocalidad)
                     linea_domicilio = linea_domicilio + 1
                 End If
 
