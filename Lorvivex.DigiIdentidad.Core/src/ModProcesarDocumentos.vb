@@ -603,7 +603,7 @@ Sigue:
                                             ' three ID cards overrides the size result. A positive
                                             ' code, an unknown type or any other front face keeps
                                             ' the document as a passport.
-                                            If resultadoAuxiliar.Codigo > 0 OrElse DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Desconocido OrElse
+                                            If resultadoAuxiliar.Codigo > EResultado.Correcto OrElse DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Desconocido OrElse
                                                 (DocIdentidad.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDFranciaCaraA AndAlso DocIdentidad.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDAlemaniaAntiguoCaraA AndAlso DocIdentidad.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDRumaniaCaraA) Then
                                                 DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Pasaporte
                                             End If
@@ -949,7 +949,7 @@ Sigue:
 
                 resultado = DetectarTipoPatron(ResDocIdentidad, ImageIDCaraA, ImageIDCaraB)
                 ' Any positive code counts as failed detection and clears all three type fields.
-                If resultado.Codigo > 0 Then
+                If resultado.Codigo > EResultado.Correcto Then
                     ResDocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Desconocido
                     ResDocIdentidad.TipoDeDocumentoAnverso = obmezaTipoCarasDocumento.Desconocido
                     ResDocIdentidad.TipoDeDocumentoReverso = obmezaTipoCarasDocumento.Desconocido
@@ -2034,7 +2034,7 @@ Sigue:
                                         resultadoAuxiliar = DetectarTipoPatron(DocIdentidad, imagenAux, auximagenB)       'Caso particular de pasaportes francés, aleman y rumano. Acabamos de detectar alguno de ellos por tamaño.
                                         ImagenCaraB = auximagenB
                                         imaganecaraA = imagenAux
-                                        If resultadoAuxiliar.Codigo > 0 OrElse DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Desconocido OrElse
+                                        If resultadoAuxiliar.Codigo > EResultado.Correcto OrElse DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Desconocido OrElse
                                             (DocIdentidad.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDFranciaCaraA AndAlso DocIdentidad.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDAlemaniaAntiguoCaraA AndAlso DocIdentidad.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDRumaniaCaraA) Then
                                             DocIdentidad.TipoDeDocumento = obmezaTipoDocumento.Pasaporte
                                         End If

@@ -763,7 +763,7 @@ finProceso:
             If DocumentoProcesado.TipoDeDocumento = obmezaTipoDocumento.Pasaporte AndAlso dAnchoCentimetros < 12.4 AndAlso dAltoCentimetros < 10.3 Then
                 Dim resulDetec As New Resultado
                 resulDetec = DetectarTipoPatron(DocumentoProcesado, ImagenCaraA, If(IDImagenCaraB = -1, 0, IDImagenCaraB))
-                If resulDetec.Codigo > 0 OrElse DocumentoProcesado.TipoDeDocumento = obmezaTipoDocumento.Desconocido OrElse
+                If resulDetec.Codigo > EResultado.Correcto OrElse DocumentoProcesado.TipoDeDocumento = obmezaTipoDocumento.Desconocido OrElse
                                                 (DocumentoProcesado.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDFranciaCaraA AndAlso
                                                  DocumentoProcesado.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDAlemaniaAntiguoCaraA AndAlso
                                                  DocumentoProcesado.TipoDeDocumentoAnverso <> obmezaTipoCarasDocumento.IDRumaniaCaraA) Then
