@@ -227,8 +227,7 @@ Module ModDetectarTipoDocumento
     ''' SonCarasMismoDocumento, the argument order matters here.
     ''' </summary>
     Public Function CarasAlternadas(TipoCaraA As ntnTipoCarasDocumento, TipoCaraB As ntnTipoCarasDocumento) As Boolean
-        Dim Dif = TipoCaraA - TipoCaraB
-        Return Dif = 1
+        Return TipoCaraA - TipoCaraB = 1
     End Function
 
 #Region "Detecta si es la cara B de cualquier documento"

@@ -551,8 +551,7 @@ Module ModFuncionesCadenas
         End If
 
         ' Anything not settled above is decided by Class_Direccion.
-        Dim ClaseDom As Class_Direccion = New Class_Direccion(strDom)
-        Return ClaseDom.EsDireccionPorEmpezarCodigVia
+        Return New Class_Direccion(strDom).EsDireccionPorEmpezarCodigVia
     End Function
 
 
