@@ -8,7 +8,7 @@ Friend Class ntnDetectarCarasBlancoNegras
     Public Property _ImageId As Integer
 
 
-    Private Property imageid4 As Integer
+    Private Property imageidClon As Integer
 
     ''' <summary>
     ''' Works on a clone, so the 1bpp conversion never alters _ImageId. It returns False when the
@@ -21,30 +21,30 @@ Friend Class ntnDetectarCarasBlancoNegras
         Dim bEsBitonal As Boolean = False
         Try
             If Not IsNothing(_ImageId) And _ImageId > 0 Then
-                imageid4 = oGdPictureImaging.CreateClonedGdPictureImage(_ImageId)
+                imageidClon = oGdPictureImaging.CreateClonedGdPictureImage(_ImageId)
                 If oGdPictureImaging.GetStat() <> GdPicture9.GdPictureStatus.OK Then
-                    oGdPictureImaging.ReleaseGdPictureImage(imageid4)
+                    oGdPictureImaging.ReleaseGdPictureImage(imageidClon)
 
                     Return bEsCaraVacia
                 End If
 
                 oGdPictureImaging.ResetROI()
 
-                If Not oGdPictureImaging.IsBitonal(imageid4) Then
+                If Not oGdPictureImaging.IsBitonal(imageidClon) Then
                     ' At threshold 125 every pixel becomes pure black or white, so the two counts
                     ' below cover the whole image.
-                    oGdPictureImaging.ConvertTo1Bpp(imageid4, 125)
+                    oGdPictureImaging.ConvertTo1Bpp(imageidClon, 125)
                 Else
                     bEsBitonal = True
                 End If
 
                 If QuitarBordes Then
-                    oGdPictureImaging.SetROI(10, 20, oGdPictureImaging.GetWidth(imageid4) - 10, oGdPictureImaging.GetHeight(imageid4) - 40)
+                    oGdPictureImaging.SetROI(10, 20, oGdPictureImaging.GetWidth(imageidClon) - 10, oGdPictureImaging.GetHeight(imageidClon) - 40)
                 End If
-                Dim lWCount As Integer = oGdPictureImaging.CountColor(imageid4, Color.White)
-                Dim lExtract As Integer = oGdPictureImaging.GetHeight(imageid4) * oGdPictureImaging.GetWidth(imageid4)
+                Dim lWCount As Integer = oGdPictureImaging.CountColor(imageidClon, Color.White)
+                Dim lExtract As Integer = oGdPictureImaging.GetHeight(imageidClon) * oGdPictureImaging.GetWidth(imageidClon)
                 If QuitarBordes Then
-                    lExtract = (oGdPictureImaging.GetHeight(imageid4) - 40) * (oGdPictureImaging.GetWidth(imageid4) - 10)
+                    lExtract = (oGdPictureImaging.GetHeight(imageidClon) - 40) * (oGdPictureImaging.GetWidth(imageidClon) - 10)
                 End If
                 ' Requires a strictly greater percentage. With 980,000 white pixels out of
                 ' 1,000,000 (98%) and a limit of 97, the side is blank.
@@ -53,7 +53,7 @@ Friend Class ntnDetectarCarasBlancoNegras
                 End If
 
                 If bEsCaraVacia = False Then
-                    Dim BFraction As Single = CType((CInt(oGdPictureImaging.CountColor(imageid4, Color.Black)) * 100) / lExtract, Single)
+                    Dim BFraction As Single = CType((CInt(oGdPictureImaging.CountColor(imageidClon, Color.Black)) * 100) / lExtract, Single)
                     If bEsBitonal = True Then
                         ' For sources that were already bitonal, a side counts as blank when more
                         ' than 94% of it is black.
@@ -69,7 +69,7 @@ Friend Class ntnDetectarCarasBlancoNegras
                 If ConfirmarPorOCr Then
                     If bEsCaraVacia Then
                         Dim poOCr As New DetectarSiAnversoReversoCara
-                        Call poOCr.OCrDetectar_CaraBlanco(imageid4, bEsCaraVacia)
+                        Call poOCr.OCrDetectar_CaraBlanco(imageidClon, bEsCaraVacia)
 
                     End If
                 End If
@@ -79,7 +79,7 @@ Friend Class ntnDetectarCarasBlancoNegras
                 ' later images do not inherit it.
                 oGdPictureImaging.ResetROI()
 
-                oGdPictureImaging.ReleaseGdPictureImage(imageid4)
+                oGdPictureImaging.ReleaseGdPictureImage(imageidClon)
             End If
 
             Return bEsCaraVacia
@@ -87,7 +87,7 @@ Friend Class ntnDetectarCarasBlancoNegras
 
         Catch ex As Exception
             oGdPictureImaging.ResetROI()
-            oGdPictureImaging.ReleaseGdPictureImage(imageid4)
+            oGdPictureImaging.ReleaseGdPictureImage(imageidClon)
 
         End Try
 

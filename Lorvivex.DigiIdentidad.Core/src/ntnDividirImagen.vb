@@ -532,29 +532,29 @@ Friend Class ntnFiltrosImagen
     ''' exactly 120 and 200 dpi are resampled. Other values are just relabelled as 300, and 300 is
     ''' left as is.
     ''' </summary>
-    Public Sub Ajustar_300Dpi(ByVal ImageId4 As Integer)
-        ModProcesarDocumentos.glImagenA_DPIOriginales = oGdPictureImaging.GetHorizontalResolution(ImageId4)
+    Public Sub Ajustar_300Dpi(ByVal ImageId As Integer)
+        ModProcesarDocumentos.glImagenA_DPIOriginales = oGdPictureImaging.GetHorizontalResolution(ImageId)
         Select Case ModProcesarDocumentos.glImagenA_DPIOriginales
             Case Is < 120
-                oGdPictureImaging.SetHorizontalResolution(ImageId4, 300)
-                oGdPictureImaging.SetVerticalResolution(ImageId4, 300)
+                oGdPictureImaging.SetHorizontalResolution(ImageId, 300)
+                oGdPictureImaging.SetVerticalResolution(ImageId, 300)
             ' This case must come before "Is < 200", which would otherwise catch 120. 120 dpi at
             ' 200% gives the pixels of a 240 dpi scan, which is then labelled 300.
             Case 120
-                oGdPictureImaging.Scale(ImageId4, 200, System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic)
-                oGdPictureImaging.SetHorizontalResolution(ImageId4, 300)
-                oGdPictureImaging.SetVerticalResolution(ImageId4, 300)
+                oGdPictureImaging.Scale(ImageId, 200, System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic)
+                oGdPictureImaging.SetHorizontalResolution(ImageId, 300)
+                oGdPictureImaging.SetVerticalResolution(ImageId, 300)
             Case Is < 200
-                oGdPictureImaging.SetHorizontalResolution(ImageId4, 300)
-                oGdPictureImaging.SetVerticalResolution(ImageId4, 300)
+                oGdPictureImaging.SetHorizontalResolution(ImageId, 300)
+                oGdPictureImaging.SetVerticalResolution(ImageId, 300)
             ' 200 dpi at 150% gives the pixels of a 300 dpi scan. The resolution tag is not set in
             ' this case.
             Case 200
-                oGdPictureImaging.Scale(ImageId4, 150, System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic)
+                oGdPictureImaging.Scale(ImageId, 150, System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic)
             Case 300
             Case Else
-                oGdPictureImaging.SetHorizontalResolution(ImageId4, 300)
-                oGdPictureImaging.SetVerticalResolution(ImageId4, 300)
+                oGdPictureImaging.SetHorizontalResolution(ImageId, 300)
+                oGdPictureImaging.SetVerticalResolution(ImageId, 300)
         End Select
 
     End Sub
