@@ -1,7 +1,7 @@
 Imports System.Xml.Serialization
 Imports System.Runtime.Serialization.Formatters
 
-' Copy of the update agent's Utilidades.Serializer (006) without its SOAP members, which this
+' Copy of the update agent's Utilidades.Serializer without its SOAP members, which this
 ' part's ISerializer does not have.
 Namespace Utilidades
 Friend Class Serializer : Implements ISerializer
