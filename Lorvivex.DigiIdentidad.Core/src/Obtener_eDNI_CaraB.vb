@@ -179,7 +179,7 @@ Friend Class Obtener_eDNI_CaraB
                     Resultado = ProcesarDatosOscuro_ICAOClaro()
                     TerceroIcaoOscuro = False
                 Case 8
-                    'Caso específico #4225 - HACER UNA DOBLE LECTURA COMO EN DOCUMENTOS OTRAS COMUNIDADES
+                    'Caso específico - HACER UNA DOBLE LECTURA COMO EN DOCUMENTOS OTRAS COMUNIDADES
                     TerceroIcaoOscuro = True
                     'Solo ICAO
                     Resultado = ProcesarSegundoICAO()
@@ -249,7 +249,7 @@ Friend Class Obtener_eDNI_CaraB
                 ResDocIdentidad.LocalidadConfianza <= 50 AndAlso
                 ResDocIdentidad.ProvinciaConfianza <= 50) Then
 
-                '#4225 Caso concreto donde leyendo sin Canon no leía los padres
+                'Caso concreto donde leyendo sin Canon no leía los padres
                 If Not AplicarSauviolaCanon Then
                     ' The method is flipped. After cases 12 and 13 it is already True, so this
                     ' pass goes back to contrast with Isodata; otherwise it tries Sauvola.
