@@ -1049,6 +1049,7 @@ Public Class OMR
                                                                             result.ResultPoints.Last.X - result.ResultPoints.First.X, _
                                                                             1)
 
+                    If grayScaleImg IsNot bmp Then grayScaleImg.Dispose()
                     If Not modelo.CodigoBarras.TipoDetectadoOK Then
                         Return False
                     Else
