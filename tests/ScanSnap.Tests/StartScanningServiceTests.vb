@@ -59,6 +59,32 @@ Public Class StartScanningServiceTests
     End Sub
 
     <Fact>
+    Public Sub UnReleaseFallidoTrasElEscaneoDaSuCodigo()
+        Dim alimentador = Carpeta("alimentadorOtra")
+        Using imagen As New Drawing.Bitmap(40, 30)
+            imagen.Save(Path.Combine(alimentador, "cara1.png"), Drawing.Imaging.ImageFormat.Png)
+        End Using
+        ' Another application, with the same profile, holds the scanner: the scan runs for it and
+        ' the manager refuses this process's release.
+        Dim extension = If(Environment.Is64BitOperatingSystem, "SOFTWARE\Wow6432Node\PFU\ScanSnap Extension\", "SOFTWARE\PFU\ScanSnap Extension\")
+        Using clave = Registry.LocalMachine.CreateSubKey(extension & "Otra")
+            clave.SetValue("Config", New GetDataAplication().GetIniPath(_aplicacion))
+            clave.Flush()
+        End Using
+        Dim manager = _entorno.ArrancarManager(alimentador)
+        Try
+            Dim servicio As New StartScanningService
+            GetType(StartScanningService).GetMethod("sendReserveCommand", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(servicio, {"Otra"})
+            Dim resultado = servicio.Scan(_aplicacion, Perfil(Carpeta("escaneadoOtra")))
+
+            Assert.Equal(EnumResulScan.ScanSnapManagerBusy, resultado.ResulCode)
+            Assert.Equal("8", resultado.Message)
+        Finally
+            EntornoScanSnap.PararManager(manager)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SinElManagerCorriendoLoDiceElResultado()
         Dim resultado = New StartScanningService().Scan(_aplicacion, Perfil(Carpeta("sinManager")))
 
