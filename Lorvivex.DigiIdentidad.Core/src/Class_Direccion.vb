@@ -386,7 +386,8 @@ Friend Class Class_Direccion
                             stemp = 6
                         ElseIf stemp = "L" Then
                             stemp = 4
-                        ElseIf stemp = "Y" OrElse stemp = "I" OrElse stemp = "A" Then
+                        End If
+                        If stemp = "Y" OrElse stemp = "I" OrElse stemp = "A" Then
                             snombreVia &= " " & stemp
                         Else
                             stemp = ModFuncionesCadenas.ArreglarPosibleNumero(stemp)
