@@ -388,12 +388,14 @@ lblSalirYAgruparlo:
                 ' ends.
                 If pI.ContieneA(pIJ) Then
                     grupoI.Pixels.AddRange(grupoIJ.Pixels)
+                    grupoI.UpdateAllfromPixels()
                     listaCopia.Remove(grupoIJ)
                     listaCopia.Add(grupoI)
                     seCombino = True
                     Exit For
                 ElseIf pIJ.ContieneA(pI) Then
                     grupoIJ.Pixels.AddRange(grupoI.Pixels)
+                    grupoIJ.UpdateAllfromPixels()
                     seCombino = True
                     Exit For
                 End If
