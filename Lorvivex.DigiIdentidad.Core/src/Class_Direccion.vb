@@ -253,10 +253,10 @@ Friend Class Class_Direccion
     End Function
     Private Sub AsignarCodigoVia(sCad As String)
         IndiceConfianza = DecidirCodigoVia(sCad)
-        ' Only an exact hit keeps its score. A 95 from a dictionary correction also enters here
-        ' and, for up to four characters, is replaced by the nearest-match result (50), or by 0
-        ' with the raw token kept as the code.
-        If IndiceConfianza <> 100 Then
+        ' An exact hit (100) or a dictionary correction (95) keeps its score. A miss tries, for up
+        ' to four characters, the nearest match (50), or else gives 0 with the raw token kept as
+        ' the code.
+        If IndiceConfianza = 0 Then
             If sCad.Length < 5 Then
                 IndiceConfianza = EncontrarMasCercanoCodigoVia(sCad)
                 If IndiceConfianza > 0 Then

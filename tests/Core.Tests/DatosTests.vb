@@ -102,6 +102,23 @@ Public Class DatosTests
     End Sub
 
     <Fact>
+    Public Sub UnTipoDeViaMalEscritoQueElDiccionarioListaSeCorrige()
+        Dim direccion As New Class_Direccion("PZA MAYOR 3")
+        direccion.CorregirDirección()
+
+        Assert.Equal("PLAZA MAYOR 3", direccion.DireccionCorregida)
+        Assert.Equal(95, direccion.IndiceConfianza)
+    End Sub
+
+    <Fact>
+    Public Sub UnaOTrasElNombreDeLaViaSeLeeComoSuNumero()
+        Dim direccion As New Class_Direccion("C MAYOR O")
+        direccion.CorregirDirección()
+
+        Assert.Equal("C MAYOR 6", direccion.DireccionCorregida)
+    End Sub
+
+    <Fact>
     Public Sub UnNombreDeTresPalabrasConArticuloGuardaSuApellido()
         Dim division As New DividirCadenaEnNombresApellidos
         division.DividirNombresApellidos("JUAN DEL RIO")
