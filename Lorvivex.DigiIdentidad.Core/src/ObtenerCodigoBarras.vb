@@ -391,7 +391,7 @@ Friend Class Obtener_Colombiano_Pdf417
                     If i = 1 Then
                         If String.IsNullOrEmpty(Valor) = True Then
                             oRes.Codigo = EResultado.ErrorOCR
-                            Return oRes
+                            Exit For
                         End If
 
                         Call RellenarCampos(Valor)
