@@ -1940,6 +1940,7 @@ Module ModOCR
                     End If
 
 
+                    oGdPictureImaging.ReleaseGdPictureImage(iLIDColorOrig)
                     iLIDColorOrig = oGdPictureImaging.CreateClonedGdPictureImage(ImageIDCaraB)
                     If (oGdPictureImaging.GetStat <> GdPictureStatus.OK) Then
                         Resultado.Codigo = EResultado.ErrorImagen
