@@ -797,6 +797,7 @@ Module ModOCR
                        Not EsCadenaSoloLetras(arrcarasA(arrcarasA.GetUpperBound(0) - 1)) OrElse
                        arrcarasA(arrcarasA.GetUpperBound(0)).Length <= 3 Then
 
+                        oGdPictureImaging.ReleaseGdPictureImage(lID)
                         lID = oGdPictureImaging.CreateClonedGdPictureImage(ImageIdColor)
                         oGdPictureImaging.ResetROI()
 
@@ -868,6 +869,7 @@ Module ModOCR
 
                             oGdPictureImaging.FxBlackNWhite(iLIDColorOrig, BitonalReduction.BitonalReductionFine)
                             strRes_DNI = oGdPictureImaging.OCRTesseractDoOCR(iLIDColorOrig, "spa", RutaMotorOCRspa, "ABCDEFGHIJKLMNÑOPQRSTUVWXYZ").Trim
+                            oGdPictureImaging.ReleaseGdPictureImage(iLIDColorOrig)
 
                             If Not String.IsNullOrWhiteSpace(strRes_DNI) Then
 
