@@ -377,10 +377,9 @@ Partial Class Main
                         ' except those whose path contains "Dudoso". The match is case-sensitive.
                         For Each carpetaLoop In carpetas
                             If carpetaLoop.Contains("Dudoso") = False Then
-                                ' Only files directly in the folder are checked. A folder holding
-                                ' only subfolders counts as empty, and the recursive delete below
-                                ' removes it together with those subfolders.
-                                If Directory.GetFiles(carpetaLoop).Any = False Then
+                                ' Files in its subfolders count too, so the recursive delete below
+                                ' removes only a tree that holds no file at all.
+                                If Directory.GetFiles(carpetaLoop, "*", SearchOption.AllDirectories).Any = False Then
                                     Directory.Delete(carpetaLoop, True)
                                 End If
                             End If
