@@ -6,7 +6,8 @@ Public Class WebPagePrinter
     Dim frmPrintControl As Windows.Forms.WebBrowser
     ''' <summary>
     ''' Allows one page at a time. Print takes the signal, and it is given back after the preview is
-    ''' opened or when the URL is rejected.
+    ''' opened or when the URL is rejected. Print does not wait for it on the UI thread, whose message
+    ''' pump must run to give it back: while it is taken, Print returns False.
     ''' </summary>
     Dim ThreadTicketer As New AutoResetEvent(True)
     ''' <summary>
@@ -33,12 +34,12 @@ Public Class WebPagePrinter
     ''' True means only that navigation started. Printing happens later, in DocumentCompleted.
     ''' </summary>
     Public Function Print(ByVal URL As String) As Boolean
-        ThreadTicketer.WaitOne()
+        If Not ThreadTicketer.WaitOne(0) Then Return False
         Try
             frmPrintControl.Url = New System.Uri(URL)
         Catch ex As Exception
             ' A malformed URL makes the Uri constructor throw. The signal is released here so
-            ' later calls do not wait forever.
+            ' later calls are not refused forever.
             ThreadTicketer.Set()
             Return False
         End Try
