@@ -57,11 +57,10 @@ Public Class WebPagePrinter
         Dim ie As Windows.Forms.WebBrowser = DirectCast(sender, System.Windows.Forms.WebBrowser)
 
         frmPrint.WindowState = Windows.Forms.FormWindowState.Maximized
-        ' A new Shown handler is added for every page printed, and each one hides the form.
-        AddHandler frmPrint.Shown, Sub()
-                                       frmPrint.Hide()
-                                   End Sub
         frmPrint.Show()
+        ' Shown is raised on the first display only, so the hide is posted on every print. It runs,
+        ' as Shown would, once the message loop runs again.
+        frmPrint.BeginInvoke(New Windows.Forms.MethodInvoker(AddressOf frmPrint.Hide))
 
         ie.ShowPrintPreviewDialog()
 
