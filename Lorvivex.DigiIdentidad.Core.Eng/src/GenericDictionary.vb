@@ -88,11 +88,10 @@ Public Class GenericDictionary
     End Function
 
     ''' <summary>
-    ''' Forwards to the same inner call as GetCorrectionsArray, so both return the same result for
-    ''' the same string.
+    ''' The array form of GetPosibleListOfKeys: the probable keys for a word that need not be a key.
     ''' </summary>
     Public Function GetPosibleCorrectionsArray(Word As String) As String() Implements IGenericDictionary.GetPosibleCorrectionsArray
-        Return Me.InnerGenericDictionary.ObtenerArrayDeCorrecciones(Word)
+        Return Me.InnerGenericDictionary.ObtenerArrayClavesProbables(Word)
     End Function
 
     Public Function GetPosibleCorrectionsWithSameEndArray(Word As String) As String() Implements IGenericDictionary.GetPosibleCorrectionsWithSameEndArray

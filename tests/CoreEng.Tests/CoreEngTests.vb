@@ -106,6 +106,7 @@ Public Class CoreEngTests
         Dictionaries.ReloadDictionaries()
 
         Assert.Equal("MADRID", Dictionaries.States.GetCorrection("MADRIZ"))
+        Assert.Equal({"MADRID"}, Dictionaries.States.GetPosibleCorrectionsArray("MADRIZ"))
         Assert.Equal("GARCIA", Dictionaries.Surnames.GetCorrection("GARC1A"))
         Assert.Equal("FRANCIA", Dictionaries.CapitalCities.ObtainNation("PARIS"))
         Assert.Equal("MADRID", Dictionaries.CapitalStates.GetState("ALCALA DE HENARES"))
