@@ -125,4 +125,15 @@ Public Class EditorDeDiccionariosTests
         Assert.Equal({"BACA"}, dicc.ObtenerArrayDeCorrecciones("VACA"))
     End Sub
 
+    <Fact>
+    Public Sub SustitucionRespetaLasMinusculasDeClavesYCorrecciones()
+        Dim dicc As New DiccionarioGenerico(Generico("Minus.xml", "vaca=", "SEVILLA=SEVlLLA"))
+        dicc.ForzarCarga()
+
+        Call New OperacionesMasivasSobreDiccionariosGenericos(dicc).Sustitucion("B"c, "V"c)
+
+        Assert.Empty(dicc.ObtenerArrayDeCorrecciones("vaca"))
+        Assert.Equal({"SEVlLLA", "SEBILLA", "SEBlLLA"}, dicc.ObtenerArrayDeCorrecciones("SEVILLA"))
+    End Sub
+
 End Class

@@ -61,8 +61,8 @@ Friend Class OperacionesMasivasSobreDiccionariosGenericos
 
     ''' <summary>
     ''' Each occurrence of either character becomes a slot that is filled with both, so n
-    ''' occurrences give 2^n strings. Example: 'b','v' on "vaca" gives "#ACA", then "bACA" and
-    ''' "vACA".
+    ''' occurrences give 2^n strings. Example: 'b','v' on "vaca" gives "#aca", then "baca" and
+    ''' "vaca".
     ''' </summary>
     Private Function CalcularPosibles(caracter1 As Char, caracter2 As Char, palabra As String) As List(Of String)
 
@@ -83,9 +83,8 @@ Friend Class OperacionesMasivasSobreDiccionariosGenericos
 
         'sustituimos cada caracter presente en el array de posibles por el caracter #
         For Each carac In posibles
-            ' Each pass upper-cases the whole word, so the letters outside the pair come back in
-            ' upper case.
-            queNos_ocupa = queNos_ocupa.ToUpper.Replace(carac.ToUpper, sust)
+            ' Only letters in the characters' own case become slots; the rest keep their case.
+            queNos_ocupa = queNos_ocupa.Replace(carac, sust)
         Next
 
         ' The set merges repeats, for example when both characters differ only in case.
