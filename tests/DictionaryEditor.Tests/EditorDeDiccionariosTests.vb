@@ -74,6 +74,26 @@ Public Class EditorDeDiccionariosTests
         Assert.Equal({"MART1NEZ"}, leido.ObtenerArrayDeCorrecciones("MARTINEZ"))
     End Sub
 
+    <Fact>
+    Public Sub UnFicheroDeFormatoDesconocidoNoQuitaElDiccionarioAbiertoNiSuRuta()
+        Dim ruta As String = Generico("Apellidos.xml", "GARCIA=GARC1A")
+        Using form As New MainForm()
+            Using dialogos As New Dialogos(form, Sub(f) f.DialogResult = If(TypeOf f Is ConfirmationForm, DialogResult.Cancel, DialogResult.OK))
+                form.Show()
+                AbrirFichero(form, ruta)
+                form.MainGenericDictionaryEditor.CurrentDictionary.CrearNuevaClave("MARTINEZ")
+                AbrirFichero(form, Fichero("Otro.xml", "<Otro />"))
+                form.CmdSaveClient.PerformClick()
+                form.Close()
+
+                Assert.Empty(dialogos.Errores)
+            End Using
+        End Using
+
+        Dim leido As New DiccionarioGenerico(ruta)
+        Assert.Equal({"GARCIA", "MARTINEZ"}, leido.ObtenerArrayDeClaves())
+    End Sub
+
     <Theory>
     <InlineData("PaisesInformacion.xml", "<DiccionarioInformacionPaises><InfoPaises><Pais><Nombre>FRANCIA</Nombre><Nacionalidad>FRANCESA</Nacionalidad><Trigrama>FRA</Trigrama></Pais></InfoPaises></DiccionarioInformacionPaises>", "MainCountriesDictionaryEditor")>
     <InlineData("CiudadesPaises.xml", "<DiccionarioCiudadesPaises><CiudadesPaises><CP><C>PARIS</C><P>FRANCIA</P></CP></CiudadesPaises></DiccionarioCiudadesPaises>", "MainCitiesCountryEditor")>

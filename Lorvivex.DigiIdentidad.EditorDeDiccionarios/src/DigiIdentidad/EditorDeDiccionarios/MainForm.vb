@@ -20,8 +20,8 @@ Public Class MainForm
     Private Loaded As Boolean = False
 
     ''' <summary>
-    ''' Path of the last file that passed File.Exists. The in-place saves write here. It is emptied
-    ''' only when no editor accepts the file.
+    ''' Path of the last file that passed File.Exists. The in-place saves write here. When no editor
+    ''' accepts the file, it goes back to the path it had before.
     ''' </summary>
     Private DicctionaryCurrentPath As String = String.Empty
 
@@ -194,6 +194,7 @@ Public Class MainForm
     ''' editor can read always opens in the earlier one.
     ''' </summary>
     Private Sub TryOpenPath(ByVal FilePath As String)
+        Dim PreviousPath As String = DicctionaryCurrentPath
         ' A cancelled open dialog returns String.Empty, which File.Exists rejects, so that case
         ' ends here with the not-recognized message.
         If Not System.IO.File.Exists(FilePath) Then
@@ -201,7 +202,7 @@ Public Class MainForm
             Exit Sub
         Else
             ' Assigned before any editor tries the file. A file that no editor can read is
-            ' therefore briefly the current path until the last Catch clears it.
+            ' therefore briefly the current path until the last Catch puts the previous one back.
             DicctionaryCurrentPath = FilePath
         End If
 
@@ -236,10 +237,10 @@ Public Class MainForm
                         ShowCapitalCountriesEditor()
 
                     Catch excap As Exception
-                        ' Reached only when all four editors threw. Loaded keeps its earlier
-                        ' value.
+                        ' Reached only when all four editors threw. Loaded and the open
+                        ' dictionary keep their earlier values.
                         MessageBox.Show(LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.MainForm_TryOpenPath_MsgBoxNoseReconoceElFormatoDelArchivo), LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.MainForm_TryOpenPath_MsgBoxErrorDeFormato))
-                        DicctionaryCurrentPath = String.Empty
+                        DicctionaryCurrentPath = PreviousPath
                     End Try
 
                 End Try

@@ -55,8 +55,9 @@ Public Class UCCapitalsDictionary
             Throw New ConstraintException(ResX.GetString(ResourceKeysDictioraryEditor.UCCapitalsDictionary_ReloadData_ConstraintException))
         End If
         ' A fresh dictionary is created each time, so a reload discards any unsaved changes.
-        CurrentDictionary = New DiccionarioCiudadesProvincias(CurrentPath)
-        CurrentDictionary.ForzarCarga()
+        Dim Leido As New DiccionarioCiudadesProvincias(CurrentPath)
+        Leido.ForzarCarga()
+        CurrentDictionary = Leido
 
         ' Sorting before binding gives the grid its initial order, which the insertion scan in
         ' AddNewTerm relies on.

@@ -115,8 +115,9 @@ Public Class UCCitiesCountries
         If String.IsNullOrWhiteSpace(CurrentPath) Then
             Throw New ConstraintException(LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.UCCitiesCountries_ReloadData_ConstraintException))
         Else
-            CurrentDictionary = New DiccionarioCiudadesPaises(CurrentPath)
-            CurrentDictionary.ForzarCarga()
+            Dim Leido As New DiccionarioCiudadesPaises(CurrentPath)
+            Leido.ForzarCarga()
+            CurrentDictionary = Leido
             ' Sorting must happen before the BindingList is built, so the grid order matches the
             ' order AddNewTerm's insertion scan expects.
             CurrentDictionary.CiudadesPaises.Sort()

@@ -55,8 +55,9 @@ Public Class UCCountriesDictionary
         ' CurrentPath must be set before reloading, because the dictionary is read from that path.
         If String.IsNullOrWhiteSpace(CurrentPath) Then Throw New ConstraintException(LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.UCCountriesDictionary_ReloadData_ConstraintException))
 
-        CurrentDictionary = New Core.DiccionarioInformacionPaises(CurrentPath)
-        CurrentDictionary.ForzarCarga()
+        Dim Leido As New Core.DiccionarioInformacionPaises(CurrentPath)
+        Leido.ForzarCarga()
+        CurrentDictionary = Leido
         Dim paises As List(Of Core.Pais) = CurrentDictionary.ObtenerListaPaises()
         ' This uses Pais's own comparison, the same CompareTo that AddNewTerm uses to place new
         ' entries.

@@ -42,11 +42,13 @@ Public Class UCGenericDictionary
     Public Sub ReloadData() Implements IDictionary.ReloadData
 
         ' A new DiccionarioGenerico is built from CurrentPath and loaded again, so any edits not
-        ' yet saved are dropped. A blank or missing path throws before anything is replaced.
+        ' yet saved are dropped. A blank or missing path, or a file that does not load, throws
+        ' before anything is replaced.
         If (String.IsNullOrWhiteSpace(CurrentPath)) Then Throw New ConstraintException(LocalizeResourcesDictionaryEditor.GetString(ResourceKeysDictioraryEditor.UCGenericDictionary_ReloadData_ConstraintException))
 
-        CurrentDictionary = New DiccionarioGenerico(CurrentPath)
-        CurrentDictionary.ForzarCarga()
+        Dim Leido As New DiccionarioGenerico(CurrentPath)
+        Leido.ForzarCarga()
+        CurrentDictionary = Leido
 
         Dim Words As New List(Of CStringItem)
         Dim OrderedKeys As List(Of String) = CurrentDictionary.ObtenerListaDeClaves().ToList()
