@@ -2190,6 +2190,7 @@ Module ModOCR
                     'Si hemos pasado por aqui y se ha obtenido un dni valido ( no significa que sea el del titukar) Significa
                     ' que estamos continuando con el proceso por lo que damos como valido éste doc y dejmos fuera el obtener
                     'los demas datos
+                    oGdPictureImaging.ReleaseGdPictureImage(lID)
 
                 Else
                     ' Number strip at the bottom left, worked for 1000 × 640 px: height = 128, ROI
@@ -2237,6 +2238,8 @@ Module ModOCR
 
 
                 End If
+            Else
+                oGdPictureImaging.ReleaseGdPictureImage(lID)
             End If
 
         Catch ex As Exception
